@@ -194,7 +194,7 @@ Module CCommonMethods
     Public Function DeleteFiles(ByVal SelectedItems As ListView.SelectedListViewItemCollection, ByVal Parent As FrmScheduler)
 
         Dim lstView As ListViewItem
-        Dim dirInfo As DirectoryInfo
+        Dim dirInfo As IO.DirectoryInfo
         Dim fileInfo As FileInfo
         Dim strFileName As String
         Dim strMsg As String
@@ -213,7 +213,7 @@ Module CCommonMethods
 
             ElseIf lstView.ImageIndex = 1 Then
 
-                dirInfo = New DirectoryInfo(strFileName)
+                dirInfo = New IO.DirectoryInfo(strFileName)
                 dirInfo.Delete(True)
 
             End If
@@ -389,4 +389,11 @@ Module CCommonMethods
             CFtpLog.LogMessage("Could not get the tranfer status - " & ex.Message, "GetTransferStatus")
         End Try
     End Function
+    ' The image lists' art is not in the .resx files (blank placeholders): fills a list with blank images
+    ' up to the number of images the code indexes.
+    Public Sub FillImageList(ByVal List As ImageList, ByVal Count As Integer)
+        While List.Images.Count < Count
+            List.Images.Add(New Bitmap(List.ImageSize.Width, List.ImageSize.Height))
+        End While
+    End Sub
 End Module

@@ -1254,6 +1254,19 @@ Partial Public Class CFtpThread
         End If
     End Sub
 
+    ''' <summary>
+    ''' Cancels the running item: stops the worker and the session. With Requeue the item goes back
+    ''' to the queue, otherwise it is dropped. Runs on the UI thread.
+    ''' </summary>
+    Public Sub CancelTransfer(ByVal Requeue As Boolean)
+        Dim Item As ListViewItem = m_ListItem
+        m_cancellingTranfer = True
+        Abort()
+        If Requeue And Not Item Is Nothing Then AddItemToLv(Item)
+        m_Parent.UpdateStatus()
+        m_Parent.WakeUpQueueThread()
+    End Sub
+
     Private Sub CMIThrd_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CMIThrd.Click
 
         CancelTransfer(False)

@@ -80,6 +80,48 @@ Public Class CMenu
     End Sub
 
 
+    ' Draws what OnMeasureItem sized: the icon column (not on the menu bar), then the text with
+    ' its shortcut; a "-" caption is a separator line.
+    Protected Overrides Sub OnDrawItem(ByVal e As DrawItemEventArgs)
+        MyBase.OnDrawItem(e)
+        Dim selected As Boolean = (e.State And DrawItemState.Selected) = DrawItemState.Selected
+        e.Graphics.FillRectangle(IIf(selected, SystemBrushes.Highlight, SystemBrushes.Menu), e.Bounds)
+        If Me.Text = "-" Then
+            e.Graphics.DrawLine(SystemPens.ControlDark, e.Bounds.Left + 2, e.Bounds.Top + 3, e.Bounds.Right - 2, e.Bounds.Top + 3)
+            Return
+        End If
+        Dim textLeft As Integer = e.Bounds.Left + 2
+        If Not (TypeOf Parent Is MainMenu) Then
+            Dim icon As New Rectangle(textLeft, e.Bounds.Top + (e.Bounds.Height - 16) \ 2, 16, 16)
+            If Not m_ImageList Is Nothing AndAlso m_ImageIndex >= 0 AndAlso m_ImageIndex < m_ImageList.Images.Count Then
+                e.Graphics.DrawImage(m_ImageList.Images(m_ImageIndex), icon)
+            ElseIf Me.Checked Then
+                ControlPaint.DrawMenuGlyph(e.Graphics, icon, MenuGlyph.Checkmark)
+            End If
+            textLeft += SystemInformation.SmallIconSize.Width
+        End If
+        Dim sf As New StringFormat(StringFormatFlags.NoWrap)
+        sf.HotkeyPrefix = Drawing.Text.HotkeyPrefix.Show
+        sf.LineAlignment = StringAlignment.Center
+        Dim textColor As Color = SystemColors.MenuText
+        If Not Me.Enabled Then
+            textColor = SystemColors.GrayText
+        ElseIf selected Then
+            textColor = SystemColors.HighlightText
+        End If
+        ' The shortcut, after the tab, is drawn at the right edge.
+        Dim parts() As String = AppendShortcut().Split(ControlChars.Tab)
+        Dim textRect As RectangleF = RectangleF.FromLTRB(textLeft, e.Bounds.Top, e.Bounds.Right - 2, e.Bounds.Bottom)
+        Using brush As New SolidBrush(textColor)
+            e.Graphics.DrawString(parts(0), m_font, brush, textRect, sf)
+            If parts.Length > 1 Then
+                sf.Alignment = StringAlignment.Far
+                e.Graphics.DrawString(parts(1), m_font, brush, textRect, sf)
+            End If
+        End Using
+        sf.Dispose()
+    End Sub
+
     Private Function AppendShortcut() As String
         Dim s As String = Me.Text
         If Me.ShowShortcut And (Me.Shortcut <> Shortcut.None) Then

@@ -10,6 +10,7 @@ Public Class FormScheduler
 
     Private Sub Init()
 
+        FillImageList(ILFiles, 3)
         LvRemote.Initilize(Me, SBPRemoteSelected, SBPRemote, ILFiles)
 
         LvRemote.MaxAttempts = 3

@@ -57,6 +57,10 @@ Partial Public Class FrmScheduler
 		InitializeComponent()
 
 		'Add any initialization after the InitializeComponent() call
+		FillImageList(ILToolbar, 25)
+		FillImageList(ILScheduler, 15)
+		FillImageList(ILMenuImages, 15)
+		FillImageList(ILFiles, 3)
 	End Sub
 
 	'Form overrides dispose to clean up the component list.

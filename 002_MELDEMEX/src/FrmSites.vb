@@ -17,6 +17,7 @@ Public Class FrmSites
         InitializeComponent()
 
         'Add any initialization after the InitializeComponent() call
+        FillImageList(ILTvSites, 4)
 
         init()
     End Sub

@@ -577,6 +577,44 @@ NextIt:
     Private Sub ParseTimeStamp(ByVal item As FtpItemInfo, ByRef lstitem As ListViewItem)
         lstitem.SubItems.Add(CFtpLog.ParseTimeStamp(item.Timestamp))
     End Sub
+
+    ''' <summary>
+    ''' Fills the list with the listed folder (rows: name, size, date, flags; Tag is the full path),
+    ''' puts the folder in the path combo and the totals in the status bar. Runs on the UI thread.
+    ''' </summary>
+    Private Sub m_FtpSession_ListingComplete(ByVal sender As Object, ByVal e As CFtpLibrary2.Core.CFtpListingCompleteEventArgs)
+        If InvokeRequired Then
+            Invoke(New ListingCompleteEventHandler(AddressOf m_FtpSession_ListingComplete), New Object() {sender, e})
+            Exit Sub
+        End If
+        Dim Folders, Files As Integer
+        Dim Size As Long
+        BeginUpdate()
+        Items.Clear()
+        For Each List As FtpItemInfo() In New FtpItemInfo()() {e.Directory.SubDirectories, e.Directory.Files}
+            If Not List Is Nothing Then
+                For Each Info As FtpItemInfo In List
+                    Dim Item As New ListViewItem(Info.Name)
+                    Item.SubItems.Add(CStr(Info.Size))
+                    ParseTimeStamp(Info, Item)
+                    Item.SubItems.Add(Info.Permission)
+                    Item.Tag = Info.Fullpath
+                    If Info.IsDirectory Then
+                        Item.ImageIndex = 1
+                        Folders += 1
+                    Else
+                        Item.ImageIndex = CCommonMethods.GetIcon(IO.Path.GetExtension(Info.Name), m_ILFiles, m_Parent.IconCollection)
+                        Files += 1
+                        Size += Info.Size
+                    End If
+                    Items.Add(Item)
+                Next
+            End If
+        Next
+        EndUpdate()
+        m_Parent.AddItemToRemoteCmb(e.Directory.Fullpath)
+        SetRemoteStatus("Total: " & Folders & " Folder(s) and " & Files & " File(s) with " & Size & " bytes")
+    End Sub
 #End Region
 
 #Region "Events"
@@ -753,7 +791,7 @@ NextIt:
     End Sub
 
     Public Sub CreateDirectory()
-        Dim o As New FrmDirectoryInput
+        Dim o As New FrmInput
         o.Text = "Create Directory"
         o.TxtMessage.Text = "Enter the name of the directory."
         If o.ShowDialog = DialogResult.OK Then

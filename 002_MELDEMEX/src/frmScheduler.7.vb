@@ -93,12 +93,12 @@ Partial Public Class FrmScheduler
     End Sub
 
     Private Sub LocalCreateDir_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MILocalCreateDirectory.Click
-        Dim frm As FrmDirectoryInput
+        Dim frm As FrmInput
         Dim Dir As String
         Dim opt As DialogResult
         Try
 
-            frm = New FrmDirectoryInput
+            frm = New FrmInput
             frm.Text = "Create Directory"
             frm.TxtMessage.Text = "Enter the name of the directory."
             opt = frm.ShowDialog

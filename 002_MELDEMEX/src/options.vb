@@ -8,6 +8,7 @@ Public Class options
 
 
 		'Add any initialization after the InitializeComponent() call
+		FillImageList(ImageList1, 3)
 
 		init()
 

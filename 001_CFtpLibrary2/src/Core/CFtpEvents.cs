@@ -23,7 +23,15 @@ namespace CFtpLibrary2.Core
 			CONNECTED, 
 			NOTLOGGEDIN, 
 			LOGGEDIN, 
-			IDLE
+			IDLE,
+			// Names MELDEMEX uses for the states above; each has the value of the state it means.
+			Disconnected = NOTCONNECTED,
+			Disconnecting = NOTCONNECTED,
+			Logging = CONNECTED,
+			LoggingIn = NOTLOGGEDIN,
+			Listing = IDLE,
+			ListingItems = IDLE,
+			Response = IDLE
 		};
 
 		//instance variables
@@ -271,7 +279,8 @@ namespace CFtpLibrary2.Core
 			/// </summary>
 			Download=1, 
 			Upload=2,
-			DownloadDelete=3
+			DownloadDelete=3,
+			DownloadandDelete = DownloadDelete
 		};
 		
 		//instance variables

@@ -9,5 +9,10 @@ namespace CFtpLibrary2.Core
     public delegate void StateChangedEventHandler(object sender, CFtpStateChangedEventArgs e);
     public delegate void ResponseReceivedEventHandler(object sender, CFtpResponseEventargs e);
     public delegate void ListingCompleteEventHandler(object sender, CFtpListingCompleteEventArgs e);
+    public delegate void ErrorOccuredEventHandler(object sender, CFtpErrorOccuredEventArgs e);
+    public delegate void CommandSentEventHandler(object sender, CFtpCommandEventargs e);
+    public delegate void FileTransferProgressEventEventHandler(object sender, CFtpFileTransferProgressEventArgs e);
+    public delegate void AddFileToQueueEventHandler(object sender, CFtpAddFileToQueueEventArgs e);
+    public delegate void GettingListEventHandler(object sender, string Message);
 
 }

@@ -1532,6 +1532,7 @@ namespace CFtpLibrary2.Ftp
             string CurrDir = "";
 
             //'// Check resume support
+            ProcessTYPE('I'); // in binary mode: servers may refuse REST in ASCII mode
             bool result = ProcessREST(1, false);
             m_ConnectionStatus.IsResumeSupported = result;
 
@@ -2401,7 +2402,7 @@ namespace CFtpLibrary2.Ftp
             if (!FullLocalPath.EndsWith(":"))
             {
                 //'// Get new directory
-                idx = FullLocalPath.LastIndexOf(@"\");
+                idx = FullLocalPath.LastIndexOfAny(new char[] { '\\', '/' });
                 newfolderName = FullLocalPath.Substring((idx + 1));
 
                 //'// Create remote directory
@@ -2425,7 +2426,7 @@ namespace CFtpLibrary2.Ftp
                 BytesExplored += FileLen(files);
 
                 this.RaiseAddFileToQueueEvent(
-                    this, new CFtpAddFileToQueueEventArgs(m_FtpDetails.Bookmark, FullRemotePath, FullLocalPath, files.Replace(FullLocalPath, ""), FileLen(files), CFtpAddFileToQueueEventArgs.ActionType.Upload, ""));
+                    this, new CFtpAddFileToQueueEventArgs(m_FtpDetails.Bookmark, FullRemotePath, FullLocalPath, System.IO.Path.GetFileName(files), FileLen(files), CFtpAddFileToQueueEventArgs.ActionType.Upload, ""));
             }
             //'// Recursively explore sub directories
 

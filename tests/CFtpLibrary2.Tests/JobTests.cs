@@ -1,0 +1,251 @@
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using CFtpLibrary2.Core;
+using CFtpLibrary2.FtpClient;
+using Xunit;
+
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
+namespace CFtpLibrary2.Tests
+{
+    /// <summary>
+    /// MELDEMEX's jobs through CFtpMainThread (the remote list view) and CFtpTransferThread (the
+    /// queue), against the local FTP (passive, active) and SFTP servers.
+    /// </summary>
+    public class JobTests
+    {
+        private static CFtpMainThread Main(Site site, List<CFtpDirectory> listings, List<string> errors)
+        {
+            CFtpMainThread main = new CFtpMainThread();
+            main.FtpDetails = site.Details;
+            main.ListingComplete += (s, e) => listings.Add(e.Directory);
+            main.ErrorOccured += (s, e) => errors.Add(e.ErrorMessage);
+            return main;
+        }
+
+        private static CFtpTransferThread Transfer(Site site, List<CFtpAddFileToQueueEventArgs> queued)
+        {
+            CFtpTransferThread transfer = new CFtpTransferThread();
+            transfer.FtpDetails = site.Details;
+            transfer.AddFileToQueue += (s, e) => queued.Add(e);
+            Assert.True(transfer.Connect());
+            return transfer;
+        }
+
+        [Theory]
+        [InlineData("pasv")]
+        [InlineData("active")]
+        [InlineData("sftp")]
+        public void LoginListsStartupFolderThenChangesFolderAndGoesUp(string mode)
+        {
+            using (Site site = new Site(mode))
+            {
+                site.Put("a.txt", "abc");
+                site.Put("sub/b.txt", "b");
+                List<CFtpDirectory> listings = new List<CFtpDirectory>();
+                List<string> errors = new List<string>();
+                CFtpMainThread main = Main(site, listings, errors);
+                List<CFtpStateChangedEventArgs.StateConstants> states = new List<CFtpStateChangedEventArgs.StateConstants>();
+                main.StateChanged += (s, e) => states.Add(e.State);
+
+                Assert.True(main.Connect(true));
+                Assert.Contains(CFtpStateChangedEventArgs.StateConstants.LOGGEDIN, states);
+                CFtpDirectory listed = listings.Last();
+                Assert.Equal(site.Dir + "/", listed.Fullpath);
+                Assert.Equal(3, listed.Files.Single(f => f.Name == "a.txt").Size);
+                Assert.Equal("sub", listed.SubDirectories.Single().Name);
+
+                main.ChangeDirectory(site.Dir + "/sub", true);
+                Assert.Equal(site.Dir + "/sub", main.CurrentDirectory);
+                Assert.Equal("b.txt", listings.Last().Files.Single().Name);
+                main.GoOneLevelUp();
+                Assert.Equal(site.Dir, main.CurrentDirectory);
+                Assert.Empty(errors);
+
+                main.Disconnect();
+                Assert.False(main.IsConnected);
+                Assert.Equal(CFtpStateChangedEventArgs.StateConstants.NOTCONNECTED, states.Last());
+            }
+        }
+
+        [Theory]
+        [InlineData("pasv")]
+        [InlineData("sftp")]
+        public void WrongPasswordIsRefusedWithError(string mode)
+        {
+            using (Site site = new Site(mode, "not-the-password"))
+            {
+                List<string> errors = new List<string>();
+                CFtpMainThread main = Main(site, new List<CFtpDirectory>(), errors);
+                Assert.False(main.Connect(true));
+                Assert.False(main.IsConnected);
+                Assert.NotEmpty(errors);
+            }
+        }
+
+        [Theory]
+        [InlineData("pasv")]
+        [InlineData("sftp")]
+        public void MakesRenamesChmodsAndDeletesFoldersAndFiles(string mode)
+        {
+            using (Site site = new Site(mode))
+            {
+                site.Put("f.txt", "f");
+                site.Put("tree/a/b/c.txt", "c");
+                site.Put("tree/d.txt", "d");
+                List<CFtpDirectory> listings = new List<CFtpDirectory>();
+                List<string> errors = new List<string>();
+                CFtpMainThread main = Main(site, listings, errors);
+                Assert.True(main.Connect(true));
+
+                main.CreateDirectory("made");
+                Assert.True(Directory.Exists(site.Disk(site.Dir + "/made")));
+                Assert.Contains(listings.Last().SubDirectories, d => d.Name == "made");
+                main.RenameFile(site.Dir + "/made", site.Dir + "/moved");
+                Assert.True(Directory.Exists(site.Disk(site.Dir + "/moved")));
+                main.DeleteDirectory("moved");
+                Assert.False(Directory.Exists(site.Disk(site.Dir + "/moved")));
+
+                main.RenameFile(site.Dir + "/f.txt", site.Dir + "/g.txt");
+                Assert.True(File.Exists(site.Disk(site.Dir + "/g.txt")));
+                Assert.True(main.ChangeAttributes("640", site.Dir + "/g.txt"));
+                Assert.Equal("640", site.Mode("g.txt"));
+                main.DeleteFile("g.txt");
+                Assert.False(File.Exists(site.Disk(site.Dir + "/g.txt")));
+
+                Assert.True(main.RecursiveDelete(site.Dir + "/tree"));
+                Assert.False(Directory.Exists(site.Disk(site.Dir + "/tree")));
+                Assert.Empty(errors);
+                Assert.False(main.IsBusy);
+                main.Disconnect();
+            }
+        }
+
+        [Theory]
+        [InlineData("pasv")]
+        [InlineData("active")]
+        [InlineData("sftp")]
+        public void DownloadsFileOverwritingRenamingAndResuming(string mode)
+        {
+            using (Site site = new Site(mode))
+            {
+                string content = string.Concat(Enumerable.Range(0, 20000).Select(i => (char)('a' + i % 26)));
+                site.Put("big.txt", content);
+                CFtpTransferThread transfer = Transfer(site, new List<CFtpAddFileToQueueEventArgs>());
+                int progress = 0;
+                transfer.FileTransferProgressEvent += (s, e) => progress++;
+                string local = Path.Combine(site.Local, "big.txt");
+                string downloaded = "";
+
+                Site.TransferAction("2");
+                File.WriteAllText(local, "old contents, longer than nothing");
+                Assert.True(transfer.DownloadFile(site.Dir + "/big.txt", site.Local, content.Length, ref downloaded));
+                Assert.Equal(content, File.ReadAllText(local));
+                Assert.True(progress > 0);
+
+                Site.TransferAction("0");
+                File.WriteAllText(local, new string('X', 1000));
+                Assert.True(transfer.DownloadFile(site.Dir + "/big.txt", site.Local, content.Length, ref downloaded));
+                Assert.Equal(new string('X', 1000) + content.Substring(1000), File.ReadAllText(local));
+
+                Site.TransferAction("1");
+                Assert.True(transfer.DownloadFile(site.Dir + "/big.txt", site.Local, content.Length, ref downloaded));
+                Assert.NotEqual(local, Path.GetFullPath(downloaded));
+                Assert.Equal(content, File.ReadAllText(downloaded));
+                Assert.Equal(2, Directory.GetFiles(site.Local).Length);
+                transfer.Disconnect();
+            }
+        }
+
+        [Theory]
+        [InlineData("pasv")]
+        [InlineData("active")]
+        [InlineData("sftp")]
+        public void UploadsFileIntoNewRemoteFolders(string mode)
+        {
+            using (Site site = new Site(mode))
+            {
+                File.WriteAllText(Path.Combine(site.Local, "up.txt"), "uploaded");
+                CFtpTransferThread transfer = Transfer(site, new List<CFtpAddFileToQueueEventArgs>());
+                Assert.True(transfer.UploadFile(site.Local + "\\up.txt", site.Dir + "/new/sub"));
+                Assert.Equal("uploaded", File.ReadAllText(site.Disk(site.Dir + "/new/sub/up.txt")));
+                Assert.False(File.Exists(site.Disk(site.Dir + "/new/sub/up.txt._tmp")));
+                transfer.Disconnect();
+            }
+        }
+
+        [Theory]
+        [InlineData("pasv")]
+        [InlineData("sftp")]
+        public void QueuesEachFileOfDownloadedAndUploadedFolders(string mode)
+        {
+            using (Site site = new Site(mode))
+            {
+                site.Put("fold/a.txt", "a");
+                site.Put("fold/sub/b.txt", "bb");
+                Directory.CreateDirectory(Path.Combine(site.Local, "up/s"));
+                File.WriteAllText(Path.Combine(site.Local, "up/c.txt"), "c");
+                File.WriteAllText(Path.Combine(site.Local, "up/s/d.txt"), "d");
+                List<CFtpAddFileToQueueEventArgs> queued = new List<CFtpAddFileToQueueEventArgs>();
+                CFtpTransferThread transfer = Transfer(site, queued);
+
+                Assert.True(transfer.DownloadFolder(site.Dir + "/fold", site.Local, "", false));
+                Assert.Equal(new[] { "a.txt", "b.txt" }, queued.Select(q => q.Filename).OrderBy(n => n));
+                Assert.All(queued, q => Assert.Equal(CFtpAddFileToQueueEventArgs.ActionType.Download, q.Action));
+                Assert.Equal(site.Dir + "/fold/sub", queued.Single(q => q.Filename == "b.txt").RemotePath);
+                Assert.True(Directory.Exists(Path.Combine(site.Local, "fold/sub")));
+
+                queued.Clear();
+                Assert.True(transfer.UploadFolder(site.Local + "\\up", site.Dir));
+                Assert.Equal(new[] { "c.txt", "d.txt" }, queued.Select(q => q.Filename).OrderBy(n => n));
+                Assert.All(queued, q => Assert.Equal(CFtpAddFileToQueueEventArgs.ActionType.Upload, q.Action));
+                Assert.Equal(site.Dir + "/up/s/", queued.Single(q => q.Filename == "d.txt").RemotePath);
+                Assert.True(Directory.Exists(site.Disk(site.Dir + "/up/s")));
+                transfer.Disconnect();
+            }
+        }
+
+        [Theory]
+        [InlineData("pasv")]
+        [InlineData("sftp")]
+        public void SnapshotThenQueuesOnlyNewFiles(string mode)
+        {
+            using (Site site = new Site(mode))
+            {
+                site.Put("snap/old.txt", "old");
+                site.Put("snap/in/old2.txt", "old");
+                List<CFtpAddFileToQueueEventArgs> queued = new List<CFtpAddFileToQueueEventArgs>();
+                CFtpTransferThread transfer = Transfer(site, queued);
+                Assert.True(transfer.SnapshotSite(site.Dir + "/snap"));
+                Assert.Empty(queued);
+
+                site.Put("snap/in/new.txt", "new");
+                Assert.True(transfer.DownloadUsingSnapShot(site.Dir + "/snap", site.Local, 0, ""));
+                Assert.Equal("new.txt", queued.Single().Filename);
+                Assert.Equal(CFtpAddFileToQueueEventArgs.ActionType.Download, queued.Single().Action);
+                transfer.Disconnect();
+            }
+        }
+
+        [Theory]
+        [InlineData("pasv")]
+        [InlineData("sftp")]
+        public void DownloadByLogQueuesLogFilesNotYetHere(string mode)
+        {
+            using (Site site = new Site(mode))
+            {
+                site.Put("log/xEC_1.xml", "<a/>");
+                site.Put("log/yEC_2.xml", "<b/>");
+                site.Put("log/other.txt", "o");
+                File.WriteAllText(Path.Combine(site.Local, "yEC_2.xml"), "<b/>");
+                List<CFtpAddFileToQueueEventArgs> queued = new List<CFtpAddFileToQueueEventArgs>();
+                CFtpTransferThread transfer = Transfer(site, queued);
+                Assert.True(transfer.DownloadUsingLog(site.Local, site.Dir + "/log"));
+                Assert.Equal("xEC_1.xml", queued.Single().Filename);
+                Assert.Equal(CFtpAddFileToQueueEventArgs.ActionType.DownloadandDelete, queued.Single().Action);
+                transfer.Disconnect();
+            }
+        }
+    }
+}

@@ -1,0 +1,24 @@
+#!/usr/bin/env bash
+# Starts the local test servers (idempotent): FTP 127.0.0.1:2121 and SFTP 127.0.0.1:2222 (user meldetest / meldepass),
+# SMTP 127.0.0.1:25 (mails printed to /tmp/meldemex-smtp.log). The FTP root is /tmp/meldemex-ftp.
+up() { (echo > /dev/tcp/127.0.0.1/$1) 2>/dev/null; }
+wait_up() { for _ in $(seq 50); do up $1 && return 0; sleep 0.2; done; echo "server on port $1 did not start" >&2; }
+mkdir -p /tmp/meldemex-ftp
+if ! up 2121; then
+  nohup /usr/bin/python3 -m pyftpdlib -i 127.0.0.1 -p 2121 -w -d /tmp/meldemex-ftp -u meldetest -P meldepass > /tmp/meldemex-ftp.log 2>&1 &
+  wait_up 2121
+fi
+if ! up 2222; then
+  id meldetest >/dev/null 2>&1 || useradd -m -s /bin/bash meldetest
+  echo 'meldetest:meldepass' | chpasswd
+  mkdir -p /tmp/meldemex-sshd /run/sshd
+  [ -f /tmp/meldemex-sshd/host_key ] || ssh-keygen -q -t ed25519 -N '' -f /tmp/meldemex-sshd/host_key
+  printf '%s\n' 'ListenAddress 127.0.0.1' 'Port 2222' 'HostKey /tmp/meldemex-sshd/host_key' 'UsePAM no' \
+    'PasswordAuthentication yes' 'Subsystem sftp internal-sftp' 'PidFile /tmp/meldemex-sshd/pid' > /tmp/meldemex-sshd/config
+  /usr/sbin/sshd -f /tmp/meldemex-sshd/config
+  wait_up 2222
+fi
+if ! up 25; then
+  nohup /usr/bin/python3 -u -m aiosmtpd -n -l 127.0.0.1:25 > /tmp/meldemex-smtp.log 2>&1 &
+  wait_up 25
+fi
