@@ -1,5 +1,4 @@
 Imports System.Reflection
-Imports System.Threading
 Imports Xunit
 
 ''' <summary>
@@ -9,27 +8,6 @@ Imports Xunit
 Public Class StartTests
     Private Shared ReadOnly ExeDir As String = Path.GetDirectoryName(GetType(FrmScheduler).Assembly.Location)
     Private Shared ReadOnly LicFile As String = Path.Combine(Application.StartupPath, "MELDEMEX.lic")
-
-    ''' <summary>Reads a field or property of the form, public or not.</summary>
-    Friend Shared Function Member(ByVal Obj As Object, ByVal Name As String) As Object
-        Return Obj.GetType().InvokeMember(Name, BindingFlags.GetField Or BindingFlags.GetProperty Or BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance, Nothing, Obj, Nothing)
-    End Function
-
-    ''' <summary>Runs Body on an STA thread, as Main runs the form, and rethrows what it throws.</summary>
-    Friend Shared Sub RunSta(ByVal Body As System.Action)
-        Dim Failure As Exception = Nothing
-        Dim T As New Thread(Sub()
-                                Try
-                                    Body()
-                                Catch ex As Exception
-                                    Failure = ex
-                                End Try
-                            End Sub)
-        T.SetApartmentState(ApartmentState.STA)
-        T.Start()
-        Assert.True(T.Join(120000), "form thread hangs")
-        If Failure IsNot Nothing Then Throw New Exception("on the form thread", Failure)
-    End Sub
 
     <Fact>
     Public Sub TrialStartOpensMainWindow()
