@@ -28,9 +28,8 @@ Public Class FormScheduler
     End Sub
     Private Sub FrmScheduler_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Init()
-        If SelectFile Then
-            BtnOk.Enabled = False
-        End If
+        ' Outside .swf picking (SelectFile) the current folder or selection can be confirmed.
+        BtnOk.Enabled = Not SelectFile
     End Sub
     Private Sub BtnRemote_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnRemote.Click
         If SelectFile Then

@@ -470,7 +470,7 @@ Partial Public Class FrmScheduler
               ' LastTime earlier.
               DoTime = Now.AddDays(2)
             Else
-              Date.Parse(LviScheduleItem.SubItems(7).Text)
+              DoTime = Date.Parse(LviScheduleItem.SubItems(7).Text)
             End If
             Dim args(0) As Object
             args(0) = Nothing
@@ -525,7 +525,7 @@ Partial Public Class FrmScheduler
       If Not .ActionSettings.UseTMLog Then
         Dim opt As Integer
         For opt = 0 To .ActionSettings.RemotePathProperties.Length - 1
-          ' ActionType 0 is download, 1 upload and 2 local move.
+          ' ActionType is the dialog's action: 0 Download, 1 Download new using snapshot, 2 Upload.
           Select .ActionSettings.ActionType
             Case 0
               'Download
@@ -546,7 +546,7 @@ Partial Public Class FrmScheduler
               End If
 
             Case 2
-              'local move
+              'Upload
               Source = .ActionSettings.RemotePathProperties(opt).RemoteProperties.Remotepath
 
               If .ActionSettings.RemotePathProperties(opt).RemoteProperties.choose = 2 Then
@@ -566,7 +566,7 @@ Partial Public Class FrmScheduler
               End If
 
             Case 1
-              'Upload
+              'Download new using snapshot
               Destination = .ActionSettings.LocalName
 
               If .ActionSettings.RemotePathProperties(opt).RemoteProperties.choose = 2 Then
@@ -686,5 +686,93 @@ Partial Public Class FrmScheduler
     End Try
   End Sub
 
+
+  ''' <summary>
+  ''' Wakes StartSchedule from its sleep, so a new, edited or enabled task counts at once.
+  ''' </summary>
+  Private Sub WakeUpSchedule()
+    If Not m_ScheduleThread Is Nothing Then m_ScheduleThread.Interrupt()
+  End Sub
+
+  Private Sub TBScheduler1_ButtonClick(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolBarButtonClickEventArgs) Handles TBScheduler1.ButtonClick
+    If e.Button Is TBBStart Then
+      MIStart.PerformClick()
+    ElseIf e.Button Is TBBStartAll Then
+      ' Disabled tasks stay out of Start All as they stay out of the schedule.
+      For i As Integer = 1 To m_TaskCollection.Count
+        If CType(m_TaskCollection(i), CTasksettings).TaskSettings.Enabled Then ProcessItem(i)
+      Next
+    ElseIf e.Button Is TBBNew Then
+      MINew.PerformClick()
+    ElseIf e.Button Is TBBEdit Then
+      MIEdit.PerformClick()
+    ElseIf e.Button Is TBBDelete Then
+      MIDelete.PerformClick()
+    ElseIf e.Button Is TBBEnableAll Then
+      SetAllEnabled(True)
+    ElseIf e.Button Is TBBDisableAll Then
+      SetAllEnabled(False)
+    ElseIf e.Button Is TBBToggleMessageWnd Then
+      ToogleMessageWindow()
+    End If
+  End Sub
+
+  Private Sub SetAllEnabled(ByVal Enabled As Boolean)
+    For i As Integer = 1 To m_TaskCollection.Count
+      Dim Obj As CTasksettings = m_TaskCollection(i)
+      Obj.TaskSettings.Enabled = Enabled
+      UpdateListItem(i - 1, Obj)
+    Next
+    TBBEnableAll.Enabled = Not Enabled
+    TBBDisableAll.Enabled = Enabled
+    SaveToFile(Nothing)
+    WakeUpSchedule()
+  End Sub
+
+  Private Sub MIStart_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MIStart.Click
+    If LVScheduler.SelectedItems.Count = 0 Then Exit Sub
+    ProcessItem(LVScheduler.SelectedItems(0).Index + 1)
+  End Sub
+
+  Private Sub MINew_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MINew.Click
+    AddNewTask()
+    WakeUpSchedule()
+  End Sub
+
+  Private Sub MIEdit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MIEdit.Click
+    If LVScheduler.SelectedItems.Count = 0 Then Exit Sub
+    EditTask(LVScheduler.SelectedItems(0).Index)
+    WakeUpSchedule()
+  End Sub
+
+  Private Sub MIDelete_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MIDelete.Click
+    For Each Item As ListViewItem In New ArrayList(LVScheduler.SelectedItems)
+      DeleteItem(Item)
+    Next
+  End Sub
+
+  ''' <summary>
+  ''' Adds a copy of the selected task (a serialised round trip, so no part is shared) below the others.
+  ''' </summary>
+  Private Sub MIClone_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MIClone.Click
+    If LVScheduler.SelectedItems.Count = 0 Then Exit Sub
+    Dim BinForm As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
+    Dim Mem As New MemoryStream
+    BinForm.Serialize(Mem, m_TaskCollection(LVScheduler.SelectedItems(0).Index + 1))
+    Mem.Position = 0
+    Dim Copy As CTasksettings = BinForm.Deserialize(Mem)
+    m_TaskCollection.Add(Copy)
+    AddItemToListview(Copy)
+    SaveToFile(Nothing)
+    WakeUpSchedule()
+  End Sub
+
+  Private Sub LVScheduler_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles LVScheduler.MouseDown
+    m_MouseDown = True
+  End Sub
+
+  Private Sub LVScheduler_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles LVScheduler.DoubleClick
+    If LVScheduler.SelectedItems.Count = 1 And m_MouseDown Then MIEdit.PerformClick()
+  End Sub
 
 End Class

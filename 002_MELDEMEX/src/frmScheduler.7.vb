@@ -649,12 +649,12 @@ Partial Public Class FrmScheduler
 
             strbookmark = LvRemote.GetBookMark
             Try
-                ' Action 0 is chosen when the remote list has focus, otherwise 1. If ActiveControl
-                ' is Nothing, the exception is caught and action stays 0.
+                ' Action 0 (Download) is chosen when the remote list has focus, otherwise 2 (Upload).
+                ' If ActiveControl is Nothing, the exception is caught and action stays 0.
                 If Me.ActiveControl.Name = LvRemote.Name Then
                     action = 0
                 Else
-                    action = 1
+                    action = 2
                 End If
             Catch err
 
@@ -663,7 +663,12 @@ Partial Public Class FrmScheduler
             frm.TxtLocal.Text = outLocol
             frm.CBIsLocalFolder.Checked = isLocaldir
             frm.CMBAction.SelectedIndex = action
-            If frm.ShowDialog(Me) = DialogResult.Cancel Then Exit Sub
+            Dim Remote As New CRemotePath
+            Remote.RemoteProperties.Remotepath = outRemote
+            Remote.RemoteProperties.Remoteisfolder = Isremotedir
+            frm.AddItemToListview(Remote)
+            frm.LstCount()
+            If frm.ShowDialog(Me) = DialogResult.Cancel Then InitSchedule() : Exit Sub
             GetValueFromDialog(Task, frm)
 
             ' The next run time is set before the task is stored. The task is then shown, the
