@@ -354,7 +354,8 @@ Partial Public Class FrmScheduler
             ' next month.
             If LastRunTime >= Now() Then Exit While
           End If
-          If DoTime.Month = LastRunTime.Month And LastRunTime >= Now() Then Return ReturnString
+          ' A year without a chosen month (none chosen) ends the search.
+          If DateDiff(DateInterval.Month, DoTime, LastRunTime) > 12 Then Return ReturnString
         End While
     End Select
 

@@ -1,0 +1,258 @@
+Imports Xunit
+
+''' <summary>
+''' Scheduled tasks (J57-J69) through FrmScheduler, its Schedule menu and toolbar, and FrmTaskSettings with
+''' FrmRemotePath, against the FTP server on 127.0.0.1:2121 (bookmark "i7site").
+''' </summary>
+Public Class ScheduleTests
+    Implements IDisposable
+    Private Shared ReadOnly Dat As String = Path.Combine(Application.StartupPath, "Schedule.dat")
+    Private Const FtpRoot As String = "/tmp/meldemex-ftp/issue7"
+    Private Const Local As String = "/tmp/meldemex-i7"
+
+    Public Sub New()
+        Dim Pwd As String = ""
+        CFtpLibrary2.Common.CCryptography.Encrypt("meldepass", Pwd)
+        Dim KV() As String = {"Type", "1", "HOST", "127.0.0.1", "PORT", "2121", "USERNAME", "meldetest", "PASSWORD", Pwd, "SERVERTYPE", "0", "STARTUP", "", "ISANONYMOUS", "FALSE"}
+        For i As Integer = 0 To KV.Length - 1 Step 2
+            SaveSetting("CFTP", "i7site", KV(i), KV(i + 1))
+        Next
+        For Each D As String In {FtpRoot, Local}
+            If Directory.Exists(D) Then Directory.Delete(D, True)
+        Next
+        Directory.CreateDirectory(FtpRoot & "/src")
+        Directory.CreateDirectory(Local & "/up")
+        File.WriteAllText(FtpRoot & "/src/a.txt", "scheduled download " & Now.Ticks)
+        File.WriteAllText(Local & "/up/b.txt", "scheduled upload " & Now.Ticks)
+        File.Delete(Dat)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        File.Delete(Dat)
+        DeleteSetting("CFTP", "i7site")
+    End Sub
+
+    ''' <summary>When FrmTaskSettings opens: site, action, one remote row (through "Add" and FrmRemotePath), local path, start; OK.</summary>
+    Private Shared Sub FillTask(ByVal Action As Integer, ByVal Remote As String, ByVal LocalPath As String, ByVal Start As Date,
+                                Optional ByVal Schedule As Integer = 0, Optional ByVal DeleteWhenDone As Boolean = False)
+        OnDialog(Of FrmTaskSettings)(Sub(D)
+                                         Member(D, "TxtSite").Text = "i7site"
+                                         Member(D, "CBDelete").Checked = DeleteWhenDone
+                                         Member(D, "CMBSchedule").SelectedIndex = Schedule
+                                         Member(D, "DTPStartDate").Value = Start
+                                         Member(D, "DTPStartAt").Value = Start
+                                         Member(D, "TCTaskSettings").SelectedIndex = 2
+                                         Member(D, "CMBAction").SelectedIndex = Action
+                                         OnDialog(Of FrmRemotePath)(Sub(R)
+                                                                        Member(R, "TxtRemote").Text = Remote
+                                                                        Member(R, "BtnOk").PerformClick()
+                                                                    End Sub)
+                                         Member(D, "BtnAdd").PerformClick()
+                                         Member(D, "TxtLocal").Text = LocalPath
+                                         Member(D, "BtnOk").PerformClick()
+                                     End Sub)
+    End Sub
+
+    Private Shared Function Rows(ByVal Frm As FrmScheduler) As ListView
+        Return Member(Frm, "LVScheduler")
+    End Function
+
+    <Fact>
+    Public Sub OneTimeTaskDownloadsAtItsTime()
+        WithMainWindow(Sub(Frm)
+                           FillTask(0, "/issue7/src/", Local & "/dl", Now.AddSeconds(4))
+                           Member(Frm, "MINew").PerformClick()
+                           Assert.Equal(1, Rows(Frm).Items.Count)
+                           Assert.Equal("", Rows(Frm).Items(0).SubItems(6).Text)
+                           Assert.NotEqual("-", Rows(Frm).Items(0).SubItems(7).Text)
+                           WaitFor(Function() File.Exists(Local & "/dl/a.txt") AndAlso New FileInfo(Local & "/dl/a.txt").Length > 0, 60)
+                           Assert.Equal(File.ReadAllText(FtpRoot & "/src/a.txt"), File.ReadAllText(Local & "/dl/a.txt"))
+                           Assert.NotEqual("", Rows(Frm).Items(0).SubItems(6).Text)
+                           Assert.Equal("-", Rows(Frm).Items(0).SubItems(7).Text)
+                       End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub UploadTaskMarkedDeleteIsRemovedAfterItsRun()
+        WithMainWindow(Sub(Frm)
+                           FillTask(2, "/issue7/", Local & "/up", Now.AddSeconds(4), DeleteWhenDone:=True)
+                           Invoke(Frm, "TBScheduler1_ButtonClick", Nothing, New ToolBarButtonClickEventArgs(Member(Frm, "TBBNew")))
+                           Assert.Equal("Upload", Rows(Frm).Items(0).SubItems(2).Text)
+                           WaitFor(Function() Rows(Frm).Items.Count = 0, 30)
+                           WaitFor(Function() File.Exists(FtpRoot & "/up/b.txt") AndAlso New FileInfo(FtpRoot & "/up/b.txt").Length > 0, 60)
+                           Assert.Equal(File.ReadAllText(Local & "/up/b.txt"), File.ReadAllText(FtpRoot & "/up/b.txt"))
+                       End Sub)
+        Assert.Equal(0L, New FileInfo(Dat).Length)
+    End Sub
+
+    <Fact>
+    Public Sub EditCloneDisableEnableStartDeleteAndRestart()
+        Dim Got As String = Local & "/dl/a.txt"
+        WithMainWindow(Sub(Frm)
+                           Dim Toolbar = Sub(Name As String) Invoke(Frm, "TBScheduler1_ButtonClick", Nothing, New ToolBarButtonClickEventArgs(Member(Frm, Name)))
+                           FillTask(0, "/issue7/src/", Local & "/dl", Now.AddDays(1), Schedule:=1)
+                           Member(Frm, "MINew").PerformClick()
+                           Rows(Frm).Items(0).Selected = True
+                           Member(Frm, "MIClone").PerformClick()
+                           Assert.Equal(2, Rows(Frm).Items.Count)
+                           Assert.Equal(Rows(Frm).Items(0).SubItems(7).Text, Rows(Frm).Items(1).SubItems(7).Text)
+                           ' Edit the clone (double-click): a one-time run a few seconds ahead into another folder.
+                           Rows(Frm).Items(0).Selected = False
+                           Rows(Frm).Items(1).Selected = True
+                           OnDialog(Of FrmTaskSettings)(Sub(D)
+                                                            Member(D, "CMBSchedule").SelectedIndex = 0
+                                                            Member(D, "DTPStartDate").Value = Now.AddSeconds(3)
+                                                            Member(D, "DTPStartAt").Value = Member(D, "DTPStartDate").Value
+                                                            Member(D, "TxtLocal").Text = Local & "/dl2"
+                                                            Member(D, "BtnOk").PerformClick()
+                                                        End Sub)
+                           Invoke(Frm, "LVScheduler_MouseDown", Nothing, New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+                           Invoke(Frm, "LVScheduler_DoubleClick", Nothing, EventArgs.Empty)
+                           Assert.Equal(Local & "/dl2\", Rows(Frm).Items(1).SubItems(3).Text)
+                           ' Disabled, the due task does not run; enabled again, it does.
+                           Toolbar("TBBDisableAll")
+                           Assert.Equal(21, Rows(Frm).Items(1).ImageIndex)
+                           Dim Until As Date = Now.AddSeconds(6)
+                           WaitFor(Function() Now > Until)
+                           Assert.False(File.Exists(Local & "/dl2/a.txt"))
+                           Toolbar("TBBEnableAll")
+                           Assert.Equal(2, Rows(Frm).Items(1).ImageIndex)
+                           WaitFor(Function() File.Exists(Local & "/dl2/a.txt"), 60)
+                           Assert.Equal("-", Rows(Frm).Items(1).SubItems(7).Text)
+                           ' Start the first now, then Start All.
+                           Rows(Frm).Items(1).Selected = False
+                           Rows(Frm).Items(0).Selected = True
+                           Toolbar("TBBStart")
+                           WaitFor(Function() File.Exists(Got) AndAlso New FileInfo(Got).Length > 0, 60)
+                           File.Delete(Got)
+                           File.Delete(Local & "/dl2/a.txt")
+                           Toolbar("TBBStartAll")
+                           WaitFor(Function() File.Exists(Got) AndAlso File.Exists(Local & "/dl2/a.txt"), 60)
+                           ' The Del key deletes the selected task.
+                           Invoke(Frm, "LVScheduler_KeyUp", Nothing, New KeyEventArgs(Keys.Delete))
+                           Assert.Equal(1, Rows(Frm).Items.Count)
+                           Assert.Equal(Local & "/dl2\", Rows(Frm).Items(0).SubItems(3).Text)
+                       End Sub)
+        ' Schedule.dat brings the task back at the next start.
+        WithMainWindow(Sub(Frm)
+                           Assert.Equal(1, Rows(Frm).Items.Count)
+                           Assert.Equal("-", Rows(Frm).Items(0).SubItems(7).Text)
+                       End Sub)
+    End Sub
+End Class
+
+''' <summary>The branches of CalculateNextRuntime (FrmScheduler.6.vb).</summary>
+Public Class CalculateNextRuntimeTests
+    Private Shared ReadOnly Frm As New FrmScheduler
+
+    Private Shared Function NextRun(ByVal Task As CTasksettings) As String
+        Return CStr(Invoke(Frm, "CalculateNextRuntime", Task))
+    End Function
+
+    Private Shared Function Text(ByVal D As Date) As String
+        Return D.ToString("MMM-dd-yyyy hh:mm:ss tt")
+    End Function
+
+    Private Shared Function NewTask(ByVal Type As Integer, ByVal Start As Date) As CTasksettings
+        Dim T As New CTasksettings
+        T.ScheduleSettings.ScheduleType = Type
+        T.ScheduleSettings.StartDate = Start
+        Return T
+    End Function
+
+    <Fact>
+    Public Sub OnceRunsAtItsStartOnly()
+        Dim Start As Date = Now.Date.AddDays(1).AddHours(10)
+        Dim T As CTasksettings = NewTask(0, Start)
+        Assert.Equal(Text(Start), NextRun(T))
+        T.LastRunTime = Text(Start)
+        Assert.Equal("-", NextRun(T))
+    End Sub
+
+    <Fact>
+    Public Sub DailyKeepsAFutureStartElseAddsFrequencyDays()
+        Dim Start As Date = Now.Date.AddDays(1).AddHours(10)
+        Assert.Equal(Text(Start), NextRun(NewTask(1, Start)))
+        Dim T As CTasksettings = NewTask(1, Now.Date.AddDays(-3).AddHours(8))
+        T.ScheduleSettings.Frequency = 2
+        T.LastRunTime = Text(Now.Date.AddDays(-1).AddHours(8))
+        Assert.Equal(Text(Now.Date.AddDays(1).AddHours(8)), NextRun(T))
+    End Sub
+
+    <Fact>
+    Public Sub WeeklyFindsTheNextChosenDay()
+        Dim Start As Date = Now.Date.AddDays(1).AddHours(10)
+        Dim T As CTasksettings = NewTask(2, Start)
+        T.WeeklyProperties = New Weekly
+        Dim Want As Date = Start.AddDays(3)
+        Select Case Want.DayOfWeek
+            Case DayOfWeek.Monday : T.WeeklyProperties.Monday = True
+            Case DayOfWeek.Tuesday : T.WeeklyProperties.TuesDay = True
+            Case DayOfWeek.Wednesday : T.WeeklyProperties.Wednesday = True
+            Case DayOfWeek.Thursday : T.WeeklyProperties.Thursday = True
+            Case DayOfWeek.Friday : T.WeeklyProperties.Friday = True
+            Case DayOfWeek.Saturday : T.WeeklyProperties.Saturday = True
+            Case DayOfWeek.Sunday : T.WeeklyProperties.Sunday = True
+        End Select
+        Assert.Equal(Text(Want), NextRun(T))
+        T.WeeklyProperties = New Weekly
+        Assert.Equal("-", NextRun(T))
+    End Sub
+
+    ''' <summary>Only the month after next is chosen: the 20th of it, or its second Monday.</summary>
+    <Fact>
+    Public Sub MonthlyByDayAndByWeekdayInAChosenMonth()
+        Dim Start As Date = Now.Date.AddDays(1).AddHours(10)
+        Dim Month As Date = New Date(Start.Year, Start.Month, 1).AddMonths(2).AddHours(10)
+        Dim T As CTasksettings = NewTask(3, Start)
+        T.MonthlyProperties = New Monthly
+        Dim M As Monthly = T.MonthlyProperties
+        Select Case Month.Month
+            Case 1 : M.January = True
+            Case 2 : M.February = True
+            Case 3 : M.March = True
+            Case 4 : M.April = True
+            Case 5 : M.May = True
+            Case 6 : M.June = True
+            Case 7 : M.July = True
+            Case 8 : M.August = True
+            Case 9 : M.September = True
+            Case 10 : M.October = True
+            Case 11 : M.November = True
+            Case 12 : M.december = True
+        End Select
+        M.DayOfMonth = 20
+        T.MonthlyProperties = M
+        Assert.Equal(Text(Month.AddDays(19)), NextRun(T))
+        M.Type = 1
+        M.WeekDay = DayOfWeek.Monday
+        M.WeekNumber = 1
+        T.MonthlyProperties = M
+        Dim Monday As Date = Month.AddDays((8 - Month.DayOfWeek) Mod 7 + 7)
+        Assert.Equal(Text(Monday), NextRun(T))
+    End Sub
+
+    <Fact>
+    Public Sub RepeatEveryMinutesUntilATimeThenTheNextDay()
+        Dim T As CTasksettings = NewTask(1, Now.Date.AddDays(-1).AddHours(8))
+        T.LastRunTime = Text(Now.Date.AddHours(10))
+        T.AdvancedProperties.IsRepeatEnabled = True
+        T.AdvancedProperties.RepeatType = 1
+        T.AdvancedProperties.RepeatFrequency = 10
+        T.AdvancedProperties.UntilTime = Now.Date.AddHours(12)
+        Assert.Equal(Text(Now.Date.AddHours(10).AddMinutes(10)), NextRun(T))
+        T.AdvancedProperties.UntilTime = Now.Date.AddHours(10).AddMinutes(5)
+        Assert.Equal(Text(Now.Date.AddDays(1).AddHours(8)), NextRun(T))
+    End Sub
+
+    <Fact>
+    Public Sub EndDateStopsTheTask()
+        Dim T As CTasksettings = NewTask(1, Now.Date.AddDays(-1).AddHours(8))
+        T.LastRunTime = Text(Now.Date.AddDays(-1).AddHours(8))
+        T.AdvancedProperties.IsEndDateSpecified = True
+        T.AdvancedProperties.EndDate = Now.Date
+        Assert.Equal("-", NextRun(T))
+        T.AdvancedProperties.EndDate = Now.Date.AddDays(1)
+        Assert.Equal(Text(Now.Date.AddHours(8)), NextRun(T))
+    End Sub
+End Class
