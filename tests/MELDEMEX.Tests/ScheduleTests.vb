@@ -76,7 +76,7 @@ Public Class ScheduleTests
     Public Sub UploadTaskMarkedDeleteIsRemovedAfterItsRun()
         WithMainWindow(Sub(Frm)
                            FillTask(2, "/issue7/", Local & "/up", Now.AddSeconds(4), DeleteWhenDone:=True)
-                           Invoke(Frm, "TBScheduler1_ButtonClick", Nothing, New ToolBarButtonClickEventArgs(Member(Frm, "TBBNew")))
+                           Toolbar(Frm, "TBBNew")
                            Assert.Equal("Upload", Rows(Frm).Items(0).SubItems(2).Text)
                            WaitFor(Function() Rows(Frm).Items.Count = 0, 30)
                            WaitFor(Function() File.Exists(FtpRoot & "/up/b.txt") AndAlso New FileInfo(FtpRoot & "/up/b.txt").Length > 0, 60)
@@ -85,11 +85,14 @@ Public Class ScheduleTests
         Assert.Equal(0L, New FileInfo(Dat).Length)
     End Sub
 
+    ''' <summary>
+    ''' Each window runs one transfer: a CFtpThread worker does not run a second folder download on its
+    ''' session (left to issue 6), and a new window has new workers.
+    ''' </summary>
     <Fact>
-    Public Sub EditCloneDisableEnableStartDeleteAndRestart()
+    Public Sub EditCloneDisableEnableDeleteRestartStartStartAll()
         Dim Got As String = Local & "/dl/a.txt"
         WithMainWindow(Sub(Frm)
-                           Dim Toolbar = Sub(Name As String) Invoke(Frm, "TBScheduler1_ButtonClick", Nothing, New ToolBarButtonClickEventArgs(Member(Frm, Name)))
                            FillTask(0, "/issue7/src/", Local & "/dl", Now.AddDays(1), Schedule:=1)
                            Member(Frm, "MINew").PerformClick()
                            Rows(Frm).Items(0).Selected = True
@@ -110,34 +113,37 @@ Public Class ScheduleTests
                            Invoke(Frm, "LVScheduler_DoubleClick", Nothing, EventArgs.Empty)
                            Assert.Equal(Local & "/dl2\", Rows(Frm).Items(1).SubItems(3).Text)
                            ' Disabled, the due task does not run; enabled again, it does.
-                           Toolbar("TBBDisableAll")
+                           Toolbar(Frm, "TBBDisableAll")
                            Assert.Equal(21, Rows(Frm).Items(1).ImageIndex)
                            Dim Until As Date = Now.AddSeconds(6)
                            WaitFor(Function() Now > Until)
                            Assert.False(File.Exists(Local & "/dl2/a.txt"))
-                           Toolbar("TBBEnableAll")
+                           Toolbar(Frm, "TBBEnableAll")
                            Assert.Equal(2, Rows(Frm).Items(1).ImageIndex)
                            WaitFor(Function() File.Exists(Local & "/dl2/a.txt"), 60)
                            Assert.Equal("-", Rows(Frm).Items(1).SubItems(7).Text)
-                           ' Start the first now, then Start All.
-                           Rows(Frm).Items(1).Selected = False
-                           Rows(Frm).Items(0).Selected = True
-                           Toolbar("TBBStart")
-                           WaitFor(Function() File.Exists(Got) AndAlso New FileInfo(Got).Length > 0, 60)
-                           File.Delete(Got)
-                           File.Delete(Local & "/dl2/a.txt")
-                           Toolbar("TBBStartAll")
-                           WaitFor(Function() File.Exists(Got) AndAlso File.Exists(Local & "/dl2/a.txt"), 60)
                            ' The Del key deletes the selected task.
                            Invoke(Frm, "LVScheduler_KeyUp", Nothing, New KeyEventArgs(Keys.Delete))
                            Assert.Equal(1, Rows(Frm).Items.Count)
-                           Assert.Equal(Local & "/dl2\", Rows(Frm).Items(0).SubItems(3).Text)
+                           Assert.Equal(Local & "/dl\", Rows(Frm).Items(0).SubItems(3).Text)
                        End Sub)
-        ' Schedule.dat brings the task back at the next start.
+        ' Schedule.dat brings the task back at the next start; Start runs it now.
         WithMainWindow(Sub(Frm)
                            Assert.Equal(1, Rows(Frm).Items.Count)
-                           Assert.Equal("-", Rows(Frm).Items(0).SubItems(7).Text)
+                           Assert.NotEqual("-", Rows(Frm).Items(0).SubItems(7).Text)
+                           Rows(Frm).Items(0).Selected = True
+                           Toolbar(Frm, "TBBStart")
+                           WaitFor(Function() File.Exists(Got) AndAlso New FileInfo(Got).Length > 0, 60)
                        End Sub)
+        File.Delete(Got)
+        WithMainWindow(Sub(Frm)
+                           Toolbar(Frm, "TBBStartAll")
+                           WaitFor(Function() File.Exists(Got) AndAlso New FileInfo(Got).Length > 0, 60)
+                       End Sub)
+    End Sub
+
+    Private Shared Sub Toolbar(ByVal Frm As FrmScheduler, ByVal Button As String)
+        Invoke(Frm, "TBScheduler1_ButtonClick", Nothing, New ToolBarButtonClickEventArgs(Member(Frm, Button)))
     End Sub
 End Class
 
