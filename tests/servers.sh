@@ -1,6 +1,6 @@
 #!/usr/bin/env bash
 # Starts the local test servers (idempotent): FTP 127.0.0.1:2121 and SFTP 127.0.0.1:2222 (user meldetest / meldepass),
-# SMTP 127.0.0.1:25 (mails printed to /tmp/meldemex-smtp.log). The FTP root is /tmp/meldemex-ftp.
+# SMTP 127.0.0.1:25 (mails printed to /tmp/meldemex-smtp.log), FTP proxy 127.0.0.1:2100 (ftp-proxy, USER user@host[:port]). The FTP root is /tmp/meldemex-ftp.
 up() { (echo > /dev/tcp/127.0.0.1/$1) 2>/dev/null; }
 wait_up() { for _ in $(seq 50); do up $1 && return 0; sleep 0.2; done; echo "server on port $1 did not start" >&2; }
 mkdir -p /tmp/meldemex-ftp
@@ -21,4 +21,11 @@ fi
 if ! up 25; then
   nohup /usr/bin/python3 -u -m aiosmtpd -n -l 127.0.0.1:25 > /tmp/meldemex-smtp.log 2>&1 &
   wait_up 25
+fi
+if ! up 2100; then
+  mkdir -p /tmp/meldemex-ftpproxy
+  printf '%s\n' '[-Global-]' 'ServerType standalone' 'Listen 127.0.0.1' 'Port 2100' 'DestinationAddress 127.0.0.1' 'DestinationPort 2121' \
+    'AllowMagicUser yes' 'PidFile /tmp/meldemex-ftpproxy/pid' 'LogDestination /tmp/meldemex-ftpproxy/log' > /tmp/meldemex-ftpproxy/conf
+  /usr/sbin/ftp-proxy -d -f /tmp/meldemex-ftpproxy/conf
+  wait_up 2100
 fi

@@ -696,4 +696,59 @@ Partial Public Class FrmScheduler
         LvRemote.Delete()
     End Sub
 #End Region
+    ''' <summary>
+    ''' File > Options: OK saves the settings (options.BtnOk), then the browsing list and the workers
+    ''' read the connection timeout and login retries again.
+    ''' </summary>
+    Private Sub MIOptions_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MIOptions.Click
+        Dim Frm As New options
+        If Frm.ShowDialog(Me) <> DialogResult.OK Then Exit Sub
+        LvRemote.UpdateTimeoutValues()
+        For i As Integer = 0 To m_MaxThreads - 1
+            m_FtpThreads(i).UpdateTimeoutValues()
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' File > Exit and the tray's Exit end the program by closing the form, so its Closing runs.
+    ''' </summary>
+    Private Sub MIShutdown_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MIShutdown.Click, MiNIShutDown.Click
+        m_ShutDown = True
+        NIScheduler.Visible = False
+        Me.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Minimising hides the window in the tray; m_WindowState keeps the state to come back to.
+    ''' </summary>
+    Private Sub FrmScheduler_ToTray(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
+        If Me.WindowState = FormWindowState.Minimized Then
+            If TrayIconVisible Then Exit Sub
+            TrayIconVisible = True
+            NIScheduler.Visible = True
+            Me.Hide()
+        Else
+            m_WindowState = Me.WindowState
+        End If
+    End Sub
+
+    Private Sub MIShowMe_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MIShowMe.Click, NIScheduler.DoubleClick
+        NIScheduler.Visible = False
+        TrayIconVisible = False
+        Me.Show()
+        Me.WindowState = IIf(m_WindowState Is Nothing, FormWindowState.Normal, m_WindowState)
+        Me.Activate()
+    End Sub
+
+    Private Sub MIHelp_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MIHelp.Click
+        MIContents.PerformClick()
+    End Sub
+
+    ''' <summary>
+    ''' Starts the old-log prompt, and lets the Internet thread end with the program.
+    ''' </summary>
+    Private Sub FrmScheduler_StartTimers(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Internet.IsBackground = True
+        LogTimer.Enabled = True
+    End Sub
 End Class

@@ -1331,7 +1331,7 @@ namespace CFtpLibrary2.Ftp
             //'// Connect socket
             try
             {
-                m_SckConnection.Connect(m_ConnectionStatus.IPAddress, m_FtpDetails.Port);
+                m_SckConnection.Connect(m_ConnectionStatus.IPAddress, m_FtpDetails.Proxy.Port);
             }
             catch (ArgumentOutOfRangeException)
             {
@@ -1370,7 +1370,7 @@ namespace CFtpLibrary2.Ftp
                     return false;
                 }
 
-                SendCommand(("USER " + m_FtpDetails.Username + "@" + m_FtpDetails.Host), false);
+                SendCommand(("USER " + m_FtpDetails.Username + "@" + m_FtpDetails.Host + (m_FtpDetails.Port == 21 ? "" : ":" + m_FtpDetails.Port)), false);
 
                 m_ConnectionStatus.IsConnected = true;
 
