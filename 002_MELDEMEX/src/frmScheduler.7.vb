@@ -734,9 +734,9 @@ Partial Public Class FrmScheduler
 
     Private Sub MIShowMe_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MIShowMe.Click, NIScheduler.DoubleClick
         NIScheduler.Visible = False
-        TrayIconVisible = False
         Me.Show()
         Me.WindowState = IIf(m_WindowState Is Nothing, FormWindowState.Normal, m_WindowState)
+        TrayIconVisible = False
         Me.Activate()
     End Sub
 
