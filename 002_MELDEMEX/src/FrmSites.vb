@@ -254,7 +254,7 @@ Public Class FrmSites
                 Exit Sub
             End If
             Dim StoredPwd As String
-            StoredPwd = GetSetting("CFTP", TvSites.SelectedNode.Text, "Protect", "")
+            StoredPwd = CAdministratorSettings.Password
             If StrInput <> StoredPwd Then
                 MsgBox("Invalid password", vbOKOnly + vbCritical)
                 Exit Sub

@@ -13,6 +13,7 @@ Public Class OptionsTests
     Public Sub OptionsAreSavedAndReachTheConnections()
         Dim Old As Object() = {CConnectionSettings.ConnectionTimeOut, CConnectionSettings.LoginAttempts, CConnectionSettings.DelayLoginRetry,
                                CConnectionSettings.TrasferAction, CConnectionSettings.IsKeepAlive, CAdministratorSettings.NotifyFailures}
+        CConnectionSettings.LoginAttempts = 5
         Try
             WithMainWindow(Sub(Frm)
                                OnDialog(Of options)(Sub(O)
@@ -58,8 +59,9 @@ Public Class OptionsTests
     <Fact>
     Public Sub AdministratorPasswordAndMails()
         Dim OldPass As String = CAdministratorSettings.Password, OldMail As String = CAdministratorSettings.EmailId
-        Dim OldSmtp As String = CAdministratorSettings.SmtpServer
+        Dim OldSmtp As String = CAdministratorSettings.SmtpServer, OldTla As Integer = CConnectionSettings.LoginAttempts
         CAdministratorSettings.Password = ""
+        CConnectionSettings.LoginAttempts = 5
         Try
             RunSta(Sub()
                        Dim O As New options
@@ -110,6 +112,7 @@ Public Class OptionsTests
             CAdministratorSettings.Password = OldPass
             CAdministratorSettings.EmailId = OldMail
             CAdministratorSettings.SmtpServer = OldSmtp
+            CConnectionSettings.LoginAttempts = OldTla
         End Try
     End Sub
 

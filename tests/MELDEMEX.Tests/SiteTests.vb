@@ -7,18 +7,20 @@ Imports Xunit
 Public Class SiteTests
     Friend Const SmtpLog As String = "/tmp/meldemex-smtp.log"
 
-    ''' <summary>When a message box opens, remembers its text and clicks the button named Button.</summary>
+    ''' <summary>When a message box with a button named Button opens, remembers its text and clicks that button.</summary>
     Friend Shared Sub OnBox(ByVal Button As String, Optional ByVal Seen As List(Of String) = Nothing)
         Dim Tick As New System.Windows.Forms.Timer With {.Interval = 100}
         AddHandler Tick.Tick, Sub()
                                   For Each F As Form In Application.OpenForms
                                       If F.GetType().Name = "MessageBoxForm" AndAlso F.Visible Then
-                                          Tick.Stop()
-                                          If Seen IsNot Nothing Then Seen.Add(CStr(Member(F, "msgbox_text")))
                                           For Each C As Control In F.Controls
-                                              If TypeOf C Is Button AndAlso C.Text = Button Then CType(C, Button).PerformClick()
+                                              If TypeOf C Is Button AndAlso C.Text = Button Then
+                                                  Tick.Stop()
+                                                  If Seen IsNot Nothing Then Seen.Add(CStr(Member(F, "msgbox_text")))
+                                                  CType(C, Button).PerformClick()
+                                                  Exit Sub
+                                              End If
                                           Next
-                                          Exit For
                                       End If
                                   Next
                               End Sub
@@ -139,6 +141,20 @@ Public Class SiteTests
                          Member(F, "BtnOk").PerformClick()
                          Assert.StartsWith("Invalid password.", Seen(1))
                          Assert.True(F.Visible)
+                         ' Delete a protected site: the administrator password is asked for.
+                         OnInput("i8admin")
+                         Member(F, "MIProtectLogging").PerformClick()
+                         Member(F, "MIProtect").PerformClick()
+                         Assert.Equal("2", GetSetting("CFTP", "i8site", "Type"))
+                         OnBox("Yes")
+                         OnInput("wrong")
+                         OnBox("OK", Seen)
+                         Member(F, "BtnDel").PerformClick()
+                         Assert.Equal("Invalid password", Seen(2))
+                         OnBox("Yes")
+                         OnInput("i8admin")
+                         Member(F, "BtnDel").PerformClick()
+                         Assert.Equal("", GetSetting("CFTP", "i8site", "Type", ""))
                      End Sub)
         Finally
             CAdministratorSettings.Password = OldPass
