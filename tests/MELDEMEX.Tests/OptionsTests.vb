@@ -125,9 +125,12 @@ Public Class OptionsTests
         Dim Wm As Process = Process.Start(New ProcessStartInfo("sh", "-c 'exec openbox --sm-disable >/dev/null 2>&1'") With {.UseShellExecute = False})
         Threading.Thread.Sleep(1000)
         Try
-            WithMainWindow(Sub(Frm)
-                               ' The old-log prompt: Yes deletes the logs.
-                               SiteTests.OnBox("Yes")
+            RunSta(Sub()
+                       ' The old-log prompt may come while the window opens: Yes deletes the logs.
+                       SiteTests.OnBox("Yes")
+                       Dim Frm As New FrmScheduler
+                       Try
+                               Frm.Show()
                                WaitFor(Function() Not File.Exists(OldLog))
                                ' The Internet thread shows the panel and ends with the program.
                                WaitFor(Function() Member(Frm, "InternetStatus1").Width = 23 And Member(Frm, "InternetStatus2").Width = 0)
@@ -157,7 +160,12 @@ Public Class OptionsTests
                                                   End Sub)
                                Click(Frm, "MIAbout")
                                Assert.Equal("Trail", User)
-                           End Sub)
+                       Finally
+                           Invoke(Frm, "StopSchedule")
+                           Frm.Close()
+                           File.Delete(Path.Combine(Application.StartupPath, "MELDEMEX.lic"))
+                       End Try
+                   End Sub)
         Finally
             If Not Wm.HasExited Then Wm.Kill()
             File.Delete(OldLog)
