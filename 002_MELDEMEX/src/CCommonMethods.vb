@@ -259,6 +259,8 @@ Module CCommonMethods
 
         Catch ex As Exception
             CFtpLog.LogMessage(ex.Message, "GetIcon")
+            ' Without shell32 (not on Windows) a blank placeholder stands for the file's icon.
+            If index = -1 Then imageList1.Images.Add(New Bitmap(imageList1.ImageSize.Width, imageList1.ImageSize.Height)) : index = imageList1.Images.Count - 1
         End Try
         Return index
 
@@ -304,6 +306,8 @@ Module CCommonMethods
 
         Catch ex As Exception
             CFtpLog.LogMessage(ex.Message, "GetIcon")
+            ' Without shell32 (not on Windows) a blank placeholder stands for the file's icon.
+            If index = -1 Then imageList1.Images.Add(New Bitmap(imageList1.ImageSize.Width, imageList1.ImageSize.Height)) : index = imageList1.Images.Count - 1
         End Try
         Return index
 
@@ -350,6 +354,8 @@ Module CCommonMethods
 
         Catch ex As Exception
             CFtpLog.LogMessage(ex.Message, "GetIcon")
+            ' Without shell32 (not on Windows) a blank placeholder stands for the file's icon.
+            If index = -1 Then imageList1.Images.Add(New Bitmap(imageList1.ImageSize.Width, imageList1.ImageSize.Height)) : index = imageList1.Images.Count - 1
         End Try
         Return index
 

@@ -1796,4 +1796,65 @@ Partial Public Class CFtpListView
         End If
     End Sub
 
+    ''' <summary>
+    ''' Raised on the library thread after each listing: the rows (name, size, date, permissions; Tag
+    ''' is the full remote path; folders image 1), then the path combo, the totals and the Remote menu
+    ''' through the UI thread. A listed folder no longer needs a refresh.
+    ''' </summary>
+    Private Sub m_FtpSession_ListingComplete(ByVal sender As Object, ByVal e As CFtpLibrary2.Core.CFtpListingCompleteEventArgs) Handles m_FtpSession.ListingComplete
+        Dim Rows As New ArrayList, Folders, Files As Integer, Size As Long
+        For Each List As CFtpLibrary2.Core.FtpItemInfo() In New CFtpLibrary2.Core.FtpItemInfo()() {e.Directory.SubDirectories, e.Directory.Files}
+            If Not List Is Nothing Then
+                For Each Info As CFtpLibrary2.Core.FtpItemInfo In List
+                    Dim Item As New ListViewItem(Info.Name)
+                    Item.SubItems.Add(CStr(Info.Size))
+                    Try
+                        ParseTimeStamp(Info, Item)
+                    Catch
+                        Item.SubItems.Add(Info.Timestamp)
+                    End Try
+                    Item.SubItems.Add(Info.Permission)
+                    Item.Tag = Info.Fullpath
+                    If Info.IsDirectory Then
+                        Item.ImageIndex = 1
+                        Folders += 1
+                    Else
+                        Item.ImageIndex = -1
+                        Files += 1
+                        Size += Info.Size
+                    End If
+                    Rows.Add(Item)
+                Next
+            End If
+        Next
+        Try
+            Me.Invoke(New PanelDelegate(AddressOf FillList), New Object() {Rows})
+            Me.Invoke(New DlgSetPnlRemoteEnable(AddressOf SetPnlRemoteEnabled), New Object() {True})
+            m_Parent.Invoke(New DlgAddItemToRemoteCmb(AddressOf m_Parent.AddItemToRemoteCmb), New Object() {e.Directory.Fullpath})
+            Me.Invoke(New DlgSetRemoteStatus(AddressOf SetRemoteStatus), New Object() {"Total: " & Folders & " Folder(s) and " & Files & " File(s) with " & Size & " bytes"})
+            m_RefreshNeededDirectoriesCollection.Remove(e.Directory.Fullpath.ToLower)
+        Catch
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Replaces the rows on the UI thread; file rows get their icon here.
+    ''' </summary>
+    Private Sub FillList(ByVal Rows As Object)
+        BeginUpdate()
+        Items.Clear()
+        For Each Item As ListViewItem In CType(Rows, ArrayList)
+            If Item.ImageIndex = -1 Then Item.ImageIndex = CCommonMethods.GetIcon(IO.Path.GetExtension(Item.Text), m_ILFiles)
+            Items.Add(Item)
+        Next
+        EndUpdate()
+    End Sub
+
+    ''' <summary>
+    ''' "Cancel thread" on the main panel: ends the running browse operation and its connection.
+    ''' </summary>
+    Private Sub CMIThrd_Click(ByVal sender As Object, ByVal e As EventArgs) Handles CMIThrd.Click
+        Abort()
+    End Sub
+
 End Class

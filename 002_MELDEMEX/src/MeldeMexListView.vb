@@ -612,6 +612,9 @@ NextIt:
             End If
         Next
         EndUpdate()
+        ' The listed folder can be browsed and, unless a file is to be picked, confirmed.
+        m_Parent.LvRemote.Enabled = True
+        If Not m_Parent.SelectFile Then m_Parent.BtnOk.Enabled = True
         m_Parent.AddItemToRemoteCmb(e.Directory.Fullpath)
         SetRemoteStatus("Total: " & Folders & " Folder(s) and " & Files & " File(s) with " & Size & " bytes")
     End Sub

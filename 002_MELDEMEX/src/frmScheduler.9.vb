@@ -484,4 +484,89 @@ Partial Public Class FrmScheduler
 
     End Sub
 
+    Private Sub MIConnect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MIConnect.Click
+        Dim Sites As New FrmSites, Site As String = ""
+        ' Preselects the site in use; Connect (OK) connects the remote list to the selected site. The
+        ' site is read as the dialog closes: Mono's tree drops its selection once the dialog is gone.
+        If LvRemote.GetBookMark <> "" Then Sites.SelectNode(LvRemote.GetBookMark)
+        AddHandler Sites.Closing, Sub() If Not Sites.TvSites.SelectedNode Is Nothing Then Site = Sites.TvSites.SelectedNode.Text
+        If Sites.ShowDialog(Me) = DialogResult.OK AndAlso Site <> "" Then LvRemote.Connect(Site)
+    End Sub
+
+    Private Sub MIRemoteCreateDirectory_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MIRemoteCreateDirectory.Click
+        CreateDirectory()
+    End Sub
+
+    Private Sub MIRemoteRename_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MIRemoteRename.Click
+        LvRemote.Rename()
+    End Sub
+
+    Private Sub BtnRemote_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnRemote.Click
+        LvRemote.ChangeDirectory("..")
+    End Sub
+
+    Private Sub CmbRemote_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmbRemote.SelectedIndexChanged
+        ' AddItemToRemoteCmb sets the text after a listing: m_adding keeps that from listing again.
+        If CmbRemote.Text = "" Or m_adding Then Exit Sub
+        Dim Dir As String = CmbRemote.Text
+        If Not Dir.EndsWith("/") Then Dir &= "/"
+        LvRemote.ChangeDirectory(Dir)
+    End Sub
+
+    ''' <summary>
+    ''' The active pane's header is dark blue, the other one has the control colour: Directory
+    ''' Information and Compare Directories read which pane is active from these colours.
+    ''' </summary>
+    Private Sub PnlLocal_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles PnlLocal.Enter, PnlRemote.Enter
+        Dim Active As Label = IIf(sender Is PnlLocal, LblLocalTop, LblRemotetop)
+        Dim Other As Label = IIf(sender Is PnlLocal, LblRemotetop, LblLocalTop)
+        Active.BackColor = Color.DarkBlue
+        Active.ForeColor = Color.White
+        Other.BackColor = SystemColors.Control
+        Other.ForeColor = Color.Black
+    End Sub
+
+    Private Sub CmbLocal_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CmbLocal.SelectedIndexChanged
+        ' The history entry or drive picked, unless it is the folder already listed.
+        Dim Dir As String = CStr(CmbLocal.SelectedItem)
+        If Dir = "" Or Dir = CStr(LvLocal.Tag) Then Exit Sub
+        CCommonMethods.ListFiles(Dir, LvLocal, Me)
+        LblLocalTop.Text = CStr(LvLocal.Tag)
+    End Sub
+
+    ''' <summary>
+    ''' The Local menu and LvLocal's context menu share the MILocal* items: the menu that opens takes them.
+    ''' </summary>
+    Private Sub FillLocalMenu(ByVal Target As Menu)
+        If Target.MenuItems.Count = 0 Then
+            Target.MenuItems.AddRange(New MenuItem() {MILocalUpload, MILocalSep1, MILocalDelete, MILocalCreateDirectory, MILocalRename, MILocalRefresh, MILocalSep2, MIOpenSelected, MIExploreCurDir, MIExploreCurDrv, MILocalSchedule, MILocalCopyPath, MILocalEncrypt, MILocalDecrypt, MILocalsep3, MICopyFile, MIPasteFile})
+        End If
+        MIPasteFile.Enabled = m_CopiedFilePath <> ""
+    End Sub
+
+    Private Sub MILocal_Popup(ByVal sender As Object, ByVal e As System.EventArgs) Handles MILocal.Popup, MILocal.Click, MILocal.Select
+        FillLocalMenu(MILocal)
+    End Sub
+
+    Private Sub CMLocal_Popup(ByVal sender As Object, ByVal e As System.EventArgs) Handles CMLocal.Popup
+        FillLocalMenu(CMLocal)
+    End Sub
+
+    Private Sub MICopyFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MICopyFile.Click
+        If LvLocal.SelectedItems.Count = 1 AndAlso LvLocal.SelectedItems(0).ImageIndex > 1 Then m_CopiedFilePath = CStr(LvLocal.SelectedItems(0).Tag)
+    End Sub
+
+    ''' <summary>
+    ''' Pastes the copied file into the current local folder under its own name.
+    ''' </summary>
+    Private Sub MIPasteFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MIPasteFile.Click
+        If m_CopiedFilePath = "" Then Exit Sub
+        Try
+            File.Copy(m_CopiedFilePath, Path.Combine(CStr(LvLocal.Tag), Path.GetFileName(m_CopiedFilePath)))
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Information, "MELDEMEX")
+        End Try
+        CCommonMethods.ListFiles(CStr(LvLocal.Tag), LvLocal, Me)
+    End Sub
+
 End Class

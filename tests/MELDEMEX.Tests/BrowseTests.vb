@@ -1,0 +1,151 @@
+Imports Xunit
+
+''' <summary>
+''' Connect and browse (issue 5): Site Manager, bookmarks, quick connect, the remote pane against the
+''' local FTP and SFTP servers, through FrmScheduler as the program joins it.
+''' </summary>
+Public Class BrowseTests
+    Private Const Ftp As String = "/tmp/meldemex-ftp/i5"
+
+    ''' <summary>Writes a site as the Site Manager stores it.</summary>
+    Friend Shared Sub Bookmark(ByVal Name As String, ByVal Port As Integer, ByVal Startup As String, Optional ByVal Password As String = "meldepass")
+        Dim Cipher As String = ""
+        CFtpLibrary2.Common.CCryptography.Encrypt(Password, Cipher)
+        For Each KV As String() In New String()() {New String() {"Type", "1"}, New String() {"HOST", "127.0.0.1"}, New String() {"PORT", CStr(Port)},
+                New String() {"USERNAME", "meldetest"}, New String() {"PASSWORD", Cipher}, New String() {"STARTUP", Startup},
+                New String() {"SERVERTYPE", IIf(Port = 2222, "1", "0")}, New String() {"ENCRYPT", "False"}, New String() {"DECRYPT", "False"}}
+            SaveSetting("CFTP", Name, KV(0), KV(1))
+        Next
+    End Sub
+
+    ''' <summary>A fresh remote folder: a.txt ("hello") and folder d holding b.txt.</summary>
+    Friend Shared Sub FtpFolder()
+        If Directory.Exists(Ftp) Then Directory.Delete(Ftp, True)
+        Directory.CreateDirectory(Ftp & "/d")
+        File.WriteAllText(Ftp & "/a.txt", "hello")
+        File.WriteAllText(Ftp & "/d/b.txt", "bb")
+    End Sub
+
+    ''' <summary>Clicks a button of the next message box (Mono's MessageBoxForm) with this title.</summary>
+    Friend Shared Sub Answer(ByVal Title As String, ByVal Button As String)
+        Dim Tick As New System.Windows.Forms.Timer With {.Interval = 100}
+        AddHandler Tick.Tick, Sub()
+                                  For Each F As Form In Application.OpenForms
+                                      If F.GetType.Name = "MessageBoxForm" AndAlso F.Visible AndAlso F.Text = Title Then
+                                          Tick.Stop()
+                                          For Each C As Control In F.Controls
+                                              If TypeOf C Is Button AndAlso C.Text.Replace("&", "") = Button Then CType(C, Button).PerformClick()
+                                          Next
+                                          Exit For
+                                      End If
+                                  Next
+                              End Sub
+        Tick.Start()
+    End Sub
+
+    Friend Shared Function Names(ByVal Lv As ListView) As String
+        Dim L As New List(Of String)
+        For Each I As ListViewItem In Lv.Items
+            L.Add(I.Text)
+        Next
+        L.Sort()
+        Return String.Join(",", L)
+    End Function
+
+    Friend Shared Function Row(ByVal Lv As ListView, ByVal Name As String) As ListViewItem
+        For Each I As ListViewItem In Lv.Items
+            If I.Text = Name Then Return I
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>Waits until the remote list is idle and shows these names.</summary>
+    Friend Shared Sub Listed(ByVal Lv As Object, ByVal Expected As String, Optional ByVal Seconds As Integer = 30)
+        Try
+            WaitFor(Function() CInt(Lv.State) = 1 AndAlso Lv.Enabled AndAlso Names(Lv) = Expected, Seconds)
+        Catch ex As Exception
+            Throw New Exception("state=" & CInt(Lv.State) & " enabled=" & Lv.Enabled & " names=" & Names(Lv) & " log=" & CStr(Member(Member(Lv, "m_Parent"), "RFTSvrMsg").Text), ex)
+        End Try
+    End Sub
+
+    ''' <summary>Selects only the named row.</summary>
+    Friend Shared Sub SelectOnly(ByVal Lv As ListView, ByVal ParamArray Name() As String)
+        For Each I As ListViewItem In Lv.Items
+            I.Selected = Array.IndexOf(Name, I.Text) >= 0
+        Next
+    End Sub
+
+    ''' <summary>File > Site Manager, select the site, Connect.</summary>
+    Friend Shared Sub SiteManagerConnect(ByVal Frm As FrmScheduler, ByVal Site As String)
+        OnDialog(Of FrmSites)(Sub(F)
+                                  F.SelectNode(Site)
+                                  Member(F, "BtnOk").PerformClick()
+                              End Sub)
+        ' The tree is shared with other tests: the site is put in it just before the dialog reads it.
+        Dim List As String = GetSetting("CFTP", "Bookmarks", "Value", "")
+        If Not (vbCrLf & List).Contains(vbCrLf & Site & vbCrLf) Then SaveSetting("CFTP", "Bookmarks", "Value", List & Site & vbCrLf)
+        Member(Frm, "MIConnect").PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub SiteManagerConnectsAndListsTheRemoteFolder()
+        FtpFolder()
+        Bookmark("i5ftp", 2121, "/i5")
+        WithMainWindow(Sub(Frm)
+                           Dim Lv = Member(Frm, "LvRemote")
+                           Assert.False(Member(Frm, "MIRemoteCreateDirectory").Enabled)
+                           SiteManagerConnect(Frm, "i5ftp")
+                           Listed(Lv, "a.txt,d")
+                           Dim A As ListViewItem = Row(Lv, "a.txt"), D As ListViewItem = Row(Lv, "d")
+                           Assert.Equal("5", A.SubItems(1).Text)
+                           Assert.StartsWith("-rw", A.SubItems(3).Text)
+                           Assert.Equal("/i5/a.txt", A.Tag)
+                           Assert.True(A.ImageIndex > 1)
+                           Assert.Equal(1, D.ImageIndex)
+                           Assert.Equal("/i5/d/", D.Tag)
+                           Assert.Contains("i5", CStr(Member(Frm, "CmbRemote").Text))
+                           Assert.Equal("Total: 1 Folder(s) and 1 File(s) with 5 bytes", Member(Frm, "sbRemote").Panels(0).Text)
+                           Assert.True(Member(Frm, "MIRemoteCreateDirectory").Enabled)
+                           Assert.True(Member(Frm, "TBBServerInfo").Enabled)
+                       End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub WrongPasswordLeavesTheListEmptyAndLogsTheError()
+        Bookmark("i5bad", 2121, "/", "wrong")
+        Dim Tla As String = GetSetting("CFTP", "TLA", "VALUE", "")
+        SaveSetting("CFTP", "TLA", "VALUE", "1")
+        Try
+            WithMainWindow(Sub(Frm)
+                               Dim Lv = Member(Frm, "LvRemote")
+                               SiteManagerConnect(Frm, "i5bad")
+                               WaitFor(Function() CStr(Member(Frm, "RFTSvrMsg").Text).Contains("530"))
+                               WaitFor(Function() CInt(Lv.State) = 1 AndAlso Not Member(Frm, "TBBDisconnect").Enabled)
+                               Assert.Equal(0, Lv.Items.Count)
+                               Assert.False(Member(Lv, "m_isConnected"))
+                               Assert.False(Member(Frm, "MIRemoteCreateDirectory").Enabled)
+                           End Sub)
+        Finally
+            If Tla = "" Then DeleteSetting("CFTP", "TLA") Else SaveSetting("CFTP", "TLA", "VALUE", Tla)
+        End Try
+    End Sub
+    ''' <summary>The browsing connection ends by itself after the configured idle time (CTO).</summary>
+    <Fact>
+    Public Sub IdleTimeoutEndsTheConnection()
+        FtpFolder()
+        Bookmark("i5ftp", 2121, "/i5")
+        Dim Cto As String = GetSetting("CFTP", "CTO", "VALUE", "")
+        SaveSetting("CFTP", "CTO", "VALUE", "3")
+        Try
+            WithMainWindow(Sub(Frm)
+                               Dim Lv = Member(Frm, "LvRemote")
+                               SiteManagerConnect(Frm, "i5ftp")
+                               Listed(Lv, "a.txt,d")
+                               Assert.True(Member(Frm, "TBBDisconnect").Enabled)
+                               WaitFor(Function() Not Member(Frm, "TBBDisconnect").Enabled AndAlso Not Member(Lv, "m_isConnected"), 15)
+                           End Sub)
+        Finally
+            If Cto = "" Then DeleteSetting("CFTP", "CTO") Else SaveSetting("CFTP", "CTO", "VALUE", Cto)
+        End Try
+    End Sub
+End Class
