@@ -87,11 +87,26 @@ Public Class BrowseTests
         Member(Frm, "MIConnect").PerformClick()
     End Sub
 
+    ''' <summary>
+    ''' Runs the main window with a short idle time (CTO, seconds) for the browsing connection, so
+    ''' that it ends by itself before the window closes; the setting is put back.
+    ''' </summary>
+    Friend Shared Sub WithShortIdle(ByVal Body As Action(Of FrmScheduler))
+        Dim Cto As String = GetSetting("CFTP", "CTO", "VALUE", "")
+        SaveSetting("CFTP", "CTO", "VALUE", "8")
+        Try
+            WithMainWindow(Body)
+        Finally
+            If Cto = "" Then DeleteSetting("CFTP", "CTO") Else SaveSetting("CFTP", "CTO", "VALUE", Cto)
+        End Try
+    End Sub
+
+    ''' <summary>Site Manager connect, the listing, then the idle timeout ends the connection.</summary>
     <Fact>
-    Public Sub SiteManagerConnectsAndListsTheRemoteFolder()
+    Public Sub SiteManagerConnectsListsAndIdlesOut()
         FtpFolder()
         Bookmark("i5ftp", 2121, "/i5")
-        WithMainWindow(Sub(Frm)
+        WithShortIdle(Sub(Frm)
                            Dim Lv = Member(Frm, "LvRemote")
                            Assert.False(Member(Frm, "MIRemoteCreateDirectory").Enabled)
                            SiteManagerConnect(Frm, "i5ftp")
@@ -107,6 +122,7 @@ Public Class BrowseTests
                            Assert.Equal("Total: 1 Folder(s) and 1 File(s) with 5 bytes", Member(Frm, "sbRemote").Panels(0).Text)
                            Assert.True(Member(Frm, "MIRemoteCreateDirectory").Enabled)
                            Assert.True(Member(Frm, "TBBServerInfo").Enabled)
+                           WaitFor(Function() Not Member(Frm, "TBBDisconnect").Enabled AndAlso Not Member(Lv, "m_isConnected"), 30)
                        End Sub)
     End Sub
 
@@ -118,7 +134,13 @@ Public Class BrowseTests
         Try
             WithMainWindow(Sub(Frm)
                                Dim Lv = Member(Frm, "LvRemote")
-                               SiteManagerConnect(Frm, "i5bad")
+                               ' The toolbar's Connect drop-down: its menu of bookmarks, then the site's item.
+                               Dim List As String = GetSetting("CFTP", "Bookmarks", "Value", "")
+                               If Not (vbCrLf & List).Contains(vbCrLf & "i5bad" & vbCrLf) Then SaveSetting("CFTP", "Bookmarks", "Value", List & "i5bad" & vbCrLf)
+                               Invoke(Frm, "CreateSiteMenus", CBookmarks.GetBookmarks())
+                               For Each Mi As MenuItem In Member(Frm, "CMSites").MenuItems
+                                   If Mi.Text = "i5bad" Then Mi.PerformClick()
+                               Next
                                WaitFor(Function() CStr(Member(Frm, "RFTSvrMsg").Text).Contains("530"))
                                WaitFor(Function() CInt(Lv.State) = 1 AndAlso Not Member(Frm, "TBBDisconnect").Enabled)
                                Assert.Equal(0, Lv.Items.Count)
@@ -127,25 +149,6 @@ Public Class BrowseTests
                            End Sub)
         Finally
             If Tla = "" Then DeleteSetting("CFTP", "TLA") Else SaveSetting("CFTP", "TLA", "VALUE", Tla)
-        End Try
-    End Sub
-    ''' <summary>The browsing connection ends by itself after the configured idle time (CTO).</summary>
-    <Fact>
-    Public Sub IdleTimeoutEndsTheConnection()
-        FtpFolder()
-        Bookmark("i5ftp", 2121, "/i5")
-        Dim Cto As String = GetSetting("CFTP", "CTO", "VALUE", "")
-        SaveSetting("CFTP", "CTO", "VALUE", "3")
-        Try
-            WithMainWindow(Sub(Frm)
-                               Dim Lv = Member(Frm, "LvRemote")
-                               SiteManagerConnect(Frm, "i5ftp")
-                               Listed(Lv, "a.txt,d")
-                               Assert.True(Member(Frm, "TBBDisconnect").Enabled)
-                               WaitFor(Function() Not Member(Frm, "TBBDisconnect").Enabled AndAlso Not Member(Lv, "m_isConnected"), 15)
-                           End Sub)
-        Finally
-            If Cto = "" Then DeleteSetting("CFTP", "CTO") Else SaveSetting("CFTP", "CTO", "VALUE", Cto)
         End Try
     End Sub
 End Class
