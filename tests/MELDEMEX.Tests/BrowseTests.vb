@@ -151,4 +151,26 @@ Public Class BrowseTests
             If Tla = "" Then DeleteSetting("CFTP", "TLA") Else SaveSetting("CFTP", "TLA", "VALUE", Tla)
         End Try
     End Sub
+    ''' <summary>Quick Connect bar on port 2222: an SFTP site, connected and listed (the home folder).</summary>
+    <Fact>
+    Public Sub QuickConnectListsAnSftpSite()
+        Directory.CreateDirectory("/home/meldetest/i5")
+        WithShortIdle(Sub(Frm)
+                          Dim Lv = Member(Frm, "LvRemote")
+                          Member(Frm, "TxtAddress").Text = "127.0.0.1"
+                          Member(Frm, "TxtUsername").Text = "meldetest"
+                          Member(Frm, "TxtPassword").Text = "meldepass"
+                          Member(Frm, "TxtPort").Text = "2222"
+                          Member(Frm, "BtnQC").PerformClick()
+                          Dim Qc As String = Lv.GetBookMark()
+                          Assert.StartsWith("~QUICKCONNECT", Qc)
+                          Assert.Equal("1", GetSetting("CFTP", Qc, "SERVERTYPE"))
+                          WaitFor(Function() CInt(Lv.State) = 1 AndAlso Lv.Enabled AndAlso Not Row(Lv, "i5") Is Nothing, 40)
+                          Assert.Equal(1, Row(Lv, "i5").ImageIndex)
+                          Assert.StartsWith("/home/meldetest/i5", CStr(Row(Lv, "i5").Tag))
+                          ' Connected: the bar is cleared for the next site.
+                          Assert.Equal("", Member(Frm, "TxtAddress").Text)
+                          WaitFor(Function() Not Member(Lv, "m_isConnected"), 30)
+                      End Sub)
+    End Sub
 End Class
