@@ -26,23 +26,6 @@ Public Class BrowseTests
         File.WriteAllText(Ftp & "/d/b.txt", "bb")
     End Sub
 
-    ''' <summary>Clicks a button of the next message box (Mono's MessageBoxForm) with this title.</summary>
-    Friend Shared Sub Answer(ByVal Title As String, ByVal Button As String)
-        Dim Tick As New System.Windows.Forms.Timer With {.Interval = 100}
-        AddHandler Tick.Tick, Sub()
-                                  For Each F As Form In Application.OpenForms
-                                      If F.GetType.Name = "MessageBoxForm" AndAlso F.Visible AndAlso F.Text = Title Then
-                                          Tick.Stop()
-                                          For Each C As Control In F.Controls
-                                              If TypeOf C Is Button AndAlso C.Text.Replace("&", "") = Button Then CType(C, Button).PerformClick()
-                                          Next
-                                          Exit For
-                                      End If
-                                  Next
-                              End Sub
-        Tick.Start()
-    End Sub
-
     Friend Shared Function Names(ByVal Lv As ListView) As String
         Dim L As New List(Of String)
         For Each I As ListViewItem In Lv.Items
@@ -66,13 +49,6 @@ Public Class BrowseTests
         Catch ex As Exception
             Throw New Exception("state=" & CInt(Lv.State) & " enabled=" & Lv.Enabled & " names=" & Names(Lv) & " log=" & CStr(Member(Member(Lv, "m_Parent"), "RFTSvrMsg").Text), ex)
         End Try
-    End Sub
-
-    ''' <summary>Selects only the named row.</summary>
-    Friend Shared Sub SelectOnly(ByVal Lv As ListView, ByVal ParamArray Name() As String)
-        For Each I As ListViewItem In Lv.Items
-            I.Selected = Array.IndexOf(Name, I.Text) >= 0
-        Next
     End Sub
 
     ''' <summary>File > Site Manager, select the site, Connect.</summary>
