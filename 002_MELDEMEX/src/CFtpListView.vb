@@ -147,6 +147,9 @@ Partial Public Class CFtpListView
         m_State = StateConstants.IDLE
         m_FtpSession = New CFtpLibrary2.FtpClient.CFtpMainThread
         m_Panel = CType(ThreadPnl, CFtpPanel)
+        ' The panel stays hidden until a connect: its window is made here, on the UI thread, so that the
+        ' workers' Invoke calls run there (Mono would make it on the first worker, which is later aborted).
+        Dim PanelWindow As IntPtr = m_Panel.Handle
         UpdateTimeoutValues()
         CreateMenuItems()
         RaiseEvent Switch("DisConnected", "")

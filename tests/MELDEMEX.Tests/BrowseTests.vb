@@ -26,6 +26,30 @@ Public Class BrowseTests
         File.WriteAllText(Ftp & "/d/b.txt", "bb")
     End Sub
 
+    ''' <summary>Clicks a button of the next message box (Mono's MessageBoxForm) with this title.</summary>
+    Friend Shared Sub Answer(ByVal Title As String, ByVal Button As String)
+        Dim Tick As New System.Windows.Forms.Timer With {.Interval = 100}
+        AddHandler Tick.Tick, Sub()
+                                  For Each F As Form In Application.OpenForms
+                                      If F.GetType.Name = "MessageBoxForm" AndAlso F.Visible AndAlso F.Text = Title Then
+                                          Tick.Stop()
+                                          For Each C As Control In F.Controls
+                                              If TypeOf C Is Button AndAlso C.Text.Replace("&", "") = Button Then CType(C, Button).PerformClick()
+                                          Next
+                                          Exit For
+                                      End If
+                                  Next
+                              End Sub
+        Tick.Start()
+    End Sub
+
+    ''' <summary>Selects only the named rows.</summary>
+    Friend Shared Sub SelectOnly(ByVal Lv As ListView, ByVal ParamArray Name() As String)
+        For Each I As ListViewItem In Lv.Items
+            I.Selected = Array.IndexOf(Name, I.Text) >= 0
+        Next
+    End Sub
+
     Friend Shared Function Names(ByVal Lv As ListView) As String
         Dim L As New List(Of String)
         For Each I As ListViewItem In Lv.Items
@@ -148,5 +172,41 @@ Public Class BrowseTests
                           Assert.Equal("", Member(Frm, "TxtAddress").Text)
                           WaitFor(Function() Not Member(Lv, "m_isConnected"), 30)
                       End Sub)
+    End Sub
+    ''' <summary>Remote menu: Create Directory, Refresh, Rename (an empty name is refused), Delete; Disconnect.</summary>
+    <Fact>
+    Public Sub RemoteMenuCreatesRenamesDeletesAndDisconnects()
+        FtpFolder()
+        Bookmark("i5ftp", 2121, "/i5")
+        WithMainWindow(Sub(Frm)
+                           Dim Lv = Member(Frm, "LvRemote")
+                           SiteManagerConnect(Frm, "i5ftp")
+                           Listed(Lv, "a.txt,d")
+                           OnDialog(Of FrmInput)(Sub(F)
+                                                     Member(F, "TxtResult").Text = "nd"
+                                                     Member(F, "BtnOK").PerformClick()
+                                                 End Sub)
+                           Member(Frm, "MIRemoteCreateDirectory").PerformClick()
+                           Listed(Lv, "a.txt,d,nd")
+                           Assert.True(Directory.Exists(Ftp & "/nd"))
+                           SelectOnly(Lv, "a.txt")
+                           Member(Frm, "MIRemoteRename").PerformClick()
+                           Dim Edit As New LabelEditEventArgs(Row(Lv, "a.txt").Index, "")
+                           Invoke(Lv, "OnAfterLabelEdit", Edit)
+                           Assert.True(Edit.CancelEdit)
+                           Invoke(Lv, "OnAfterLabelEdit", New LabelEditEventArgs(Row(Lv, "a.txt").Index, "r.txt"))
+                           WaitFor(Function() File.Exists(Ftp & "/r.txt") AndAlso CInt(Lv.State) = 1)
+                           Assert.False(File.Exists(Ftp & "/a.txt"))
+                           Member(Frm, "MIRemoteRefreshDirectory").PerformClick()
+                           Listed(Lv, "d,nd,r.txt")
+                           SelectOnly(Lv, "r.txt")
+                           Answer("Delete", "Yes")
+                           Member(Frm, "MIRemoteDelete").PerformClick()
+                           Listed(Lv, "d,nd")
+                           Assert.False(File.Exists(Ftp & "/r.txt"))
+                           Answer("MELDEMEX", "Yes")
+                           Member(Frm, "MIDisconnect").PerformClick()
+                           WaitFor(Function() Not Member(Frm, "TBBDisconnect").Enabled AndAlso Not Member(Lv, "m_isConnected"))
+                       End Sub)
     End Sub
 End Class
