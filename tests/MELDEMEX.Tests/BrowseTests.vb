@@ -209,4 +209,30 @@ Public Class BrowseTests
                            WaitFor(Function() Not Member(Frm, "TBBDisconnect").Enabled AndAlso Not Member(Lv, "m_isConnected"))
                        End Sub)
     End Sub
+    ''' <summary>Remote navigation: double-click, Backspace, Enter, the up button, the path combo; CMIThrd ends it.</summary>
+    <Fact>
+    Public Sub RemoteNavigation()
+        FtpFolder()
+        Bookmark("i5ftp", 2121, "/i5")
+        WithMainWindow(Sub(Frm)
+                           Dim Lv = Member(Frm, "LvRemote"), Cmb = Member(Frm, "CmbRemote")
+                           SiteManagerConnect(Frm, "i5ftp")
+                           Listed(Lv, "a.txt,d")
+                           SelectOnly(Lv, "d")
+                           Invoke(Lv, "OnDoubleClick", EventArgs.Empty)
+                           Listed(Lv, "b.txt")
+                           Invoke(Lv, "OnKeyUp", New KeyEventArgs(Keys.Back))
+                           Listed(Lv, "a.txt,d")
+                           SelectOnly(Lv, "d")
+                           Invoke(Lv, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+                           Listed(Lv, "b.txt")
+                           Member(Frm, "BtnRemote").PerformClick()
+                           Listed(Lv, "a.txt,d")
+                           Cmb.SelectedIndex = Cmb.FindStringExact(CStr(Row(Lv, "d").Tag).TrimEnd("/"c))
+                           If Cmb.SelectedIndex < 0 Then Cmb.SelectedIndex = Cmb.FindStringExact(CStr(Row(Lv, "d").Tag))
+                           Listed(Lv, "b.txt")
+                           Member(Lv, "CMIThrd").PerformClick()
+                           WaitFor(Function() Not Member(Frm, "TBBDisconnect").Enabled AndAlso Not Member(Lv, "m_isConnected"))
+                       End Sub)
+    End Sub
 End Class
