@@ -235,4 +235,40 @@ Public Class BrowseTests
                            WaitFor(Function() Not Member(Frm, "TBBDisconnect").Enabled AndAlso Not Member(Lv, "m_isConnected"))
                        End Sub)
     End Sub
+    ''' <summary>Local pane: the menus fill, folder navigation, Copy and Paste of a file, the directory information.</summary>
+    <Fact>
+    Public Sub LocalPane()
+        Dim Local As String = "/tmp/i5local"
+        If Directory.Exists(Local) Then Directory.Delete(Local, True)
+        Directory.CreateDirectory(Local & "/s")
+        File.WriteAllText(Local & "/f.txt", "ffff")
+        WithMainWindow(Sub(Frm)
+                           Dim LvL = Member(Frm, "LvLocal")
+                           Member(Frm, "MILocal").PerformSelect()
+                           Assert.Equal(17, Member(Frm, "MILocal").MenuItems.Count)
+                           Invoke(Member(Frm, "CMLocal"), "OnPopup", EventArgs.Empty)
+                           Assert.Equal(17, Member(Frm, "CMLocal").MenuItems.Count)
+                           Dim Cmb = Member(Frm, "CmbLocal")
+                           Cmb.SelectedIndex = Cmb.FindStringExact("/")
+                           Assert.Equal("/", CStr(LvL.Tag))
+                           SelectOnly(LvL, "tmp")
+                           Invoke(Frm, "LvLocal_DoubleClick", LvL, EventArgs.Empty)
+                           SelectOnly(LvL, "i5local")
+                           Invoke(Frm, "LvLocal_DoubleClick", LvL, EventArgs.Empty)
+                           Assert.Equal("f.txt,s", Names(LvL))
+                           SelectOnly(LvL, "f.txt")
+                           Member(Frm, "MICopyFile").PerformClick()
+                           SelectOnly(LvL, "s")
+                           Invoke(Frm, "LvLocal_KeyDown", LvL, New KeyEventArgs(Keys.Enter))
+                           Assert.Equal(Local & "/s", CStr(LvL.Tag))
+                           Member(Frm, "MIPasteFile").PerformClick()
+                           Assert.Equal("ffff", File.ReadAllText(Local & "/s/f.txt"))
+                           Assert.Equal("f.txt", Names(LvL))
+                           Invoke(Frm, "LvLocal_KeyUp", LvL, New KeyEventArgs(Keys.Back))
+                           Assert.Equal(Local, CStr(LvL.Tag))
+                           ' Picking a folder from the path history lists it again.
+                           Cmb.SelectedIndex = Cmb.FindStringExact("/tmp")
+                           Assert.Equal("/tmp", CStr(LvL.Tag))
+                       End Sub)
+    End Sub
 End Class
