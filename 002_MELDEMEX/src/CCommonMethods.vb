@@ -258,6 +258,9 @@ Module CCommonMethods
             index = imageList1.Images.Count - 1
 
         Catch ex As Exception
+            ' Without the shell's icon a file keeps the list's plain file image (2); the callers tell
+            ' files from folders (1) by an index above 1.
+            index = 2
             CFtpLog.LogMessage(ex.Message, "GetIcon")
         End Try
         Return index

@@ -141,11 +141,12 @@ Partial Public Class CFtpThread
             End If
         End If
         ' Invoke throws if the panel's handle is gone, and that failure is ignored so the session
-        ' still disconnects.
+        ' still disconnects. It is posted, not waited for: Abort runs on the UI thread too (Cancel
+        ' thread, closing), where a waiting Invoke never returns.
         Dim pbVal(0) As Object
         Try
             pbVal(0) = False
-            m_Panel.Invoke(New PanelDelegate(AddressOf ShowPanel), pbVal)
+            m_Panel.BeginInvoke(New PanelDelegate(AddressOf ShowPanel), pbVal)
         Catch ex As Exception
         End Try
         If m_FtpSession.IsConnected Then
@@ -1261,7 +1262,10 @@ Partial Public Class CFtpThread
     Public Sub CancelTransfer(ByVal Requeue As Boolean)
         Dim Item As ListViewItem = m_ListItem
         m_cancellingTranfer = True
-        Abort()
+        ' Abort waits on the session, whose events Invoke the panel: it runs off the UI thread.
+        Dim Stopper As New Thread(AddressOf Abort)
+        Stopper.IsBackground = True
+        Stopper.Start()
         If Requeue And Not Item Is Nothing Then AddItemToLv(Item)
         m_Parent.UpdateStatus()
         m_Parent.WakeUpQueueThread()

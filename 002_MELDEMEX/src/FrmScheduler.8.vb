@@ -480,4 +480,151 @@ Partial Public Class FrmScheduler
 
     End Sub
 
+    Private Sub MIRemoteDownload_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MIRemoteDownload.Click
+        Download()
+    End Sub
+
+    Private Sub TBQueue_ButtonClick(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolBarButtonClickEventArgs) Handles TBQueue.ButtonClick
+        Dim Status As String = Path.Combine(Path.GetTempPath(), "TransferStatus.dat")
+        If e.Button Is TBBIdle Then
+            ' ProcessQueue reads TBBIdle.Pushed; releasing the pause hands out rows at once.
+            WakeUpQueueThread()
+        ElseIf e.Button Is TBBClear Then
+            LVQueue.Items.Clear()
+        ElseIf e.Button Is TBBSaveQueue Then
+            If SaveQueueFileDialog.ShowDialog() = DialogResult.OK Then
+                SaveQueue()
+                File.Copy(Status, SaveQueueFileDialog.FileName, True)
+                File.Delete(Status)
+            End If
+        ElseIf e.Button Is TBBLoadQueue Then
+            Dim Tran As Hashtable = Nothing
+            If OpenQueueFileDialog.ShowDialog() = DialogResult.OK Then
+                File.Copy(OpenQueueFileDialog.FileName, Status, True)
+                If CCommonMethods.GetTransferStatus(Tran) Then
+                    ' The layout SaveQueue writes: (dummy, idle flag), then (Tag, row) per row.
+                    For K As Integer = 2 To Tran.Count - 1 Step 2
+                        Dim Item As ListViewItem = Tran(K + 1)
+                        Item.Tag = CType(Tran(K), ListViewItem).Text
+                        If Not m_LvFindItem.FindItem(Item, LVQueue) Then LVQueue.Items.Add(Item)
+                    Next
+                End If
+                WakeUpQueueThread()
+            End If
+        End If
+        UpdateStatus()
+    End Sub
+
+    ''' <summary>
+    ''' Writes the queue to TransferStatus.dat in the layout Init restores: (dummy, idle flag), then
+    ''' (an item whose Text is the row's Tag, the row) for each row.
+    ''' </summary>
+    Private Sub SaveQueue()
+        File.Delete(Path.Combine(Path.GetTempPath(), "TransferStatus.dat"))
+        CCommonMethods.SaveTransferStatus(New ListViewItem("-"), New ListViewItem(CStr(TBBIdle.Pushed)))
+        For Each Item As ListViewItem In LVQueue.Items
+            CCommonMethods.SaveTransferStatus(New ListViewItem(CStr(Item.Tag)), Item.Clone())
+        Next
+    End Sub
+
+    Private Sub TBFailures_ButtonClick(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolBarButtonClickEventArgs) Handles TBFailures.ButtonClick
+        If e.Button Is TBBResubmit Then
+            For Each Item As ListViewItem In LvFailures.Items
+                Item.Remove()
+                If Not m_LvFindItem.FindItem(Item, LVQueue) Then LVQueue.Items.Add(Item)
+            Next
+            WakeUpQueueThread()
+        ElseIf e.Button Is TBBClear1 Then
+            LvFailures.Items.Clear()
+        End If
+        UpdateStatus()
+    End Sub
+
+    ''' <summary>
+    ''' Every worker gets the new maximum; FtpMaxAttempts.dat keeps it (one byte) for Init.
+    ''' </summary>
+    Private Sub UPAttempts_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles UPAttempts.ValueChanged
+        If m_FtpThreads Is Nothing Then Exit Sub
+        For i As Integer = 0 To m_MaxThreads - 1
+            m_FtpThreads(i).MaxAttempts = CInt(UPAttempts.Value)
+        Next
+        File.WriteAllBytes(Path.Combine(Path.GetTempPath, "FtpMaxAttempts.dat"), New Byte() {CByte(UPAttempts.Value)})
+    End Sub
+
+    ''' <summary>
+    ''' The Downloads or Uploads list the context menu or the tab's Clear button acts on.
+    ''' </summary>
+    Private Function TransferList() As ListView
+        If LvUploads.Focused Or ActiveControl Is LvUploads Then Return LvUploads
+        If LVDownloads.Focused Or ActiveControl Is LVDownloads Then Return LVDownloads
+        If CMTransfer.SourceControl Is LvUploads Then Return LvUploads
+        Return LVDownloads
+    End Function
+
+    ''' <summary>
+    ''' The local file of the selected row: a download's Tag holds the file it wrote, an upload's column 1.
+    ''' </summary>
+    Private Function TransferFile() As String
+        Dim Lv As ListView = TransferList()
+        If Lv.SelectedItems.Count = 0 Then Return ""
+        If Lv Is LVDownloads Then Return CStr(Lv.SelectedItems(0).Tag)
+        Return Lv.SelectedItems(0).SubItems(1).Text
+    End Function
+
+    Private Sub CMTransfer_Popup(ByVal sender As Object, ByVal e As System.EventArgs) Handles CMTransfer.Popup
+        CType(CMTransfer.SourceControl, ListView).Select()
+        Dim Found As Boolean = File.Exists(TransferFile())
+        MIOpen.Enabled = Found
+        MILocation.Enabled = Found
+        MIExplore.Enabled = Found
+        MIClearList.Enabled = TransferList().Items.Count > 0
+    End Sub
+
+    Private Sub MIOpen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MIOpen.Click
+        If TransferFile() <> "" Then ShellExecute(0, "Open", TransferFile(), "", "", 1)
+    End Sub
+
+    ''' <summary>
+    ''' Shows the row's folder in the local pane with its file selected.
+    ''' </summary>
+    Private Sub MILocation_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MILocation.Click
+        Dim FileName As String = TransferFile()
+        If Not File.Exists(FileName) Then Exit Sub
+        CCommonMethods.ListFiles(Path.GetDirectoryName(FileName), LvLocal, Me)
+        LblLocalTop.Text = CStr(LvLocal.Tag)
+        For Each Item As ListViewItem In LvLocal.Items
+            Item.Selected = (Path.GetFullPath(CStr(Item.Tag)) = Path.GetFullPath(FileName))
+            If Item.Selected Then Item.EnsureVisible()
+        Next
+        LvLocal.Focus()
+    End Sub
+
+    Private Sub MIExplore_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MIExplore.Click
+        If TransferFile() <> "" Then ShellExecute(0, "Explore", Path.GetDirectoryName(TransferFile()), "", "", 1)
+    End Sub
+
+    Private Sub MIClearList_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MIClearList.Click
+        TransferList().Items.Clear()
+        UpdateStatus()
+    End Sub
+
+    ''' <summary>
+    ''' Writes what Init reads back (the pending queue, the local folder) and stops the threads.
+    ''' </summary>
+    Private Sub FrmScheduler_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+        If m_FtpThreads Is Nothing Then Exit Sub
+        Try
+            If LVQueue.Items.Count > 0 Then SaveQueue()
+            If Directory.Exists(CStr(LvLocal.Tag)) Then File.WriteAllBytes(Path.Combine(Path.GetTempPath(), "FCPrevDir.dat"), System.Text.Encoding.ASCII.GetBytes(CStr(LvLocal.Tag)))
+        Catch ex As Exception
+            CFtpLibrary2.Common.CFtpLog.LogMessage(ex.Message, "FrmScheduler_Closing")
+        End Try
+        If Not m_QueueThread Is Nothing Then m_QueueThread.Abort()
+        For i As Integer = 0 To m_MaxThreads - 1
+            ' Idle workers end their own sessions when their idle time runs out.
+            If m_FtpThreads(i).State = CFtpThread.StateConstants.BUSY Then m_FtpThreads(i).CancelTransfer(False)
+        Next
+        LvRemote.Abort()
+    End Sub
+
 End Class

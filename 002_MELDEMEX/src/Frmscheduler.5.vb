@@ -59,8 +59,9 @@ Partial Public Class FrmScheduler
             If CCommonMethods.GetTransferStatus(Tran) Then
                 If Tran.Count > 0 Then
                     TBBIdle.Pushed = True
-                    For Each LVITem As ListViewItem In Tran.Values
-                        LVQueue.Items.Add(LVITem)
+                    ' The keys are the save order (0, 1, ...); a Hashtable's own order is not.
+                    For Key As Integer = 0 To Tran.Count - 1
+                        LVQueue.Items.Add(CType(Tran(Key), ListViewItem))
                     Next
                     LVQueue.Items.RemoveAt(0)
                     Dim LVC As ListViewItem = LVQueue.Items(0)
