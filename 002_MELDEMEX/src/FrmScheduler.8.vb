@@ -548,7 +548,11 @@ Partial Public Class FrmScheduler
         For i As Integer = 0 To m_MaxThreads - 1
             m_FtpThreads(i).MaxAttempts = CInt(UPAttempts.Value)
         Next
-        File.WriteAllBytes(Path.Combine(Path.GetTempPath, "FtpMaxAttempts.dat"), New Byte() {CByte(UPAttempts.Value)})
+        Try
+            File.WriteAllBytes(Path.Combine(Path.GetTempPath, "FtpMaxAttempts.dat"), New Byte() {CByte(UPAttempts.Value)})
+        Catch ex As IOException
+            ' Init is reading the value from this file.
+        End Try
     End Sub
 
     ''' <summary>

@@ -1,4 +1,5 @@
 Imports Xunit
+Imports System.Linq
 
 ''' <summary>
 ''' Transfers and the queue (J41-J56) through FrmScheduler as its Load starts it, against the local
@@ -78,6 +79,21 @@ Public Class TransferTests
         Return CType(Member(Frm, List), ListView).Items.Count
     End Function
 
+    '''<summary>Waits until List has N rows; on a timeout tells what the lists and messages hold.</summary>
+    Private Shared Sub WaitRows(ByVal Frm As FrmScheduler, ByVal List As String, ByVal N As Integer)
+        Try
+            WaitFor(Function() Rows(Frm, List) = N)
+        Catch ex As Exception
+            Dim Text As String = ""
+            For Each L As String In New String() {"LVQueue", "LvFailures", "LVDownloads", "LvUploads"}
+                For Each I As ListViewItem In CType(Member(Frm, L), ListView).Items
+                    Text &= L & ": " & I.Text & "|" & I.SubItems(1).Text & "|" & I.SubItems(2).Text & "|" & I.ImageIndex & vbLf
+                Next
+            Next
+            Throw New Exception(Text & Member(Frm, "RFTSvrMsg").Text, ex)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub UploadFilesAndFoldersThroughQueue()
         Dim Data() As Byte = New Byte(70000) {}
@@ -90,10 +106,184 @@ Public Class TransferTests
                            Connect(Frm, "i6ftp")
                            SelectLocal(Frm, "up.bin", "updir")
                            Member(Frm, "MILocalUpload").PerformClick()
-                           WaitFor(Function() Rows(Frm, "LvUploads") = 2)
+                           WaitRows(Frm, "LvUploads", 2)
                            Assert.Equal(Data, File.ReadAllBytes(Path.Combine(FtpRoot, "up.bin")))
                            Assert.Equal("deep", File.ReadAllText(Path.Combine(FtpRoot, "updir", "sub", "deep.txt")))
                            Assert.Contains(vbTab & "up.bin" & vbTab, File.ReadAllText(Path.Combine(Local, "up.log")))
+                       End Sub)
+    End Sub
+    ''' <summary>Runs Body with a setting changed, then puts the old value back.</summary>
+    Private Shared Sub WithSetting(ByVal Section As String, ByVal Key As String, ByVal Value As String, ByVal Body As System.Action)
+        Dim Old As String = GetSetting("CFTP", Section, Key, Nothing)
+        SaveSetting("CFTP", Section, Key, Value)
+        Try
+            Body()
+        Finally
+            If Old Is Nothing Then DeleteSetting("CFTP", Section, Key) Else SaveSetting("CFTP", Section, Key, Old)
+        End Try
+    End Sub
+
+    Private Shared Function Bytes(ByVal Size As Integer, ByVal Seed As Integer) As Byte()
+        Dim Data(Size - 1) As Byte
+        Call New Random(Seed).NextBytes(Data)
+        Return Data
+    End Function
+
+    ''' <summary>Remote > Download honours the existing-file action Resume: the local part is kept.</summary>
+    <Fact>
+    Public Sub DownloadResumesPartialFile()
+        Dim Data() As Byte = Bytes(90000, 1)
+        File.WriteAllBytes(Path.Combine(FtpRoot, "down.bin"), Data)
+        File.WriteAllBytes(Path.Combine(Local, "down.bin"), New Byte(29999) {})
+        Site("i6ftp", "/issue6")
+        WithSetting("TRANSFERACTION", "VALUE", "0", Sub()
+            WithMainWindow(Sub(Frm)
+                               Connect(Frm, "i6ftp")
+                               SelectRemote(Frm, "down.bin")
+                               Member(Frm, "MIRemoteDownload").PerformClick()
+                               WaitRows(Frm, "LVDownloads", 1)
+                               Assert.Equal(New Byte(29999) {}.Concat(Data.Skip(30000)).ToArray(), File.ReadAllBytes(Path.Combine(Local, "down.bin")))
+                               Assert.Contains(vbTab & "down.bin" & vbTab, File.ReadAllText(Path.Combine(Local, "down.log")))
+                               Assert.Equal("Downloads: 1", CStr(Member(Frm, "SBPDownloads").Text))
+                           End Sub)
+        End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' A paused queue holds its rows, refuses a duplicate, is written on close and restored (still
+    ''' paused) by the next start; releasing the pause sends them.
+    ''' </summary>
+    <Fact>
+    Public Sub PausedQueueIsKeptAcrossRestart()
+        File.WriteAllText(Path.Combine(Local, "q1.txt"), "queued one")
+        Site("i6ftp", "/issue6")
+        WithMainWindow(Sub(Frm)
+                           Dim Idle As ToolBarButton = Member(Frm, "TBBIdle")
+                           Idle.Pushed = True
+                           Invoke(Frm, "TBQueue_ButtonClick", Member(Frm, "TBQueue"), New ToolBarButtonClickEventArgs(Idle))
+                           Connect(Frm, "i6ftp")
+                           SelectLocal(Frm, "q1.txt")
+                           Member(Frm, "MILocalUpload").PerformClick()
+                           Assert.False(Invoke(Frm, "AddListItem", "i6ftp", Local & "\q1.txt", "/issue6/", "10", 3, Nothing, 0L, False))
+                           Threading.Thread.Sleep(2500)
+                           Assert.Equal(1, Rows(Frm, "LVQueue"))
+                       End Sub)
+        Assert.False(File.Exists(Path.Combine(FtpRoot, "q1.txt")))
+        WithMainWindow(Sub(Frm)
+                           Dim Idle As ToolBarButton = Member(Frm, "TBBIdle")
+                           Assert.True(Idle.Pushed)
+                           Assert.Equal(1, Rows(Frm, "LVQueue"))
+                           Idle.Pushed = False
+                           Invoke(Frm, "TBQueue_ButtonClick", Member(Frm, "TBQueue"), New ToolBarButtonClickEventArgs(Idle))
+                           WaitRows(Frm, "LvUploads", 1)
+                           Assert.Equal("queued one", File.ReadAllText(Path.Combine(FtpRoot, "q1.txt")))
+                       End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' A missing file is tried Max Attempts times, then listed in Failures and mailed to the
+    ''' administrator; once it exists, Resubmit fetches it.
+    ''' </summary>
+    <Fact>
+    Public Sub FailureIsRetriedMailedAndResubmitted()
+        Site("i6ftp", "/issue6")
+        Dim Log As String = "/tmp/meldemex-smtp.log"
+        Dim Before As Long = If(File.Exists(Log), New FileInfo(Log).Length, 0)
+        WithSetting("NotifyFailures", "VALUE", "1", Sub() WithSetting("EmailId", "VALUE", "admin@issue6.test", Sub() WithSetting("SMTP", "VALUE", "127.0.0.1", Sub()
+            WithMainWindow(Sub(Frm)
+                               Member(Frm, "UPAttempts").Value = 2
+                               Assert.Equal(2, File.ReadAllBytes(Path.Combine(Path.GetTempPath(), "FtpMaxAttempts.dat"))(0))
+                               Connect(Frm, "i6ftp")
+                               SelectRemote(Frm, "late.txt")
+                               Member(Frm, "MIRemoteDownload").PerformClick()
+                               WaitRows(Frm, "LvFailures", 1)
+                               Dim Msg As String = Member(Frm, "RFTSvrMsg").Text
+                               Console.WriteLine(Msg)
+                               Assert.Equal(2, Msg.Split(CChar(vbLf)).Count(Function(L) L.StartsWith("!") AndAlso L.Contains("late.txt")))
+                               Invoke(Frm, "Checkforfailures")
+                               WaitFor(Function() File.Exists(Log) AndAlso New FileInfo(Log).Length > Before AndAlso File.ReadAllText(Log).Contains("/issue6/late.txt"))
+                               File.WriteAllText(Path.Combine(FtpRoot, "late.txt"), "late")
+                               Invoke(Frm, "TBFailures_ButtonClick", Member(Frm, "TBFailures"), New ToolBarButtonClickEventArgs(Member(Frm, "TBBResubmit")))
+                               WaitRows(Frm, "LVDownloads", 1)
+                               Assert.Equal(0, Rows(Frm, "LvFailures"))
+                               Assert.Equal("late", File.ReadAllText(Path.Combine(Local, "late.txt")))
+                               Member(Frm, "UPAttempts").Value = 1
+                           End Sub)
+        End Sub)))
+    End Sub
+
+    Private Shared Sub Password(ByVal Text As String)
+        OnDialog(Of FrmInput)(Sub(F)
+                                  Member(F, "TxtResult").Text = Text
+                                  Member(F, "TxtResult1").Text = Text
+                                  Member(F, "BtnOK").PerformClick()
+                              End Sub)
+    End Sub
+
+    ''' <summary>Local Encrypt and Decrypt; a wrong password is reported in the message window.</summary>
+    <Fact>
+    Public Sub LocalEncryptAndDecrypt()
+        Dim Data() As Byte = Bytes(5000, 2)
+        File.WriteAllBytes(Path.Combine(Local, "sec.bin"), Data)
+        WithMainWindow(Sub(Frm)
+                           SelectLocal(Frm, "sec.bin")
+                           Password("right")
+                           Member(Frm, "MILocalEncrypt").PerformClick()
+                           File.Delete(Path.Combine(Local, "sec.bin"))
+                           Assert.NotEqual(Data, File.ReadAllBytes(Path.Combine(Local, "sec.bin.enc")))
+                           SelectLocal(Frm, "sec.bin.enc")
+                           Password("wrong")
+                           Member(Frm, "MILocalDecrypt").PerformClick()
+                           Assert.Contains("sec.bin.enc  does not Encrypted due wrong password", CStr(Member(Frm, "RFTSvrMsg").Text))
+                           Password("right")
+                           Member(Frm, "MILocalDecrypt").PerformClick()
+                           Assert.Equal(Data, File.ReadAllBytes(Path.Combine(Local, "sec.bin")))
+                       End Sub)
+    End Sub
+
+    ''' <summary>A site with a key encrypts on upload and decrypts on download.</summary>
+    <Fact>
+    Public Sub SiteKeyEncryptsUploadAndDecryptsDownload()
+        Dim Data() As Byte = Bytes(3000, 3)
+        File.WriteAllBytes(Path.Combine(Local, "plain.bin"), Data)
+        Site("i6enc", "/issue6", Key:="sitekey")
+        WithMainWindow(Sub(Frm)
+                           Connect(Frm, "i6enc")
+                           SelectLocal(Frm, "plain.bin")
+                           Member(Frm, "MILocalUpload").PerformClick()
+                           WaitRows(Frm, "LvUploads", 1)
+                           Assert.NotEqual(Data, File.ReadAllBytes(Path.Combine(FtpRoot, "plain.bin.enc")))
+                           File.Delete(Path.Combine(Local, "plain.bin"))
+                           SelectRemote(Frm, "plain.bin.enc")
+                           Member(Frm, "MIRemoteDownload").PerformClick()
+                           WaitRows(Frm, "LVDownloads", 1)
+                           Assert.Equal(Data, File.ReadAllBytes(Path.Combine(Local, "plain.bin")))
+                       End Sub)
+    End Sub
+
+    ''' <summary>One upload and one download over SFTP.</summary>
+    <Fact>
+    Public Sub SftpUploadAndDownload()
+        Dim Remote As String = "/home/meldetest/issue6"
+        If Directory.Exists(Remote) Then Directory.Delete(Remote, True)
+        Directory.CreateDirectory(Remote)
+        Process.Start("chown", "meldetest " & Remote).WaitForExit()
+        Dim Data() As Byte = Bytes(40000, 4)
+        File.WriteAllBytes(Path.Combine(Local, "s.bin"), Data)
+        Site("i6sftp", Remote, Sftp:=True)
+        WithMainWindow(Sub(Frm)
+                           Connect(Frm, "i6sftp")
+                           SelectLocal(Frm, "s.bin")
+                           Member(Frm, "MILocalUpload").PerformClick()
+                           WaitRows(Frm, "LvUploads", 1)
+                           Assert.Equal(Data, File.ReadAllBytes(Path.Combine(Remote, "s.bin")))
+                           File.Delete(Path.Combine(Local, "s.bin"))
+                           Dim Item As ListViewItem = CType(Member(Frm, "LvRemote"), ListView).Items.Add("s.bin", 3)
+                           Item.SubItems.Add(CStr(Data.Length))
+                           SelectRemote(Frm, "s.bin")
+                           Invoke(Frm, "TBScheduler_ButtonClick", Member(Frm, "TBScheduler"), New ToolBarButtonClickEventArgs(Member(Frm, "TBBDownload")))
+                           WaitRows(Frm, "LVDownloads", 1)
+                           Assert.Equal(Data, File.ReadAllBytes(Path.Combine(Local, "s.bin")))
                        End Sub)
     End Sub
 End Class
