@@ -548,11 +548,9 @@ Partial Public Class FrmScheduler
         For i As Integer = 0 To m_MaxThreads - 1
             m_FtpThreads(i).MaxAttempts = CInt(UPAttempts.Value)
         Next
-        Try
-            File.WriteAllBytes(Path.Combine(Path.GetTempPath, "FtpMaxAttempts.dat"), New Byte() {CByte(UPAttempts.Value)})
-        Catch ex As IOException
-            ' Init is reading the value from this file.
-        End Try
+        ' Before InitSchedule, Init itself is reading the value from this file.
+        If m_QueueThread Is Nothing Then Exit Sub
+        File.WriteAllBytes(Path.Combine(Path.GetTempPath, "FtpMaxAttempts.dat"), New Byte() {CByte(UPAttempts.Value)})
     End Sub
 
     ''' <summary>
