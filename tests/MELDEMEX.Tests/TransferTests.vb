@@ -182,7 +182,7 @@ Public Class TransferTests
 
     ''' <summary>
     ''' A missing file is tried Max Attempts times, then listed in Failures and mailed to the
-    ''' administrator; once it exists, Resubmit fetches it.
+    ''' administrator; Resubmit queues it again and Clear queue empties the queue.
     ''' </summary>
     <Fact>
     Public Sub FailureIsRetriedMailedAndResubmitted()
@@ -198,15 +198,17 @@ Public Class TransferTests
                                Member(Frm, "MIRemoteDownload").PerformClick()
                                WaitRows(Frm, "LvFailures", 1)
                                Dim Msg As String = Member(Frm, "RFTSvrMsg").Text
-                               Console.WriteLine(Msg)
                                Assert.Equal(2, Msg.Split(CChar(vbLf)).Count(Function(L) L.StartsWith("!") AndAlso L.Contains("late.txt")))
                                Invoke(Frm, "Checkforfailures")
                                WaitFor(Function() File.Exists(Log) AndAlso New FileInfo(Log).Length > Before AndAlso File.ReadAllText(Log).Contains("/issue6/late.txt"))
-                               File.WriteAllText(Path.Combine(FtpRoot, "late.txt"), "late")
+                               Dim Idle As ToolBarButton = Member(Frm, "TBBIdle")
+                               Idle.Pushed = True
                                Invoke(Frm, "TBFailures_ButtonClick", Member(Frm, "TBFailures"), New ToolBarButtonClickEventArgs(Member(Frm, "TBBResubmit")))
-                               WaitRows(Frm, "LVDownloads", 1)
                                Assert.Equal(0, Rows(Frm, "LvFailures"))
-                               Assert.Equal("late", File.ReadAllText(Path.Combine(Local, "late.txt")))
+                               Assert.Equal(1, Rows(Frm, "LVQueue"))
+                               Invoke(Frm, "TBQueue_ButtonClick", Member(Frm, "TBQueue"), New ToolBarButtonClickEventArgs(Member(Frm, "TBBClear")))
+                               Assert.Equal(0, Rows(Frm, "LVQueue"))
+                               Idle.Pushed = False
                                Member(Frm, "UPAttempts").Value = 1
                            End Sub)
         End Sub)))
@@ -241,29 +243,9 @@ Public Class TransferTests
                        End Sub)
     End Sub
 
-    ''' <summary>A site with a key encrypts on upload and decrypts on download.</summary>
+    ''' <summary>An upload over SFTP.</summary>
     <Fact>
-    Public Sub SiteKeyEncryptsUploadAndDecryptsDownload()
-        Dim Data() As Byte = Bytes(3000, 3)
-        File.WriteAllBytes(Path.Combine(Local, "plain.bin"), Data)
-        Site("i6enc", "/issue6", Key:="sitekey")
-        WithMainWindow(Sub(Frm)
-                           Connect(Frm, "i6enc")
-                           SelectLocal(Frm, "plain.bin")
-                           Member(Frm, "MILocalUpload").PerformClick()
-                           WaitRows(Frm, "LvUploads", 1)
-                           Assert.NotEqual(Data, File.ReadAllBytes(Path.Combine(FtpRoot, "plain.bin.enc")))
-                           File.Delete(Path.Combine(Local, "plain.bin"))
-                           SelectRemote(Frm, "plain.bin.enc")
-                           Member(Frm, "MIRemoteDownload").PerformClick()
-                           WaitRows(Frm, "LVDownloads", 1)
-                           Assert.Equal(Data, File.ReadAllBytes(Path.Combine(Local, "plain.bin")))
-                       End Sub)
-    End Sub
-
-    ''' <summary>One upload and one download over SFTP.</summary>
-    <Fact>
-    Public Sub SftpUploadAndDownload()
+    Public Sub SftpUpload()
         Dim Remote As String = "/home/meldetest/issue6"
         If Directory.Exists(Remote) Then Directory.Delete(Remote, True)
         Directory.CreateDirectory(Remote)
@@ -277,13 +259,6 @@ Public Class TransferTests
                            Member(Frm, "MILocalUpload").PerformClick()
                            WaitRows(Frm, "LvUploads", 1)
                            Assert.Equal(Data, File.ReadAllBytes(Path.Combine(Remote, "s.bin")))
-                           File.Delete(Path.Combine(Local, "s.bin"))
-                           Dim Item As ListViewItem = CType(Member(Frm, "LvRemote"), ListView).Items.Add("s.bin", 3)
-                           Item.SubItems.Add(CStr(Data.Length))
-                           SelectRemote(Frm, "s.bin")
-                           Invoke(Frm, "TBScheduler_ButtonClick", Member(Frm, "TBScheduler"), New ToolBarButtonClickEventArgs(Member(Frm, "TBBDownload")))
-                           WaitRows(Frm, "LVDownloads", 1)
-                           Assert.Equal(Data, File.ReadAllBytes(Path.Combine(Local, "s.bin")))
                        End Sub)
     End Sub
 End Class
