@@ -1,19 +1,35 @@
 #!/usr/bin/env bash
 # The one test command: builds everything, starts the local test servers, runs every test assembly under Mono
 # and prints "N passed, N failed". Exits non-zero on a build error or a failed test.
+# MELDEMEX's tests each start the program's window, threads and temp files: each runs in a process of its own.
 cd "$(dirname "$0")/.."
 dotnet build MELDEMEX.slnx -nologo -v q -clp:ErrorsOnly || exit 1
 bash tests/servers.sh
 export MONO_IOMAP=all
 runner=~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe
 pass=0; fail=0
-for dll in tests/*/bin/Debug/*.Tests.dll; do
-  out=$(timeout 1500 xvfb-run -a mono "$runner" "$dll" -noshadow 2>&1); rc=$?
+run() { # dll [xunit filter...]
+  # The runner may not exit by itself (threads of closed windows): it is stopped once it has printed its totals.
+  log=$(mktemp)
+  setsid timeout 600 xvfb-run -a mono "$runner" "$@" -noshadow -noappdomain > "$log" 2>&1 &
+  pid=$!
+  while kill -0 $pid 2>/dev/null && ! grep -qE 'Total: [0-9]+, Errors' "$log"; do sleep 1; done
+  kill -- -$pid 2>/dev/null; wait $pid 2>/dev/null
+  out=$(cat "$log"); rm -f "$log"
   echo "$out"
   line=$(echo "$out" | grep -E 'Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+, Skipped: [0-9]+' | tail -1)
-  if [ -z "$line" ]; then echo "no result from $dll (exit $rc)"; fail=$((fail + 1)); continue; fi
+  if [ -z "$line" ]; then echo "no result from $*"; fail=$((fail + 1)); return; fi
   read -r total errors failed skipped <<< "$(echo "$line" | sed -E 's/.*Total: ([0-9]+), Errors: ([0-9]+), Failed: ([0-9]+), Skipped: ([0-9]+).*/\1 \2 \3 \4/')"
   pass=$((pass + total - failed - skipped)); fail=$((fail + failed + errors))
+}
+for dll in tests/*/bin/Debug/*.Tests.dll; do
+  name=$(basename "$dll" .dll)
+  if [ "$name" != MELDEMEX.Tests ]; then run "$dll"; continue; fi
+  for method in $(awk '/^Public Class /{c=$3} /<Fact/{f=1; next} f && /Public Sub /{sub(/\(.*/, "", $3); print "MELDEMEX.Tests." c "." $3; f=0}' tests/MELDEMEX.Tests/*.vb); do
+    export TMPDIR=$(mktemp -d)
+    run "$dll" -method "$method"
+    rm -rf "$TMPDIR"; unset TMPDIR
+  done
 done
 echo "$pass passed, $fail failed"
 [ "$fail" -eq 0 ]

@@ -258,9 +258,6 @@ Module CCommonMethods
             index = imageList1.Images.Count - 1
 
         Catch ex As Exception
-            ' Without the shell's icon a file keeps the list's plain file image (2); the callers tell
-            ' files from folders (1) by an index above 1.
-            index = 2
             CFtpLog.LogMessage(ex.Message, "GetIcon")
             ' Without shell32 (not on Windows) a blank placeholder stands for the file's icon.
             If index = -1 Then imageList1.Images.Add(New Bitmap(imageList1.ImageSize.Width, imageList1.ImageSize.Height)) : index = imageList1.Images.Count - 1

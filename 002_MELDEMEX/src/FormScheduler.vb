@@ -28,8 +28,9 @@ Public Class FormScheduler
     End Sub
     Private Sub FrmScheduler_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Init()
-        ' Outside .swf picking (SelectFile) the current folder or selection can be confirmed.
-        BtnOk.Enabled = Not SelectFile
+        If SelectFile Then
+            BtnOk.Enabled = False
+        End If
     End Sub
     Private Sub BtnRemote_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnRemote.Click
         If SelectFile Then
