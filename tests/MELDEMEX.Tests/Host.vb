@@ -80,4 +80,13 @@ Friend Module Host
                               End Sub
         Tick.Start()
     End Sub
+
+    ''' <summary>Answers the next FrmInput with Text (and its confirm field), then OK.</summary>
+    Public Sub OnInput(ByVal Text As String)
+        OnDialog(Of FrmInput)(Sub(F)
+                                  Member(F, "TxtResult").Text = Text
+                                  Member(F, "TxtResult1").Text = Text
+                                  Member(F, "BtnOK").PerformClick()
+                              End Sub)
+    End Sub
 End Module

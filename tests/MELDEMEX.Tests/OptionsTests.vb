@@ -76,17 +76,17 @@ Public Class OptionsTests
                            Assert.Equal("i8admin@localhost", CAdministratorSettings.EmailId)
                            Assert.Equal("127.0.0.1", CAdministratorSettings.SmtpServer)
                            ' Change the password (typed twice).
-                           SiteTests.OnInput("i8pass")
+                           OnInput("i8pass")
                            Member(O, "BtnChangeAdminPassword").PerformClick()
                            Assert.Equal("i8pass", CAdministratorSettings.Password)
                            ' With a password the panel asks for it: a wrong one keeps it closed.
                            Tree.SelectedNode = Tree.Nodes(0).Nodes(3)
                            Tree.SelectedNode = Tree.Nodes(0).Nodes(2)
                            Assert.False(Member(O, "PnlEmail").Visible)
-                           SiteTests.OnInput("wrong")
+                           OnInput("wrong")
                            Invoke(O, "LnkAdmin_LinkClicked", Member(O, "LnkAdmin"), Nothing)
                            Assert.False(Member(O, "PnlEmail").Visible)
-                           SiteTests.OnInput("i8pass")
+                           OnInput("i8pass")
                            Invoke(O, "LnkAdmin_LinkClicked", Member(O, "LnkAdmin"), Nothing)
                            Assert.True(Member(O, "PnlEmail").Visible)
                            ' Forgot password mails it; e-mail bookmarks mails them as an attachment.

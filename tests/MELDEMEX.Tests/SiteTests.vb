@@ -27,15 +27,6 @@ Public Class SiteTests
         Tick.Start()
     End Sub
 
-    ''' <summary>Answers the next FrmInput with Text (and its confirm field), then OK.</summary>
-    Friend Shared Sub OnInput(ByVal Text As String)
-        OnDialog(Of FrmInput)(Sub(F)
-                                  Member(F, "TxtResult").Text = Text
-                                  Member(F, "TxtResult1").Text = Text
-                                  Member(F, "BtnOK").PerformClick()
-                              End Sub)
-    End Sub
-
     ''' <summary>Opens the Site Manager with a site i8site (127.0.0.1:2121, meldetest) made through its own buttons and fields.</summary>
     Private Shared Sub WithSite(ByVal Body As Action(Of FrmSites))
         RunSta(Sub()

@@ -214,14 +214,6 @@ Public Class TransferTests
         End Sub)))
     End Sub
 
-    Private Shared Sub Password(ByVal Text As String)
-        OnDialog(Of FrmInput)(Sub(F)
-                                  Member(F, "TxtResult").Text = Text
-                                  Member(F, "TxtResult1").Text = Text
-                                  Member(F, "BtnOK").PerformClick()
-                              End Sub)
-    End Sub
-
     ''' <summary>Local Encrypt and Decrypt; a wrong password is reported in the message window.</summary>
     <Fact>
     Public Sub LocalEncryptAndDecrypt()
@@ -229,15 +221,15 @@ Public Class TransferTests
         File.WriteAllBytes(Path.Combine(Local, "sec.bin"), Data)
         WithMainWindow(Sub(Frm)
                            SelectLocal(Frm, "sec.bin")
-                           Password("right")
+                           OnInput("right")
                            Member(Frm, "MILocalEncrypt").PerformClick()
                            File.Delete(Path.Combine(Local, "sec.bin"))
                            Assert.NotEqual(Data, File.ReadAllBytes(Path.Combine(Local, "sec.bin.enc")))
                            SelectLocal(Frm, "sec.bin.enc")
-                           Password("wrong")
+                           OnInput("wrong")
                            Member(Frm, "MILocalDecrypt").PerformClick()
                            Assert.Contains("sec.bin.enc  does not Encrypted due wrong password", CStr(Member(Frm, "RFTSvrMsg").Text))
-                           Password("right")
+                           OnInput("right")
                            Member(Frm, "MILocalDecrypt").PerformClick()
                            Assert.Equal(Data, File.ReadAllBytes(Path.Combine(Local, "sec.bin")))
                        End Sub)
