@@ -217,4 +217,47 @@ Public Class SiteTests
             CFireWallSettings.ProxyPort = Old(3)
         End Try
     End Sub
+
+    ''' <summary>When the file dialog Dlg opens (a Mono form), types FileName into it and clicks Open/Save.</summary>
+    Private Shared Sub OnFileDialog(ByVal Dlg As FileDialog, ByVal FileName As String)
+        OnDialog(Of Form)(Sub(D)
+                              CType(GetType(FileDialog).GetField("fileNameComboBox", Flags).GetValue(Dlg), ComboBox).Text = FileName
+                              CType(GetType(FileDialog).GetField("openSaveButton", Flags).GetValue(Dlg), Button).PerformClick()
+                          End Sub, Dlg.Title)
+    End Sub
+
+    <Fact>
+    Public Sub ExportedSitesAreImported()
+        Dim FileName As String = Path.Combine(Path.GetTempPath(), "i10bookmarks.dat")
+        RunSta(Sub()
+                   File.Delete(FileName)
+                   If GetSetting("CFTP", "i10site", "Type", "") = "" Then SaveSetting("CFTP", "Bookmarks", "Value", GetSetting("CFTP", "Bookmarks", "Value", "") & "i10site" & vbCrLf)
+                   For Each Pair As String() In New String()() {New String() {"Type", "1"}, New String() {"HOST", "127.0.0.1"}, New String() {"PORT", "2121"}, New String() {"USERNAME", "meldetest"}}
+                       SaveSetting("CFTP", "i10site", Pair(0), Pair(1))
+                   Next
+                   Dim O As New options
+                   OnFileDialog(Member(O, "SaveFileDialog2"), FileName)
+                   Invoke(O, "BtnExportBookmarks_Click", Nothing, EventArgs.Empty)
+                   O.Close()
+                   Assert.True(File.Exists(FileName))
+                   DeleteSetting("CFTP", "i10site")
+                   SaveSetting("CFTP", "Bookmarks", "Value", Replace(GetSetting("CFTP", "Bookmarks", "Value", ""), "i10site" & vbCrLf, ""))
+                   Dim F As New FrmSites
+                   F.Show()
+                   Try
+                       OnFileDialog(Member(F, "OpenFileDialog1"), FileName)
+                       OnBox("OK")
+                       Member(F, "BtnImportBookmarks").PerformClick()
+                       Assert.Equal({"127.0.0.1", "2121", "meldetest"}, {GetSetting("CFTP", "i10site", "HOST"), GetSetting("CFTP", "i10site", "PORT"), GetSetting("CFTP", "i10site", "USERNAME")})
+                       Assert.Contains("i10site" & vbCrLf, GetSetting("CFTP", "Bookmarks", "Value"))
+                       F.SelectNode("i10site")
+                       Assert.Equal("i10site", Member(F, "TvSites").SelectedNode.Text)
+                   Finally
+                       F.Close()
+                       File.Delete(FileName)
+                       DeleteSetting("CFTP", "i10site")
+                       SaveSetting("CFTP", "Bookmarks", "Value", Replace(GetSetting("CFTP", "Bookmarks", "Value", ""), "i10site" & vbCrLf, ""))
+                   End Try
+               End Sub)
+    End Sub
 End Class
