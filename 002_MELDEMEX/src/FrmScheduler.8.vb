@@ -623,8 +623,10 @@ Partial Public Class FrmScheduler
         End Try
         If Not m_QueueThread Is Nothing Then m_QueueThread.Abort()
         For i As Integer = 0 To m_MaxThreads - 1
-            ' Idle workers end their own sessions when their idle time runs out.
-            If m_FtpThreads(i).State = CFtpThread.StateConstants.BUSY Then m_FtpThreads(i).CancelTransfer(False)
+            ' Idle workers are stopped too: left counting down, they would go on updating this closed
+            ' window's panels, and under Mono that paint error runs Application.Exit, which closes any
+            ' other open FrmScheduler and so stops its queue.
+            m_FtpThreads(i).CancelTransfer(False)
         Next
         LvRemote.Abort()
     End Sub
