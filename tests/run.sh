@@ -7,6 +7,8 @@ dotnet build MELDEMEX.slnx -nologo -v q -clp:ErrorsOnly || exit 1
 bash tests/servers.sh
 export MONO_IOMAP=all
 runner=~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe
+# The settings store (Mono keeps it under HOME) starts empty, as on a new machine.
+export HOME=$(mktemp -d)
 pass=0; fail=0
 run() { # dll [xunit filter...]
   # The runner may not exit by itself (threads of closed windows): it is stopped once it has printed its totals.
