@@ -75,7 +75,7 @@ Public MustInherit Class CBookmarks
                     Site.Encrypt = CBool(GetSetting("CFTP", lstr_bookmark, "ENCRYPT", "False"))
                     Site.Decrypt = CBool(GetSetting("CFTP", lstr_bookmark, "DECRYPT", "False"))
                     Site.EncOrDecPass = GetSetting("CFTP", lstr_bookmark, "ENCORDECPASS", "")
-                    If Site.EncOrDecPass <> "" Then CBookmarkSite.EncOrDecObj.DecryptString(Site.EncOrDecPass, "CoreCrypto")
+                    If Site.EncOrDecPass <> "" Then CBookmarkSite.EncOrDecObj.DecryptString(Site.EncOrDecPass, "<encryption-key>")
                     Site.IsAnonymous = GetSetting("CFTP", lstr_bookmark, "ISANONYMOUS", "False")
                     Site.Comments = GetSetting("CFTP", lstr_bookmark, "COMMENTS", "")
                     Dir.AddSite(Site)
@@ -202,7 +202,7 @@ Public MustInherit Class CBookmarks
             SaveSetting("CFTP", lstr_name, "SERVERTYPE", site.ServerType)
             SaveSetting("CFTP", lstr_name, "ENCRYPT", CStr(site.Encrypt))
             SaveSetting("CFTP", lstr_name, "DECRYPT", CStr(site.Decrypt))
-            SaveSetting("CFTP", lstr_name, "ENCORDECPASS", CBookmarkSite.EncOrDecObj.EncryptString(site.EncOrDecPass, "CoreCrypto"))
+            SaveSetting("CFTP", lstr_name, "ENCORDECPASS", CBookmarkSite.EncOrDecObj.EncryptString(site.EncOrDecPass, "<encryption-key>"))
             SaveSetting("CFTP", lstr_name, "ISANONYMOUS", site.IsAnonymous)
             SaveSetting("CFTP", lstr_name, "COMMENTS", site.Comments)
             Return True

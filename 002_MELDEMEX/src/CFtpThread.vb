@@ -440,7 +440,7 @@ Partial Public Class CFtpThread
                                             ' "data.csv.ENC" becomes "data.csv" in the temp
                                             ' folder.
                                             strLocalFileNameNoEnc = System.IO.Path.Combine(System.IO.Path.GetTempPath, strFname.Substring(0, strFname.Length - 4))
-                                            strPassword = CBookmarkSite.EncOrDecObj.DecryptString(m_FtpSession.FtpDetails.EncOrDecPassword, "CoreCrypto")
+                                            strPassword = CBookmarkSite.EncOrDecObj.DecryptString(m_FtpSession.FtpDetails.EncOrDecPassword, "<encryption-key>")
                                             If CCryptography.DecryptFile(strLocalFileName, strPassword, strLocalFileNameNoEnc, False) Then
                                                 strFname = CBookmarkSite.EncOrDecObj.fso.GetFileName(strLocalFileNameNoEnc)
                                                 Dim strFnameNew As String
@@ -587,7 +587,7 @@ Partial Public Class CFtpThread
                                         ' The encrypted copy goes to the temp folder as the full
                                         ' file name plus ".enc". "a.txt" becomes "a.txt.enc".
                                         strLocalLogFile = System.IO.Path.Combine(System.IO.Path.GetTempPath, strBaseName & ".enc")
-                                        strPassword = CBookmarkSite.EncOrDecObj.DecryptString(m_FtpSession.FtpDetails.EncOrDecPassword, "CoreCrypto")
+                                        strPassword = CBookmarkSite.EncOrDecObj.DecryptString(m_FtpSession.FtpDetails.EncOrDecPassword, "<encryption-key>")
                                         If CCryptography.EncryptFile(strLocalFileName, strPassword, strLocalLogFile, True) Then
                                             ' blnEncFileDeleted marks that a temp .enc file
                                             ' exists, and the cleanup below deletes it whether or

@@ -733,7 +733,7 @@ namespace CFtpLibrary2.Ftp
             try
             {
 
-                lastSlash = FullLocalFilePath.LastIndexOf(@"\");
+                lastSlash = FullLocalFilePath.LastIndexOfAny(new char[] { '\\', '/' });
                 filename = FullLocalFilePath.Substring((lastSlash + 1));
 
 
