@@ -1,4 +1,6 @@
 Imports Xunit
+Imports System.Linq
+Imports System.Drawing
 
 ''' <summary>
 ''' Issue 6 (second part): a site's automatic encryption, snapshots, saving and loading the queue,
@@ -63,12 +65,12 @@ Public Class QueueTests
         Next
     End Sub
 
-    ''' <summary>Uploads local files (refreshing the local pane first) and waits for their rows.</summary>
-    Private Shared Sub Upload(ByVal Frm As FrmScheduler, ByVal ParamArray Names() As String)
+    ''' <summary>Uploads local files (refreshing the local pane first) and waits for Rows rows (0: does not wait).</summary>
+    Private Shared Sub Upload(ByVal Frm As FrmScheduler, ByVal Rows As Integer, ByVal ParamArray Names() As String)
         Member(Frm, "MILocalRefresh").PerformClick()
         SelectIn(Lv(Frm, "LvLocal"), Names)
         Member(Frm, "MILocalUpload").PerformClick()
-        WaitRows(Frm, "LvUploads", Names.Length)
+        If Rows > 0 Then WaitRows(Frm, "LvUploads", Rows)
     End Sub
 
     Private Shared Sub WaitRows(ByVal Frm As FrmScheduler, ByVal List As String, ByVal N As Integer)
@@ -88,6 +90,13 @@ Public Class QueueTests
         End Try
     End Sub
 
+    ''' <summary>Selects a remote file, listing it as the pane's listing would (image 3, its size) where it has not.</summary>
+    Private Shared Sub SelectRemote(ByVal Frm As FrmScheduler, ByVal Folder As String, ByVal Name As String)
+        Dim R As ListView = Lv(Frm, "LvRemote")
+        If Not R.Items.Cast(Of ListViewItem).Any(Function(I) I.Text = Name) Then R.Items.Add(Name, 3).SubItems.Add(CStr(New FileInfo(Path.Combine(Folder, Name)).Length))
+        SelectIn(R, Name)
+    End Sub
+
     Private Shared Sub Click(ByVal Frm As FrmScheduler, ByVal Bar As String, ByVal Button As String)
         Invoke(Frm, Bar & "_ButtonClick", Member(Frm, Bar), New ToolBarButtonClickEventArgs(Member(Frm, Button)))
     End Sub
@@ -100,16 +109,13 @@ Public Class QueueTests
         Call New Random(7).NextBytes(Data)
         File.WriteAllBytes(Path.Combine(Local, "plain.bin"), Data)
         Site("enc", "i6bkey")
-        Connected(Sub(Frm) Upload(Frm, "plain.bin"))
+        Connected(Sub(Frm) Upload(Frm, 1, "plain.bin"))
         Dim Out As String = Path.Combine(Local, "check.bin")
         Assert.True(CFtpLibrary2.Common.CCryptography.DecryptFile(Path.Combine(D, "plain.bin.enc"), "i6bkey", Out, True))
         Assert.Equal(Data, File.ReadAllBytes(Out))
         File.Delete(Path.Combine(Local, "plain.bin"))
         Connected(Sub(Frm)
-                      Dim R As ListView = Lv(Frm, "LvRemote")
-                      Dim Item As ListViewItem = R.Items.Add("plain.bin.enc", 3)
-                      Item.SubItems.Add(CStr(New FileInfo(Path.Combine(D, "plain.bin.enc")).Length))
-                      SelectIn(R, "plain.bin.enc")
+                      SelectRemote(Frm, D, "plain.bin.enc")
                       Member(Frm, "MIRemoteDownload").PerformClick()
                       WaitRows(Frm, "LVDownloads", 1)
                   End Sub)
@@ -139,5 +145,120 @@ Public Class QueueTests
         Assert.Equal("brand new", File.ReadAllText(Path.Combine(Local, "new.txt")))
         Assert.Equal("old, changed", File.ReadAllText(Path.Combine(Local, "old.txt")))
         Assert.False(File.Exists(Path.Combine(Local, "same.txt")))
+    End Sub
+
+    ''' <summary>When the file dialog Dlg opens (a Mono form), types FileName into it and clicks Save/Open.</summary>
+    Private Shared Sub OnFileDialog(ByVal Dlg As FileDialog, ByVal FileName As String)
+        OnDialog(Of Form)(Sub(D)
+                              CType(GetType(FileDialog).GetField("fileNameComboBox", Flags).GetValue(Dlg), ComboBox).Text = FileName
+                              CType(GetType(FileDialog).GetField("openSaveButton", Flags).GetValue(Dlg), Button).PerformClick()
+                          End Sub, If(TypeOf Dlg Is SaveFileDialog, "Save As", "Open"))
+    End Sub
+
+    Private Shared Function Names(ByVal List As ListView) As String
+        Return String.Join(",", List.Items.Cast(Of ListViewItem).Select(Function(I) Path.GetFileName(I.SubItems(1).Text.Replace("\", "/"))))
+    End Function
+
+    ''' <summary>A paused queue is reordered by drag, saved, cleared, loaded back in its order, then sent.</summary>
+    <Fact>
+    Public Sub QueueIsReorderedSavedAndLoaded()
+        Dim D As String = Remote("queue")
+        For Each N As String In {"a.txt", "b.txt", "c.txt"}
+            File.WriteAllText(Path.Combine(Local, N), "queued " & N)
+        Next
+        Dim Saved As String = Path.Combine(Local, "saved.queue")
+        Site("queue")
+        Connected(Sub(Frm)
+                      Dim Queue As ListView = Lv(Frm, "LVQueue")
+                      Member(Frm, "TBBIdle").Pushed = True
+                      Click(Frm, "TBQueue", "TBBIdle")
+                      Member(Frm, "MILocalRefresh").PerformClick()
+                      SelectIn(Lv(Frm, "LvLocal"), "a.txt", "b.txt", "c.txt")
+                      Member(Frm, "MILocalUpload").PerformClick()
+                      Assert.Equal("a.txt,b.txt,c.txt", Names(Queue))
+                      ' Drag c.txt onto the first row.
+                      SelectIn(Queue, "")
+                      Queue.Items(2).Selected = True
+                      Dim Drag As New DataObject(New CDragDropData With {.Item = Queue.Items(2), .ListviewName = Queue.Name})
+                      Dim Target As Point = Queue.PointToScreen(Queue.Items(0).Bounds.Location + New Size(3, 3))
+                      Invoke(Frm, "ListViewDragDrop", Queue, New DragEventArgs(Drag, 0, Target.X, Target.Y, DragDropEffects.Move, DragDropEffects.Move))
+                      Assert.Equal("c.txt,a.txt,b.txt", Names(Queue))
+                      OnFileDialog(Member(Frm, "SaveQueueFileDialog"), Saved)
+                      Click(Frm, "TBQueue", "TBBSaveQueue")
+                      Click(Frm, "TBQueue", "TBBClear")
+                      Assert.Equal(0, Queue.Items.Count)
+                      OnFileDialog(Member(Frm, "OpenQueueFileDialog"), Saved)
+                      Click(Frm, "TBQueue", "TBBLoadQueue")
+                      Assert.Equal("c.txt,a.txt,b.txt", Names(Queue))
+                      Member(Frm, "TBBIdle").Pushed = False
+                      Click(Frm, "TBQueue", "TBBIdle")
+                      WaitRows(Frm, "LvUploads", 3)
+                  End Sub)
+        For Each N As String In {"a.txt", "b.txt", "c.txt"}
+            Assert.Equal("queued " & N, File.ReadAllText(Path.Combine(D, N)))
+        Next
+    End Sub
+
+    ''' <summary>Upload logging on writes the upload's record to the options' upload log; download logging off writes none.</summary>
+    <Fact>
+    Public Sub TransfersAreLoggedUnlessSwitchedOff()
+        Dim D As String = Remote("log", "down.txt", "from the server")
+        File.WriteAllText(Path.Combine(Local, "up.txt"), "to the server")
+        Site("log")
+        Dim UpLog As String = Path.Combine(Local, "up.log"), DownLog As String = Path.Combine(Local, "down.log")
+        CLogSettings.SetLogs(DownLog, UpLog, "True", "False")
+        Try
+            Connected(Sub(Frm)
+                          Member(Frm, "TBBIdle").Pushed = True
+                          Upload(Frm, 0, "up.txt")
+                          SelectRemote(Frm, D, "down.txt")
+                          Member(Frm, "MIRemoteDownload").PerformClick()
+                          Member(Frm, "TBBIdle").Pushed = False
+                          Click(Frm, "TBQueue", "TBBIdle")
+                          WaitRows(Frm, "LvUploads", 1)
+                          WaitRows(Frm, "LVDownloads", 1)
+                      End Sub)
+        Finally
+            CLogSettings.SetLogs(DownLog, UpLog, "False", "False")
+        End Try
+        Assert.Equal("to the server", File.ReadAllText(Path.Combine(D, "up.txt")))
+        Assert.Equal("from the server", File.ReadAllText(Path.Combine(Local, "down.txt")))
+        Dim Rec() As String = File.ReadAllLines(UpLog).Single().Split(CChar(vbTab))
+        Assert.Equal({"0", "up.txt", "i6bsite", "", Local & "\up.txt"}, Rec.Skip(1).Take(5).ToArray())
+        Assert.False(File.Exists(DownLog))
+    End Sub
+
+    ''' <summary>The Uploads list's context menu: Goto file location shows the file in the local pane; Clear list empties the list.</summary>
+    <Fact>
+    Public Sub TransferMenuGoesToLocationAndClears()
+        Remote("menu")
+        File.WriteAllText(Path.Combine(Local, "loc.txt"), "located")
+        Site("menu")
+        Connected(Sub(Frm)
+                      Upload(Frm, 1, "loc.txt")
+                      Dim Uploads As ListView = Lv(Frm, "LvUploads"), Menu As ContextMenu = Member(Frm, "CMTransfer")
+                      Dim Pane As ListView = Lv(Frm, "LvLocal")
+                      Pane.Items.Clear()
+                      Pane.Tag = ""
+                      ' The user opens the Uploads tab first: a list off screen has no selection under Mono.
+                      Dim Page As Control = Uploads
+                      While Not TypeOf Page Is TabPage
+                          Page = Page.Parent
+                      End While
+                      CType(Page.Parent, TabControl).SelectedTab = Page
+                      Uploads.Select()
+                      Uploads.Items(0).Selected = True
+                      ' As ContextMenu.Show does before it tracks the menu: the source control, then Popup.
+                      GetType(ContextMenu).GetFields(Flags).First(Function(F) F.FieldType Is GetType(Control)).SetValue(Menu, Uploads)
+                      Invoke(Menu, "OnPopup", EventArgs.Empty)
+                      Assert.True(Member(Frm, "MILocation").Enabled AndAlso Member(Frm, "MIClearList").Enabled)
+                      Member(Frm, "MILocation").PerformClick()
+                      Assert.Equal("loc.txt", Pane.SelectedItems.Cast(Of ListViewItem).Single().Text)
+                      Assert.Equal(Path.GetFullPath(Local), Path.GetFullPath(CStr(Pane.Tag)).TrimEnd("/"c, "\"c))
+                      Uploads.Select()
+                      Member(Frm, "MIClearList").PerformClick()
+                      Assert.Equal(0, Uploads.Items.Count)
+                      Assert.Equal("Uploads: 0", CStr(Member(Frm, "SBPUploads").Text))
+                  End Sub)
     End Sub
 End Class
