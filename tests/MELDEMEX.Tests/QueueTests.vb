@@ -8,8 +8,15 @@ Imports System.Drawing
 ''' (folders /tmp/meldemex-ftp/issue6b-*).
 ''' </summary>
 Public Class QueueTests
+    Implements IDisposable
     Private Const FtpRoot As String = "/tmp/meldemex-ftp/"
     Private Shared ReadOnly Local As String = Path.Combine(Path.GetTempPath(), "issue6b-local")
+    ' The log settings as they were: put back after each test.
+    Private ReadOnly OldLogs() As String = {CLogSettings.GetLog_Download(), CLogSettings.GetLog_Upload(), CStr(CLogSettings.GetNoLog4Downlaod()), CStr(CLogSettings.GetNoLog4Upload())}
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        CLogSettings.SetLogs(OldLogs(0), OldLogs(1), OldLogs(2), OldLogs(3))
+    End Sub
 
     Public Sub New()
         If Directory.Exists(Local) Then Directory.Delete(Local, True)
@@ -17,8 +24,7 @@ Public Class QueueTests
         ' The local pane opens on the folder that FCPrevDir.dat names.
         File.WriteAllText(Path.Combine(Path.GetTempPath(), "FCPrevDir.dat"), Local)
         File.Delete(Path.Combine(Path.GetTempPath(), "TransferStatus.dat"))
-        SaveSetting("CFTP", "LogPaths", "Upload", Path.Combine(Local, "up.log"))
-        SaveSetting("CFTP", "LogPaths", "Download", Path.Combine(Local, "down.log"))
+        CLogSettings.SetLogs(Path.Combine(Local, "down.log"), Path.Combine(Local, "up.log"), "False", "False")
     End Sub
 
     ''' <summary>A new remote folder issue6b-Name holding Files (name, text pairs).</summary>
@@ -32,7 +38,7 @@ Public Class QueueTests
         Return D
     End Function
 
-    ''' <summary>Writes the bookmark i6bsite as the Site Manager does, opening on /issue6b-Name.</summary>
+    ''' <summary>Writes the bookmark i6bName as the Site Manager does, opening on /issue6b-Name.</summary>
     Private Shared Sub Site(ByVal Name As String, Optional ByVal Key As String = "")
         Dim Pass As String = ""
         CFtpLibrary2.Common.CCryptography.Encrypt("meldepass", Pass)
@@ -40,15 +46,15 @@ Public Class QueueTests
                 New String() {"USERNAME", "meldetest"}, New String() {"PASSWORD", Pass}, New String() {"STARTUP", "/issue6b-" & Name},
                 New String() {"SERVERTYPE", "0"}, New String() {"ENCRYPT", CStr(Key <> "")}, New String() {"DECRYPT", CStr(Key <> "")},
                 New String() {"ENCORDECPASS", If(Key = "", "", CBookmarkSite.EncOrDecObj.EncryptString(Key, "<encryption-key>"))}}
-            SaveSetting("CFTP", "i6bsite", P(0), P(1))
+            SaveSetting("CFTP", "i6b" & Name, P(0), P(1))
         Next
     End Sub
 
-    ''' <summary>A main window connected to i6bsite; the pane is enabled as its listing would.</summary>
-    Private Shared Sub Connected(ByVal Body As Action(Of FrmScheduler))
+    ''' <summary>A main window connected to the bookmark i6bName; the pane is enabled as its listing would.</summary>
+    Private Shared Sub Connected(ByVal Name As String, ByVal Body As Action(Of FrmScheduler))
         WithMainWindow(Sub(Frm)
                            Dim R As Object = Member(Frm, "LvRemote")
-                           R.Connect("i6bsite")
+                           R.Connect("i6b" & Name)
                            WaitFor(Function() CBool(Member(R, "m_isConnected")) AndAlso Member(R, "m_State") = 1)
                            R.Enabled = True
                            Body(Frm)
@@ -109,12 +115,12 @@ Public Class QueueTests
         Call New Random(7).NextBytes(Data)
         File.WriteAllBytes(Path.Combine(Local, "plain.bin"), Data)
         Site("enc", "i6bkey")
-        Connected(Sub(Frm) Upload(Frm, 1, "plain.bin"))
+        Connected("enc", Sub(Frm) Upload(Frm, 1, "plain.bin"))
         Dim Out As String = Path.Combine(Local, "check.bin")
         Assert.True(CFtpLibrary2.Common.CCryptography.DecryptFile(Path.Combine(D, "plain.bin.enc"), "i6bkey", Out, True))
         Assert.Equal(Data, File.ReadAllBytes(Out))
         File.Delete(Path.Combine(Local, "plain.bin"))
-        Connected(Sub(Frm)
+        Connected("enc", Sub(Frm)
                       SelectRemote(Frm, D, "plain.bin.enc")
                       Member(Frm, "MIRemoteDownload").PerformClick()
                       WaitRows(Frm, "LVDownloads", 1)
@@ -128,17 +134,19 @@ Public Class QueueTests
         Dim D As String = Remote("snap", "old.txt", "old", "same.txt", "same")
         Site("snap")
         ' The library keeps it beside its DLL, the remote pane looks for it beside the program: here they differ.
-        Dim Sns As String = CFtpLibrary2.Common.CFtpSnapShot.GetSnapshotFilePath("i6bsite"), Seen As String = Path.Combine(Application.StartupPath, "i6bsite.sns")
-        File.Delete(Sns)
+        Dim Sns As String = CFtpLibrary2.Common.CFtpSnapShot.GetSnapshotFilePath("i6bsnap"), Seen As String = Path.Combine(Application.StartupPath, "i6bsnap.sns")
+        For Each Ext As String In {"", ".tmp", ".cur", ".mov"}
+            File.Delete(Sns & Ext)
+        Next
         File.Delete(Seen)
-        Connected(Sub(Frm)
+        Connected("snap", Sub(Frm)
                       Member(Frm, "MIRemoteSnapshot").PerformClick()
                       Until(Frm, Function() File.Exists(Sns) AndAlso Lv(Frm, "LVQueue").Items.Count = 0)
                   End Sub)
         If Sns <> Seen Then File.Copy(Sns, Seen)
         File.WriteAllText(Path.Combine(D, "new.txt"), "brand new")
         File.WriteAllText(Path.Combine(D, "old.txt"), "old, changed")
-        Connected(Sub(Frm)
+        Connected("snap", Sub(Frm)
                       Member(Frm, "MIRemoteDownloadNew").PerformClick()
                       WaitRows(Frm, "LVDownloads", 2)
                   End Sub)
@@ -168,7 +176,7 @@ Public Class QueueTests
         Next
         Dim Saved As String = Path.Combine(Local, "saved.queue")
         Site("queue")
-        Connected(Sub(Frm)
+        Connected("queue", Sub(Frm)
                       Dim Queue As ListView = Lv(Frm, "LVQueue")
                       Member(Frm, "TBBIdle").Pushed = True
                       Click(Frm, "TBQueue", "TBBIdle")
@@ -207,24 +215,20 @@ Public Class QueueTests
         Site("log")
         Dim UpLog As String = Path.Combine(Local, "up.log"), DownLog As String = Path.Combine(Local, "down.log")
         CLogSettings.SetLogs(DownLog, UpLog, "True", "False")
-        Try
-            Connected(Sub(Frm)
-                          Member(Frm, "TBBIdle").Pushed = True
-                          Upload(Frm, 0, "up.txt")
-                          SelectRemote(Frm, D, "down.txt")
-                          Member(Frm, "MIRemoteDownload").PerformClick()
-                          Member(Frm, "TBBIdle").Pushed = False
-                          Click(Frm, "TBQueue", "TBBIdle")
-                          WaitRows(Frm, "LvUploads", 1)
-                          WaitRows(Frm, "LVDownloads", 1)
-                      End Sub)
-        Finally
-            CLogSettings.SetLogs(DownLog, UpLog, "False", "False")
-        End Try
+        Connected("log", Sub(Frm)
+                             Member(Frm, "TBBIdle").Pushed = True
+                             Upload(Frm, 0, "up.txt")
+                             SelectRemote(Frm, D, "down.txt")
+                             Member(Frm, "MIRemoteDownload").PerformClick()
+                             Member(Frm, "TBBIdle").Pushed = False
+                             Click(Frm, "TBQueue", "TBBIdle")
+                             WaitRows(Frm, "LvUploads", 1)
+                             WaitRows(Frm, "LVDownloads", 1)
+                         End Sub)
         Assert.Equal("to the server", File.ReadAllText(Path.Combine(D, "up.txt")))
         Assert.Equal("from the server", File.ReadAllText(Path.Combine(Local, "down.txt")))
         Dim Rec() As String = File.ReadAllLines(UpLog).Single().Split(CChar(vbTab))
-        Assert.Equal({"0", "up.txt", "i6bsite", "", Local & "\up.txt"}, Rec.Skip(1).Take(5).ToArray())
+        Assert.Equal({"0", "up.txt", "i6blog", "", Local & "\up.txt"}, Rec.Skip(1).Take(5).ToArray())
         Assert.False(File.Exists(DownLog))
     End Sub
 
@@ -234,7 +238,7 @@ Public Class QueueTests
         Remote("menu")
         File.WriteAllText(Path.Combine(Local, "loc.txt"), "located")
         Site("menu")
-        Connected(Sub(Frm)
+        Connected("menu", Sub(Frm)
                       Upload(Frm, 1, "loc.txt")
                       Dim Uploads As ListView = Lv(Frm, "LvUploads"), Menu As ContextMenu = Member(Frm, "CMTransfer")
                       Dim Pane As ListView = Lv(Frm, "LvLocal")
