@@ -1806,6 +1806,12 @@ Partial Public Class CFtpListView
     ''' </summary>
     Private Sub m_FtpSession_ListingComplete(ByVal sender As Object, ByVal e As CFtpLibrary2.Core.CFtpListingCompleteEventArgs) Handles m_FtpSession.ListingComplete
         Dim Rows As New ArrayList, Folders, Files As Integer, Size As Long
+        ' A cached listing of a folder changed since (a move, a transfer) is listed again from the server.
+        If e.Message <> "" AndAlso m_RefreshNeededDirectoriesCollection.Contains(e.Directory.Fullpath.ToLower) Then
+            m_RefreshNeededDirectoriesCollection.Remove(e.Directory.Fullpath.ToLower)
+            m_FtpSession.RefreshCurrentDirectory()
+            Exit Sub
+        End If
         For Each List As CFtpLibrary2.Core.FtpItemInfo() In New CFtpLibrary2.Core.FtpItemInfo()() {e.Directory.SubDirectories, e.Directory.Files}
             If Not List Is Nothing Then
                 For Each Info As CFtpLibrary2.Core.FtpItemInfo In List

@@ -271,4 +271,186 @@ Public Class BrowseTests
                            Assert.Equal("/tmp", CStr(LvL.Tag))
                        End Sub)
     End Sub
+    ''' <summary>Runs a program on this machine and gives its output (the server's view of a file).</summary>
+    Friend Shared Function Shell(ByVal Cmd As String, ByVal Args As String) As String
+        Dim P As Process = Process.Start(New ProcessStartInfo(Cmd, Args) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim Out As String = P.StandardOutput.ReadToEnd()
+        P.WaitForExit()
+        Return Out.Trim()
+    End Function
+
+    ''' <summary>Remote: Move to parent directory, drag onto a folder, File Attributes (chmod), Copy Path.</summary>
+    <Fact>
+    Public Sub RemoteMovesChmodsAndCopiesPath()
+        FtpFolder()
+        Bookmark("i5ftp", 2121, "/i5")
+        WithMainWindow(Sub(Frm)
+                           Dim Lv = Member(Frm, "LvRemote")
+                           SiteManagerConnect(Frm, "i5ftp")
+                           Listed(Lv, "a.txt,d")
+                           SelectOnly(Lv, "d")
+                           Invoke(Lv, "OnDoubleClick", EventArgs.Empty)
+                           Listed(Lv, "b.txt")
+                           SelectOnly(Lv, "b.txt")
+                           Answer("ZALVETIA FTP", "Yes")
+                           Member(Frm, "MIMove").PerformClick()
+                           Listed(Lv, "")
+                           Assert.True(File.Exists(Ftp & "/b.txt"))
+                           Member(Frm, "BtnRemote").PerformClick()
+                           Listed(Lv, "a.txt,b.txt,d")
+                           ' Dragging a.txt onto folder d moves it there.
+                           SelectOnly(Lv, "a.txt")
+                           Dim Data As New CDragDropData With {.Item = Row(Lv, "a.txt"), .ListviewName = Lv.Name}
+                           Dim At As System.Drawing.Point = Lv.PointToScreen(Row(Lv, "d").Bounds.Location + New System.Drawing.Size(8, 4))
+                           Answer("ZALVETIA FTP", "Yes")
+                           Invoke(Frm, "ListViewDragDrop", Lv, New DragEventArgs(New DataObject(Data), 0, At.X, At.Y, DragDropEffects.Move, DragDropEffects.Move))
+                           Listed(Lv, "b.txt,d")
+                           Assert.Equal("hello", File.ReadAllText(Ftp & "/d/a.txt"))
+                           ' File Attributes: 640 typed in the dialog is applied on the server.
+                           SelectOnly(Lv, "b.txt")
+                           OnDialog(Of FrmFileAttr)(Sub(F)
+                                                        Member(F, "TxtAttr").Text = "640"
+                                                        Member(F, "BtnOk").PerformClick()
+                                                    End Sub)
+                           Member(Lv, "MIFileAttributes").PerformClick()
+                           WaitFor(Function() CInt(Lv.State) = 1 AndAlso Row(Lv, "b.txt").SubItems(3).Text = "-rw-r-----")
+                           Assert.Equal("640", Shell("stat", "-c %a " & Ftp & "/b.txt"))
+                           ' Copy Path: the selected row's full path, then the current folder.
+                           SelectOnly(Lv, "b.txt")
+                           Member(Frm, "MIRemoteCopyPath").PerformClick()
+                           Assert.Equal("/i5/b.txt", Clipboard.GetText())
+                           SelectOnly(Lv)
+                           Member(Frm, "MIRemoteCopyPath").PerformClick()
+                           Assert.Equal("/i5", Clipboard.GetText().TrimEnd("/"c))
+                       End Sub)
+    End Sub
+    Friend Shared Function Picked(ByVal Lv As ListView) As String
+        Dim L As New List(Of String)
+        For Each I As ListViewItem In Lv.SelectedItems
+            L.Add(I.Text)
+        Next
+        Return String.Join(",", L)
+    End Function
+
+    ''' <summary>Toolbar Server and Directory Information, Compare Directories on the pane marked active; a remote folder deleted through the queue.</summary>
+    <Fact>
+    Public Sub ToolbarInfoCompareAndFolderDelete()
+        FtpFolder()
+        Bookmark("i5ftp", 2121, "/i5")
+        Dim Local As String = "/tmp/i5cmp"
+        If Directory.Exists(Local) Then Directory.Delete(Local, True)
+        Directory.CreateDirectory(Local)
+        File.WriteAllText(Local & "/a.txt", "hello")
+        File.WriteAllText(Local & "/x.txt", "x")
+        WithMainWindow(Sub(Frm)
+                           Dim Lv = Member(Frm, "LvRemote"), LvL = Member(Frm, "LvLocal"), Cmb = Member(Frm, "CmbLocal"), Text As String = ""
+                           Dim Click = Sub(B As String) Invoke(Frm, "TBScheduler_ButtonClick", Member(Frm, "TBScheduler"), New ToolBarButtonClickEventArgs(Member(Frm, B)))
+                           Dim DirInfo = Sub() OnDialog(Of MELDEMEX.DirectoryInfo)(Sub(F)
+                                                                                       Text = Member(F, "LblDirValue").Text & "|" & Member(F, "LblTDirsValue").Text & "|" & Member(F, "LblTFilesValue").Text & "|" & Member(F, "LblTSizeValue").Text
+                                                                                       Member(F, "BtnOk").PerformClick()
+                                                                                   End Sub)
+                           SiteManagerConnect(Frm, "i5ftp")
+                           Listed(Lv, "a.txt,d")
+                           Cmb.SelectedIndex = Cmb.Items.Add(Local)
+                           Assert.Equal("a.txt,x.txt", Names(LvL))
+                           OnDialog(Of ServerInfo)(Sub(F)
+                                                       Text = Member(F, "TxtServer").Text & "|" & Member(F, "TxtResume").Text
+                                                       F.Close()
+                                                   End Sub)
+                           Click("TBBServerInfo")
+                           Assert.Equal("UNIX Type: L8|Yes", Text)
+                           Invoke(Member(Frm, "PnlRemote"), "OnEnter", EventArgs.Empty)
+                           DirInfo()
+                           Click("TBBDirectoryInfo")
+                           Assert.Equal("/i5/|1|1|0 MB", Text)
+                           Click("TBBCompareDirs")
+                           Assert.Equal("d", Picked(Lv))
+                           Invoke(Member(Frm, "PnlLocal"), "OnEnter", EventArgs.Empty)
+                           DirInfo()
+                           Click("TBBDirectoryInfo")
+                           Assert.Equal(Local & "|0|2|0 MB", Text)
+                           Click("TBBCompareDirs")
+                           Assert.Equal("x.txt", Picked(LvL))
+                           ' Deleting folder d queues its recursive delete.
+                           SelectOnly(Lv, "d")
+                           Answer("Delete", "Yes")
+                           Member(Frm, "MIRemoteDelete").PerformClick()
+                           WaitFor(Function() Not Directory.Exists(Ftp & "/d"), 60)
+                           WaitFor(Function() CInt(Lv.State) = 1)
+                           Member(Frm, "MIRemoteRefreshDirectory").PerformClick()
+                           Listed(Lv, "a.txt")
+                       End Sub)
+    End Sub
+
+    ''' <summary>The task dialog's Set Remote Path: the remote folder picker lists the site; a picked folder is confirmed.</summary>
+    <Fact>
+    Public Sub RemoteFolderPickerFromTheTaskDialog()
+        FtpFolder()
+        Bookmark("i5ftp", 2121, "/i5")
+        WithMainWindow(Sub(Frm)
+                           Dim Chosen As String = Nothing
+                           OnDialog(Of FrmTaskSettings)(Sub(D)
+                                                            Member(D, "TxtSite").Text = "i5ftp"
+                                                            Member(D, "TCTaskSettings").SelectedIndex = 2
+                                                            Member(D, "CMBAction").SelectedIndex = 0
+                                                            OnDialog(Of FrmRemotePath)(Sub(R)
+                                                                                           OnDialog(Of FormScheduler)(Sub(P)
+                                                                                                                          Dim Lv = Member(P, "LvRemote")
+                                                                                                                          WaitFor(Function() Names(Lv) = "a.txt,d" AndAlso Member(P, "BtnOk").Enabled)
+                                                                                                                          SelectOnly(Lv, "d")
+                                                                                                                          Member(P, "BtnOk").PerformClick()
+                                                                                                                      End Sub)
+                                                                                           Member(R, "BtnRemoteSelect").PerformClick()
+                                                                                           Chosen = Member(R, "TxtRemote").Text
+                                                                                           Member(R, "BtnCancel").PerformClick()
+                                                                                       End Sub)
+                                                            Member(D, "BtnAdd").PerformClick()
+                                                            Member(D, "BtnCancel").PerformClick()
+                                                        End Sub)
+                           Member(Frm, "MINew").PerformClick()
+                           Assert.Equal("/i5/d", Chosen)
+                       End Sub)
+    End Sub
+
+    ''' <summary>Local: Create directory, Rename (an empty name is refused), Copy Path, Delete, the watcher, Refresh.</summary>
+    <Fact>
+    Public Sub LocalFileOperations()
+        Dim Local As String = "/tmp/i5ops"
+        If Directory.Exists(Local) Then Directory.Delete(Local, True)
+        Directory.CreateDirectory(Local)
+        File.WriteAllText(Local & "/f.txt", "f")
+        WithMainWindow(Sub(Frm)
+                           Dim LvL = Member(Frm, "LvLocal"), Cmb = Member(Frm, "CmbLocal")
+                           Cmb.SelectedIndex = Cmb.Items.Add(Local)
+                           Assert.Equal("f.txt", Names(LvL))
+                           OnInput("nd")
+                           Member(Frm, "MILocalCreateDirectory").PerformClick()
+                           Assert.True(Directory.Exists(Local & "/nd"))
+                           WaitFor(Function() Names(LvL) = "f.txt,nd")
+                           SelectOnly(LvL, "f.txt")
+                           Member(Frm, "MILocalRename").PerformClick()
+                           Dim Edit As New LabelEditEventArgs(Row(LvL, "f.txt").Index, "")
+                           Invoke(LvL, "OnAfterLabelEdit", Edit)
+                           Assert.True(Edit.CancelEdit)
+                           Invoke(LvL, "OnAfterLabelEdit", New LabelEditEventArgs(Row(LvL, "f.txt").Index, "g.txt"))
+                           Assert.Equal("f", File.ReadAllText(Local & "/g.txt"))
+                           WaitFor(Function() Names(LvL) = "g.txt,nd")
+                           SelectOnly(LvL, "g.txt")
+                           Member(Frm, "MILocalCopyPath").PerformClick()
+                           Assert.Equal(Local & "\g.txt", Clipboard.GetText())
+                           SelectOnly(LvL, "nd")
+                           Answer("Delete", "Yes")
+                           Member(Frm, "MILocalDelete").PerformClick()
+                           Assert.False(Directory.Exists(Local & "/nd"))
+                           Assert.Equal("g.txt", Names(LvL))
+                           File.WriteAllText(Local & "/w.txt", "w")
+                           WaitFor(Function() Names(LvL) = "g.txt,w.txt")
+                           File.Delete(Local & "/w.txt")
+                           WaitFor(Function() Names(LvL) = "g.txt")
+                           Member(Frm, "FSWatch").EnableRaisingEvents = False
+                           File.WriteAllText(Local & "/r.txt", "r")
+                           Member(Frm, "MILocalRefresh").PerformClick()
+                           Assert.Equal("g.txt,r.txt", Names(LvL))
+                       End Sub)
+    End Sub
 End Class
