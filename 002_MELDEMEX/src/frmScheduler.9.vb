@@ -118,6 +118,16 @@ Partial Public Class FrmScheduler
         'this event determines wheather a ftp connection
         'has been made or not and determines what icons are avaible
 
+        ' Raised on the browsing thread: the toolbar and the quick-connect bar change on the UI thread
+        ' (Mono's text boxes break when changed from another thread).
+        If InvokeRequired Then
+            Try
+                BeginInvoke(New CFtpListView.SwitchEventHandler(AddressOf LvRemote_Switch), e, Host)
+            Catch ex As InvalidOperationException ' the window is closing
+            End Try
+            Exit Sub
+        End If
+
         'first if not connected to a ftp server
         If e.Equals("DisConnected") Then
             'disables the appropriate icons on toolbars and menu
@@ -567,6 +577,14 @@ Partial Public Class FrmScheduler
             MsgBox(ex.Message, MsgBoxStyle.Information, "MELDEMEX")
         End Try
         CCommonMethods.ListFiles(CStr(LvLocal.Tag), LvLocal, Me)
+    End Sub
+
+    ''' <summary>
+    ''' The Local menu holds the items from the start (Mono opens no menu for an item without items), and
+    ''' takes them back when LvLocal's context menu closes.
+    ''' </summary>
+    Private Sub FrmScheduler_FillLocalMenu(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load, CMLocal.Collapse
+        FillLocalMenu(MILocal)
     End Sub
 
 End Class

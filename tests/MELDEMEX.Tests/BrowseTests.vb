@@ -244,10 +244,12 @@ Public Class BrowseTests
         File.WriteAllText(Local & "/f.txt", "ffff")
         WithMainWindow(Sub(Frm)
                            Dim LvL = Member(Frm, "LvLocal")
-                           Member(Frm, "MILocal").PerformSelect()
+                           ' The Local menu is filled from the start, lent to the context menu while it is open, and given back.
                            Assert.Equal(17, Member(Frm, "MILocal").MenuItems.Count)
                            Invoke(Member(Frm, "CMLocal"), "OnPopup", EventArgs.Empty)
                            Assert.Equal(17, Member(Frm, "CMLocal").MenuItems.Count)
+                           Invoke(Member(Frm, "CMLocal"), "OnCollapse", EventArgs.Empty)
+                           Assert.Equal(17, Member(Frm, "MILocal").MenuItems.Count)
                            Dim Cmb = Member(Frm, "CmbLocal")
                            Cmb.SelectedIndex = Cmb.FindStringExact("/")
                            Assert.Equal("/", CStr(LvL.Tag))
