@@ -652,7 +652,7 @@ Partial Public Class FrmScheduler
           If File.Exists(l_sLOGFILE & ".Tmp") Then
             ' The .Tmp file is deleted only after every line has been queued. Any exception
             ' returns before this point, so the same file is read on the next run.
-            Kill(l_sLOGFILE & ".tmp")
+            Kill(l_sLOGFILE & ".Tmp")
           End If
 
         Catch ex As Exception

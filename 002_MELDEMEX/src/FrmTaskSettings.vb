@@ -47,11 +47,14 @@ Public Class FrmTaskSettings
             objFrmSites.SelectNode(TxtSite.Text)
         End If
 
+        ' The site is read as the dialog closes: Mono's tree drops its selection once the dialog is gone.
+        Dim Site As String = ""
+        AddHandler objFrmSites.Closing, Sub() If Not objFrmSites.TvSites.SelectedNode Is Nothing Then Site = objFrmSites.TvSites.SelectedNode.Text
         If objFrmSites.ShowDialog(Me) = Windows.Forms.DialogResult.Cancel Then
             Exit Sub
         End If
 
-        TxtSite.Text = objFrmSites.TvSites.SelectedNode.Text
+        TxtSite.Text = Site
     End Sub
 
     Private Sub BtnAdvanced_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnAdvanced.Click

@@ -30,11 +30,13 @@ Public Class ScheduleTests
     Public Sub Dispose() Implements IDisposable.Dispose
         File.Delete(Dat)
         DeleteSetting("CFTP", "i7site")
+        SaveSetting("CFTP", "Bookmarks", "Value", Replace(GetSetting("CFTP", "Bookmarks", "Value", ""), "i7site" & vbCrLf, "") & "")
     End Sub
 
     ''' <summary>When FrmTaskSettings opens: site, action, one remote row (through "Add" and FrmRemotePath), local path, start; OK.</summary>
     Private Shared Sub FillTask(ByVal Action As Integer, ByVal Remote As String, ByVal LocalPath As String, ByVal Start As Date,
-                                Optional ByVal Schedule As Integer = 0, Optional ByVal DeleteWhenDone As Boolean = False)
+                                Optional ByVal Schedule As Integer = 0, Optional ByVal DeleteWhenDone As Boolean = False,
+                                Optional ByVal More As Action(Of FrmTaskSettings) = Nothing)
         OnDialog(Of FrmTaskSettings)(Sub(D)
                                          Member(D, "TxtSite").Text = "i7site"
                                          Member(D, "CBDelete").Checked = DeleteWhenDone
@@ -49,6 +51,7 @@ Public Class ScheduleTests
                                                                     End Sub)
                                          Member(D, "BtnAdd").PerformClick()
                                          Member(D, "TxtLocal").Text = LocalPath
+                                         If More IsNot Nothing Then More(D)
                                          Member(D, "BtnOk").PerformClick()
                                      End Sub)
     End Sub
@@ -90,7 +93,7 @@ Public Class ScheduleTests
     ''' session (left to issue 6), and a new window has new workers.
     ''' </summary>
     <Fact>
-    Public Sub EditCloneDisableEnableDeleteRestartStartStartAll()
+    Public Sub EditCloneDisableEnableDeleteRestartStart()
         Dim Got As String = Local & "/dl/a.txt"
         WithMainWindow(Sub(Frm)
                            FillTask(0, "/issue7/src/", Local & "/dl", Now.AddDays(1), Schedule:=1)
@@ -135,10 +138,155 @@ Public Class ScheduleTests
                            Toolbar(Frm, "TBBStart")
                            WaitFor(Function() File.Exists(Got) AndAlso New FileInfo(Got).Length > 0, 60)
                        End Sub)
-        File.Delete(Got)
+    End Sub
+
+    ''' <summary>Schedule > Export writes the tasks to a .csch; Import appends them (No) or replaces the schedule (Yes).</summary>
+    <Fact>
+    Public Sub ExportThenImportAppendsOrReplaces()
+        Dim Csch As String = Path.Combine(Local, "i7.csch")
         WithMainWindow(Sub(Frm)
+                           FillTask(0, "/issue7/src/", Local & "/dl", Now.AddDays(1), Schedule:=1)
+                           Member(Frm, "MINew").PerformClick()
+                           OnFile(Member(Frm, "SaveScheduleFileDialog"), Csch)
+                           Member(Frm, "MIExportSch").PerformClick()
+                           Assert.Equal(File.ReadAllBytes(Dat), File.ReadAllBytes(Csch))
+                           OnFile(Member(Frm, "OpenSchdulesFileDialog"), Csch)
+                           SiteTests.OnBox("No")
+                           Member(Frm, "MIImportSch").PerformClick()
+                           Assert.Equal(2, Rows(Frm).Items.Count)
+                           Assert.True(New FileInfo(Dat).Length > New FileInfo(Csch).Length)
+                           OnFile(Member(Frm, "OpenSchdulesFileDialog"), Csch)
+                           SiteTests.OnBox("Yes")
+                           Member(Frm, "MIImportSch").PerformClick()
+                           Assert.Equal(1, Rows(Frm).Items.Count)
+                           Assert.Equal(File.ReadAllBytes(Csch), File.ReadAllBytes(Dat))
+                       End Sub)
+    End Sub
+
+    ''' <summary>Mono's file dialog is found by its title: the program's schedule dialogs have none.</summary>
+    Private Shared Sub OnFile(ByVal Dlg As FileDialog, ByVal FileName As String)
+        Dlg.Title = "i7 schedules"
+        SiteTests.OnFileDialog(Dlg, FileName)
+    End Sub
+
+    ''' <summary>
+    ''' The remote list's context menu "Schedule" with a remote file and a local folder selected: the dialog comes
+    ''' filled from them; its site "..." (FrmSites) picks the site; the task downloads at its time.
+    ''' </summary>
+    <Fact>
+    Public Sub ScheduleFromTheBrowserFillsTheDialogAndRuns()
+        Directory.CreateDirectory(Local & "/dl")
+        SaveSetting("CFTP", "i7site", "STARTUP", "/issue7/src")
+        Dim Seen As String = ""
+        BrowseTests.WithShortIdle(Sub(Frm)
+                                      Dim Lv = Member(Frm, "LvRemote"), LvL = Member(Frm, "LvLocal"), Cmb = Member(Frm, "CmbLocal")
+                                      BrowseTests.SiteManagerConnect(Frm, "i7site")
+                                      BrowseTests.Listed(Lv, "a.txt")
+                                      Cmb.SelectedIndex = Cmb.FindStringExact("/")
+                                      For Each Name As String In {"tmp", "meldemex-i7"}
+                                          BrowseTests.SelectOnly(LvL, Name)
+                                          Invoke(Frm, "LvLocal_DoubleClick", LvL, EventArgs.Empty)
+                                      Next
+                                      BrowseTests.SelectOnly(LvL, "dl")
+                                      BrowseTests.SelectOnly(Lv, "a.txt")
+                                      Frm.ActiveControl = Lv
+                                      OnDialog(Of FrmTaskSettings)(Sub(D)
+                                                                       Seen = String.Join("|", Member(D, "TxtSite").Text, Member(D, "CMBAction").SelectedIndex, Member(D, "Lstremotes").Items(0).Text, Member(D, "TxtLocal").Text)
+                                                                       Member(D, "TxtSite").Text = ""
+                                                                       OnDialog(Of FrmSites)(Sub(F)
+                                                                                                 F.SelectNode("i7site")
+                                                                                                 Member(F, "BtnOk").PerformClick()
+                                                                                             End Sub)
+                                                                       Member(D, "BtnSites").PerformClick()
+                                                                       Member(D, "DTPStartDate").Value = Now.AddSeconds(3)
+                                                                       Member(D, "DTPStartAt").Value = Member(D, "DTPStartDate").Value
+                                                                       Member(D, "BtnOk").PerformClick()
+                                                                   End Sub)
+                                      Member(Lv, "MIRemoteSchedule").PerformClick()
+                                      Assert.Equal("i7site|0|/issue7/src/a.txt|" & Local & "/dl\", Seen)
+                                      Assert.Equal("i7site", Rows(Frm).Items(0).Text)
+                                      WaitFor(Function() File.Exists(Local & "/dl/a.txt") AndAlso New FileInfo(Local & "/dl/a.txt").Length > 0, 60)
+                                      Assert.Equal(File.ReadAllText(FtpRoot & "/src/a.txt"), File.ReadAllText(Local & "/dl/a.txt"))
+                                  End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' Advanced (FrmAdvanced): repeat every 5 seconds until 8 seconds after the start, end date tomorrow (its
+    ''' midnight). The first run sets the next 5 seconds on; after the repeats, tomorrow's run is past the end date.
+    ''' </summary>
+    <Fact>
+    Public Sub AdvancedRepeatsUntilATimeAndTheEndDateStops()
+        Dim Start As Date = Now.AddSeconds(3)
+        WithMainWindow(Sub(Frm)
+                           FillTask(0, "/issue7/src/", Local & "/dl", Start, Schedule:=1,
+                                    More:=Sub(D)
+                                              OnDialog(Of FrmAdvanced)(Sub(A)
+                                                                           Member(A, "CBRepeat").Checked = True
+                                                                           Member(A, "NUDEvery").Value = 5
+                                                                           Member(A, "CMBIntervals").SelectedIndex = 0
+                                                                           Member(A, "DTPUntilTime").Value = Start.AddSeconds(8)
+                                                                           Member(A, "CBEndDate").Checked = True
+                                                                           Member(A, "DTPEndDate").Value = Now.Date.AddDays(1)
+                                                                           Member(A, "BtnOk").PerformClick()
+                                                                       End Sub)
+                                              Member(D, "TCTaskSettings").SelectedIndex = 1
+                                              Member(D, "BtnAdvanced").PerformClick()
+                                          End Sub)
+                           Member(Frm, "MINew").PerformClick()
+                           Dim Row As ListViewItem = Rows(Frm).Items(0)
+                           WaitFor(Function() Row.SubItems(6).Text <> "", 30)
+                           Dim First As String = Row.SubItems(6).Text
+                           Assert.Equal(CDate(First).AddSeconds(5).ToString("MMM-dd-yyyy hh:mm:ss tt"), Row.SubItems(7).Text)
+                           WaitFor(Function() Row.SubItems(6).Text <> First, 30)
+                           Assert.Equal("-", Row.SubItems(7).Text)
+                       End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' Upload using log: the log file named in the settings (LogPaths\TMUpload; no part of the program writes it)
+    ''' holds type|site|destination|source[|time] lines: an upload (3) and a download-then-delete (2). Start queues
+    ''' them and consumes the file. Local paths are written as on Windows: the library takes the file name after the last "\".
+    ''' </summary>
+    <Fact>
+    Public Sub UploadUsingLogQueuesItsLinesAndConsumesTheFile()
+        Dim Log As String = Local & "/tm.log", Old As String = GetSetting("CFTP", "LogPaths", "TMUpload", "")
+        Dim Want As String = File.ReadAllText(FtpRoot & "/src/a.txt")
+        File.WriteAllText(Log, "3|i7site|" & Local.Replace("/", "\") & "\up\b.txt|/issue7/src/" & vbCrLf & "2|i7site|" & Local & "/dl3|/issue7/src/a.txt|0" & vbCrLf)
+        SaveSetting("CFTP", "LogPaths", "TMUpload", Log)
+        Try
+            WithMainWindow(Sub(Frm)
+                               OnDialog(Of FrmTaskSettings)(Sub(D)
+                                                                Member(D, "CMBAction").SelectedIndex = 3
+                                                                Member(D, "BtnOk").PerformClick()
+                                                            End Sub)
+                               Member(Frm, "MINew").PerformClick()
+                               Assert.Equal(Log, Rows(Frm).Items(0).SubItems(5).Text)
+                               Rows(Frm).Items(0).Selected = True
+                               Member(Frm, "MIStart").PerformClick()
+                               Assert.False(File.Exists(Log) OrElse File.Exists(Log & ".Tmp"))
+                               WaitFor(Function() File.Exists(FtpRoot & "/src/b.txt") AndAlso New FileInfo(FtpRoot & "/src/b.txt").Length > 0, 60)
+                               Assert.Equal(File.ReadAllText(Local & "/up/b.txt"), File.ReadAllText(FtpRoot & "/src/b.txt"))
+                               WaitFor(Function() Not File.Exists(FtpRoot & "/src/a.txt"), 60)
+                               Assert.Equal(Want, File.ReadAllText(Local & "/dl3/a.txt"))
+                           End Sub)
+        Finally
+            SaveSetting("CFTP", "LogPaths", "TMUpload", Old)
+        End Try
+    End Sub
+
+    ''' <summary>Start All with two tasks in one window: a download and an upload, each on a worker of its own.</summary>
+    <Fact>
+    Public Sub StartAllRunsEveryTask()
+        WithMainWindow(Sub(Frm)
+                           FillTask(0, "/issue7/src/", Local & "/dl", Now.AddDays(1), Schedule:=1)
+                           Member(Frm, "MINew").PerformClick()
+                           FillTask(2, "/issue7/", Local & "/up", Now.AddDays(1), Schedule:=1)
+                           Member(Frm, "MINew").PerformClick()
                            Toolbar(Frm, "TBBStartAll")
-                           WaitFor(Function() File.Exists(Got) AndAlso New FileInfo(Got).Length > 0, 60)
+                           WaitFor(Function() File.Exists(Local & "/dl/a.txt") AndAlso New FileInfo(Local & "/dl/a.txt").Length > 0, 60)
+                           WaitFor(Function() File.Exists(FtpRoot & "/up/b.txt") AndAlso New FileInfo(FtpRoot & "/up/b.txt").Length > 0, 60)
+                           Assert.Equal(File.ReadAllText(FtpRoot & "/src/a.txt"), File.ReadAllText(Local & "/dl/a.txt"))
+                           Assert.Equal(File.ReadAllText(Local & "/up/b.txt"), File.ReadAllText(FtpRoot & "/up/b.txt"))
                        End Sub)
     End Sub
 

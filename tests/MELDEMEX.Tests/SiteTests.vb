@@ -219,7 +219,7 @@ Public Class SiteTests
     End Sub
 
     ''' <summary>When the file dialog Dlg opens (a Mono form), types FileName into it and clicks Open/Save.</summary>
-    Private Shared Sub OnFileDialog(ByVal Dlg As FileDialog, ByVal FileName As String)
+    Friend Shared Sub OnFileDialog(ByVal Dlg As FileDialog, ByVal FileName As String)
         OnDialog(Of Form)(Sub(D)
                               CType(GetType(FileDialog).GetField("fileNameComboBox", Flags).GetValue(Dlg), ComboBox).Text = FileName
                               CType(GetType(FileDialog).GetField("openSaveButton", Flags).GetValue(Dlg), Button).PerformClick()
