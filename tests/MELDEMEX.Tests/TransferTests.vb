@@ -34,7 +34,7 @@ Public Class TransferTests
         SaveSetting("CFTP", Name, "SERVERTYPE", If(Sftp, "1", "0"))
         SaveSetting("CFTP", Name, "ENCRYPT", CStr(Key <> ""))
         SaveSetting("CFTP", Name, "DECRYPT", CStr(Key <> ""))
-        SaveSetting("CFTP", Name, "ENCORDECPASS", If(Key = "", "", CBookmarkSite.EncOrDecObj.EncryptString(Key, "CoreCrypto")))
+        SaveSetting("CFTP", Name, "ENCORDECPASS", If(Key = "", "", CBookmarkSite.EncOrDecObj.EncryptString(Key, "<encryption-key>")))
     End Sub
 
     ''' <summary>Connects the remote pane and waits for its login.</summary>
@@ -119,7 +119,7 @@ Public Class TransferTests
         Try
             Body()
         Finally
-            If Old Is Nothing Then DeleteSetting("CFTP", Section, Key) Else SaveSetting("CFTP", Section, Key, Old)
+            If String.IsNullOrEmpty(Old) Then DeleteSetting("CFTP", Section, Key) Else SaveSetting("CFTP", Section, Key, Old)
         End Try
     End Sub
 
