@@ -169,7 +169,7 @@ Public Class BrowseTests
                           Assert.Equal(1, Row(Lv, "i5").ImageIndex)
                           Assert.StartsWith("/home/meldetest/i5", CStr(Row(Lv, "i5").Tag))
                           ' Connected: the bar is cleared for the next site.
-                          Assert.Equal("", Member(Frm, "TxtAddress").Text)
+                          WaitFor(Function() Member(Frm, "TxtAddress").Text = "")
                           WaitFor(Function() Not Member(Lv, "m_isConnected"), 30)
                       End Sub)
     End Sub

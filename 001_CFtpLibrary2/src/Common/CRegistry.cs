@@ -6,7 +6,9 @@ namespace CFtpLibrary2.Common
 {
     public class CRegistry
 {
-        
+        // Mono's registry drops a key that another thread closes while it is open: the workers read one at a time.
+        private static readonly object m_Lock = new object();
+
         public static string GetSetting(string Appname, string Section, string Key, string Defaultvalue)
 	{
                 RegistryKey rk = null;
@@ -14,6 +16,7 @@ namespace CFtpLibrary2.Common
                 RegistryKey sk2 = null;
                 RegistryKey sk3 = null;
                 string tmp = "";
+                lock (m_Lock)
                 try
                 {
                     
@@ -57,6 +60,7 @@ namespace CFtpLibrary2.Common
 
         public static void SaveSetting(string Appname, string Section, string Key, string Value)
 	{
+                lock (m_Lock)
                 try
                 {
                     RegistryKey rk = Registry.CurrentUser.OpenSubKey("Software",true);
