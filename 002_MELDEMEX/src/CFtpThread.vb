@@ -106,6 +106,9 @@ Partial Public Class CFtpThread
         m_State = StateConstants.IDLE
         m_FtpSession = New CFtpLibrary2.FtpClient.CFtpTransferThread
         m_Panel = ThreadPnl
+        ' The panel's window is made here, on the UI thread, so that the workers' Invoke calls run there
+        ' (Mono would make it on the first worker thread, and Invokes from a later worker would hang).
+        Dim PanelWindow As IntPtr = ThreadPnl.Handle
         UpdateTimeoutValues()
 
         ' The panel's context menu holds the "Cancel thread" entry, which calls
@@ -798,7 +801,8 @@ Partial Public Class CFtpThread
 
             ' m_State is set to IDLE before IdleProc, so State already reads IDLE during the idle
             ' countdown. The countdown runs on this worker thread.
-            If prsuccess = True Or m_FailureRetry >= m_MaxAttempts Then
+            ' An item that Abort (Cancel thread) took away ends it too: under Mono the thread runs on.
+            If prsuccess = True Or m_FailureRetry >= m_MaxAttempts Or m_ListItem Is Nothing Then
                 m_ListItem = Nothing
                 m_State = StateConstants.IDLE
                 Call IdleProc()

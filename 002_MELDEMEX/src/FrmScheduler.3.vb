@@ -93,6 +93,11 @@ Partial Public Class FrmScheduler
     ''' </summary>
     Private Sub ProcessQueue()
         While True
+            ' Each round refreshes the counters too: workers that went idle, their speeds.
+            Try
+                BeginInvoke(New MethodInvoker(AddressOf UpdateStatus))
+            Catch ex As InvalidOperationException
+            End Try
             If Not TBBIdle.Pushed Then
                 For i As Integer = 0 To CInt(UDThreads.Value) - 1
                     If LVQueue.Items.Count > 0 And m_FtpThreads(i).State = CFtpThread.StateConstants.IDLE Then m_FtpThreads(i).CheckForFiles()

@@ -253,4 +253,130 @@ Public Class TransferTests
                            Assert.Equal(Data, File.ReadAllBytes(Path.Combine(Remote, "s.bin")))
                        End Sub)
     End Sub
+
+    ''' <summary>Two transfers in one window: a folder goes up, then comes back down by Remote > Download.</summary>
+    <Fact>
+    Public Sub FolderUploadThenDownloadInOneWindow()
+        Dim Data() As Byte = Bytes(50000, 3)
+        Directory.CreateDirectory(Path.Combine(Local, "fold", "sub"))
+        File.WriteAllBytes(Path.Combine(Local, "fold", "a.bin"), Data)
+        File.WriteAllText(Path.Combine(Local, "fold", "sub", "b.txt"), "bee")
+        Site("i6ftp", "/issue6")
+        ' Passive: pyftpdlib 1.5.7 stops reading a session whose socket reuses the fd of another
+        ' session's finished active (PORT) data connection when that session sends its next PORT.
+        WithSetting("PASV", "VALUE", "1", Sub() WithMainWindow(Sub(Frm)
+                           Connect(Frm, "i6ftp")
+                           SelectLocal(Frm, "fold")
+                           Member(Frm, "MILocalUpload").PerformClick()
+                           WaitRows(Frm, "LvUploads", 2)
+                           Directory.Delete(Path.Combine(Local, "fold"), True)
+                           SelectRemote(Frm, "fold")
+                           Member(Frm, "MIRemoteDownload").PerformClick()
+                           WaitRows(Frm, "LVDownloads", 2)
+                           Assert.Equal(Data, File.ReadAllBytes(Path.Combine(Local, "fold", "a.bin")))
+                           Assert.Equal("bee", File.ReadAllText(Path.Combine(Local, "fold", "sub", "b.txt")))
+                       End Sub))
+    End Sub
+
+    ''' <summary>The toolbar's Download on a remote folder queues its files, which come down; the threads label then shows none running.</summary>
+    <Fact>
+    Public Sub ToolbarDownloadsRemoteFolder()
+        Directory.CreateDirectory(Path.Combine(FtpRoot, "rdir", "s"))
+        Dim Data() As Byte = Bytes(30000, 7)
+        File.WriteAllBytes(Path.Combine(FtpRoot, "rdir", "s", "y.bin"), Data)
+        File.WriteAllText(Path.Combine(FtpRoot, "rdir", "x.txt"), "ex")
+        Site("i6ftp", "/issue6")
+        WithMainWindow(Sub(Frm)
+                           Connect(Frm, "i6ftp")
+                           SelectRemote(Frm, "rdir")
+                           Invoke(Frm, "TBScheduler_ButtonClick", Member(Frm, "TBScheduler"), New ToolBarButtonClickEventArgs(Member(Frm, "TBBDownload")))
+                           WaitRows(Frm, "LVDownloads", 2)
+                           Assert.Equal(Data, File.ReadAllBytes(Path.Combine(Local, "rdir", "s", "y.bin")))
+                           Assert.Equal("ex", File.ReadAllText(Path.Combine(Local, "rdir", "x.txt")))
+                           WaitFor(Function() CStr(Member(Frm, "LblThreadsStatus").Text).StartsWith("0 Threads running"))
+                       End Sub)
+    End Sub
+
+    ''' <summary>A download over SFTP is listed in the Downloads tab.</summary>
+    <Fact>
+    Public Sub SftpDownload()
+        Dim Remote As String = "/home/meldetest/issue6a"
+        If Directory.Exists(Remote) Then Directory.Delete(Remote, True)
+        Directory.CreateDirectory(Remote)
+        Dim Data() As Byte = Bytes(40000, 8)
+        File.WriteAllBytes(Path.Combine(Remote, "sd.bin"), Data)
+        Site("i6sftp", Remote, Sftp:=True)
+        WithMainWindow(Sub(Frm)
+                           Connect(Frm, "i6sftp")
+                           CType(Member(Frm, "LvRemote"), ListView).Items.Add("sd.bin", 3).SubItems.Add("40000")
+                           SelectRemote(Frm, "sd.bin")
+                           Member(Frm, "MIRemoteDownload").PerformClick()
+                           WaitRows(Frm, "LVDownloads", 1)
+                           Assert.Equal(Data, File.ReadAllBytes(Path.Combine(Local, "sd.bin")))
+                       End Sub)
+    End Sub
+
+    ''' <summary>A failed download, resubmitted once its file is there, comes down.</summary>
+    <Fact>
+    Public Sub ResubmittedFailureIsDownloaded()
+        Site("i6ftp", "/issue6")
+        WithMainWindow(Sub(Frm)
+                           Connect(Frm, "i6ftp")
+                           SelectRemote(Frm, "later.txt")
+                           Member(Frm, "MIRemoteDownload").PerformClick()
+                           WaitRows(Frm, "LvFailures", 1)
+                           File.WriteAllText(Path.Combine(FtpRoot, "later.txt"), "now here")
+                           Invoke(Frm, "TBFailures_ButtonClick", Member(Frm, "TBFailures"), New ToolBarButtonClickEventArgs(Member(Frm, "TBBResubmit")))
+                           WaitRows(Frm, "LVDownloads", 1)
+                           Assert.Equal("now here", File.ReadAllText(Path.Combine(Local, "later.txt")))
+                       End Sub)
+    End Sub
+
+    ''' <summary>The thread panel's "Cancel thread" stops that worker's download: no row, the file stays partial.</summary>
+    <Fact>
+    Public Sub CancelThreadStopsDownload()
+        File.WriteAllBytes(Path.Combine(FtpRoot, "big.bin"), Bytes(8000000, 9))
+        Site("i6ftp", "/issue6")
+        WithMainWindow(Sub(Frm)
+                           Connect(Frm, "i6ftp")
+                           SelectRemote(Frm, "big.bin")
+                           Member(Frm, "MIRemoteDownload").PerformClick()
+                           Dim Target As String = Path.Combine(Local, "big.bin")
+                           WaitFor(Function() File.Exists(Target) AndAlso New FileInfo(Target).Length > 0)
+                           Dim Worker As Object = CType(Member(Frm, "m_FtpThreads"), Object())(0)
+                           CType(Member(Worker, "CMIThrd"), MenuItem).PerformClick()
+                           WaitFor(Function() Worker.State = CFtpThread.StateConstants.IDLE)
+                           Threading.Thread.Sleep(3000)
+                           Application.DoEvents()
+                           Assert.True(New FileInfo(Target).Length < 8000000)
+                           Assert.Equal(0, Rows(Frm, "LVDownloads") + Rows(Frm, "LvFailures") + Rows(Frm, "LVQueue"))
+                       End Sub)
+    End Sub
+
+    ''' <summary>The existing-file actions Overwrite (2) and Rename (1) on download.</summary>
+    <Fact>
+    Public Sub DownloadOverwritesOrRenames()
+        Dim Data() As Byte = Bytes(20000, 10)
+        File.WriteAllBytes(Path.Combine(FtpRoot, "ow.bin"), Data)
+        File.WriteAllBytes(Path.Combine(Local, "ow.bin"), Bytes(30000, 11))
+        Site("i6ftp", "/issue6")
+        WithSetting("PASV", "VALUE", "1", Sub() WithMainWindow(Sub(Frm)
+                           Connect(Frm, "i6ftp")
+                           WithSetting("TRANSFERACTION", "VALUE", "2", Sub()
+                               SelectRemote(Frm, "ow.bin")
+                               Member(Frm, "MIRemoteDownload").PerformClick()
+                               WaitRows(Frm, "LVDownloads", 1)
+                           End Sub)
+                           Assert.Equal(Data, File.ReadAllBytes(Path.Combine(Local, "ow.bin")))
+                           File.WriteAllBytes(Path.Combine(Local, "ow.bin"), New Byte(9) {})
+                           WithSetting("TRANSFERACTION", "VALUE", "1", Sub()
+                               Member(Frm, "MIClearList").PerformClick()
+                               SelectRemote(Frm, "ow.bin")
+                               Member(Frm, "MIRemoteDownload").PerformClick()
+                               WaitRows(Frm, "LVDownloads", 1)
+                           End Sub)
+                           Assert.Equal(Data, File.ReadAllBytes(Path.Combine(Local, "ow(1).bin")))
+                           Assert.Equal(New Byte(9) {}, File.ReadAllBytes(Path.Combine(Local, "ow.bin")))
+                       End Sub))
+    End Sub
 End Class
