@@ -5,7 +5,13 @@ up() { (echo > /dev/tcp/127.0.0.1/$1) 2>/dev/null; }
 wait_up() { for _ in $(seq 50); do up $1 && return 0; sleep 0.2; done; echo "server on port $1 did not start" >&2; }
 mkdir -p /tmp/meldemex-ftp
 if ! up 2121; then
-  nohup /usr/bin/python3 -m pyftpdlib -i 127.0.0.1 -p 2121 -w -d /tmp/meldemex-ftp -u meldetest -P meldepass > /tmp/meldemex-ftp.log 2>&1 &
+  # pyftpdlib 1.5.7 keeps a session's finished active (PORT) connector and closes it at the next PORT, unregistering
+  # the fd that another session's socket may have taken since: that session is never read again. Drop it once connected.
+  nohup /usr/bin/python3 -c 'import pyftpdlib.handlers as h, pyftpdlib.__main__ as m
+c = h.ActiveDTP.handle_connect
+def connected(self): c(self); self.cmd_channel._dtp_connector = None
+h.ActiveDTP.handle_connect = connected
+m.main()' -i 127.0.0.1 -p 2121 -w -d /tmp/meldemex-ftp -u meldetest -P meldepass > /tmp/meldemex-ftp.log 2>&1 &
   wait_up 2121
 fi
 if ! up 2222; then

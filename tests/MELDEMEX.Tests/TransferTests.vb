@@ -262,8 +262,8 @@ Public Class TransferTests
         File.WriteAllBytes(Path.Combine(Local, "fold", "a.bin"), Data)
         File.WriteAllText(Path.Combine(Local, "fold", "sub", "b.txt"), "bee")
         Site("i6ftp", "/issue6")
-        ' Passive: pyftpdlib 1.5.7 stops reading a session whose socket reuses the fd of another
-        ' session's finished active (PORT) data connection when that session sends its next PORT.
+        ' In passive mode: a pyftpdlib 1.5.7 started otherwise than by tests/servers.sh loses sessions in
+        ' active mode (see there) when several connections transfer at once.
         WithSetting("PASV", "VALUE", "1", Sub() WithMainWindow(Sub(Frm)
                            Connect(Frm, "i6ftp")
                            SelectLocal(Frm, "fold")
