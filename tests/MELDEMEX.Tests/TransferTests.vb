@@ -308,7 +308,6 @@ Public Class TransferTests
         Site("i6sftp", Remote, Sftp:=True)
         WithMainWindow(Sub(Frm)
                            Connect(Frm, "i6sftp")
-                           CType(Member(Frm, "LvRemote"), ListView).Items.Add("sd.bin", 3).SubItems.Add("40000")
                            SelectRemote(Frm, "sd.bin")
                            Member(Frm, "MIRemoteDownload").PerformClick()
                            WaitRows(Frm, "LVDownloads", 1)
