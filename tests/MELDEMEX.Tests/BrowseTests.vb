@@ -121,7 +121,7 @@ Public Class BrowseTests
                            Assert.Contains("i5", CStr(Member(Frm, "CmbRemote").Text))
                            Assert.Equal("Total: 1 Folder(s) and 1 File(s) with 5 bytes", Member(Frm, "sbRemote").Panels(0).Text)
                            Assert.True(Member(Frm, "MIRemoteCreateDirectory").Enabled)
-                           Assert.True(Member(Frm, "TBBServerInfo").Enabled)
+                           WaitFor(Function() Member(Frm, "TBBServerInfo").Enabled)
                            WaitFor(Function() Not Member(Frm, "TBBDisconnect").Enabled AndAlso Not Member(Lv, "m_isConnected"), 30)
                        End Sub)
     End Sub
