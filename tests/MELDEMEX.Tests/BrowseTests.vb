@@ -173,6 +173,23 @@ Public Class BrowseTests
                           WaitFor(Function() Not Member(Lv, "m_isConnected"), 30)
                       End Sub)
     End Sub
+    ''' <summary>Quick Connect without a port is FTP on port 21.</summary>
+    <Fact>
+    Public Sub QuickConnectWithoutPortIsFtp()
+        FtpFolder()
+        WithMainWindow(Sub(Frm)
+                           Dim Lv = Member(Frm, "LvRemote")
+                           Member(Frm, "TxtUsername").Text = "meldetest"
+                           Member(Frm, "TxtAddress").Text = "127.0.0.1"
+                           Member(Frm, "TxtPassword").Text = "meldepass"
+                           Member(Frm, "BtnQC").PerformClick()
+                           Dim Qc As String = Lv.GetBookMark()
+                           Assert.Equal("21", GetSetting("CFTP", Qc, "PORT"))
+                           Assert.Equal("0", GetSetting("CFTP", Qc, "SERVERTYPE"))
+                           WaitFor(Function() CInt(Lv.State) = 1 AndAlso Lv.Enabled AndAlso Not Row(Lv, "i5") Is Nothing, 40)
+                           Assert.Equal("/i5/", Row(Lv, "i5").Tag)
+                       End Sub)
+    End Sub
     ''' <summary>Remote menu: Create Directory, Refresh, Rename (an empty name is refused), Delete; Disconnect.</summary>
     <Fact>
     Public Sub RemoteMenuCreatesRenamesDeletesAndDisconnects()
