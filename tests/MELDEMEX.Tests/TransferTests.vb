@@ -52,6 +52,7 @@ Public Class TransferTests
     ''' </summary>
     Private Shared Sub SelectRemote(ByVal Frm As FrmScheduler, ByVal ParamArray Names() As String)
         Dim Remote As ListView = Member(Frm, "LvRemote")
+        WaitFor(Function() Member(Remote, "m_State") = 1) ' a listing under way (the refresh after an upload) is done
         Remote.SelectedItems.Clear()
         For Each N As String In Names
             Dim Item As ListViewItem = Nothing
@@ -235,15 +236,16 @@ Public Class TransferTests
                        End Sub)
     End Sub
 
-    ''' <summary>An upload over SFTP.</summary>
+    ''' <summary>One transfer each way over SFTP, in one window: the upload, then the download in the Downloads tab.</summary>
     <Fact>
-    Public Sub SftpUpload()
+    Public Sub SftpUploadAndDownload()
         Dim Remote As String = "/home/meldetest/issue6"
         If Directory.Exists(Remote) Then Directory.Delete(Remote, True)
         Directory.CreateDirectory(Remote)
         Process.Start("chown", "meldetest " & Remote).WaitForExit()
-        Dim Data() As Byte = Bytes(40000, 4)
+        Dim Data() As Byte = Bytes(40000, 4), Back() As Byte = Bytes(40000, 8)
         File.WriteAllBytes(Path.Combine(Local, "s.bin"), Data)
+        File.WriteAllBytes(Path.Combine(Remote, "sd.bin"), Back)
         Site("i6sftp", Remote, Sftp:=True)
         WithMainWindow(Sub(Frm)
                            Connect(Frm, "i6sftp")
@@ -251,6 +253,10 @@ Public Class TransferTests
                            Member(Frm, "MILocalUpload").PerformClick()
                            WaitRows(Frm, "LvUploads", 1)
                            Assert.Equal(Data, File.ReadAllBytes(Path.Combine(Remote, "s.bin")))
+                           SelectRemote(Frm, "sd.bin")
+                           Member(Frm, "MIRemoteDownload").PerformClick()
+                           WaitRows(Frm, "LVDownloads", 1)
+                           Assert.Equal(Back, File.ReadAllBytes(Path.Combine(Local, "sd.bin")))
                        End Sub)
     End Sub
 
@@ -294,24 +300,6 @@ Public Class TransferTests
                            Assert.Equal(Data, File.ReadAllBytes(Path.Combine(Local, "rdir", "s", "y.bin")))
                            Assert.Equal("ex", File.ReadAllText(Path.Combine(Local, "rdir", "x.txt")))
                            WaitFor(Function() CStr(Member(Frm, "LblThreadsStatus").Text).StartsWith("0 Threads running"))
-                       End Sub)
-    End Sub
-
-    ''' <summary>A download over SFTP is listed in the Downloads tab.</summary>
-    <Fact>
-    Public Sub SftpDownload()
-        Dim Remote As String = "/home/meldetest/issue6a"
-        If Directory.Exists(Remote) Then Directory.Delete(Remote, True)
-        Directory.CreateDirectory(Remote)
-        Dim Data() As Byte = Bytes(40000, 8)
-        File.WriteAllBytes(Path.Combine(Remote, "sd.bin"), Data)
-        Site("i6sftp", Remote, Sftp:=True)
-        WithMainWindow(Sub(Frm)
-                           Connect(Frm, "i6sftp")
-                           SelectRemote(Frm, "sd.bin")
-                           Member(Frm, "MIRemoteDownload").PerformClick()
-                           WaitRows(Frm, "LVDownloads", 1)
-                           Assert.Equal(Data, File.ReadAllBytes(Path.Combine(Local, "sd.bin")))
                        End Sub)
     End Sub
 
