@@ -303,6 +303,35 @@ Public Class TransferTests
                        End Sub)
     End Sub
 
+    ''' <summary>The toolbar's Upload, and dragging between the panes: local onto remote uploads, remote onto local downloads.</summary>
+    <Fact>
+    Public Sub ToolbarUploadAndDragsBetweenPanes()
+        File.WriteAllText(Path.Combine(Local, "tb.txt"), "toolbar")
+        File.WriteAllText(Path.Combine(Local, "dr.txt"), "dragged up")
+        File.WriteAllText(Path.Combine(FtpRoot, "dd.txt"), "dragged down")
+        Site("i6ftp", "/issue6")
+        WithMainWindow(Sub(Frm)
+                           Connect(Frm, "i6ftp")
+                           SelectLocal(Frm, "tb.txt")
+                           Invoke(Frm, "TBScheduler_ButtonClick", Member(Frm, "TBScheduler"), New ToolBarButtonClickEventArgs(Member(Frm, "TBBUpload")))
+                           WaitRows(Frm, "LvUploads", 1)
+                           SelectLocal(Frm, "dr.txt")
+                           Dim Drop = Sub(Target As String, From As String)
+                                          Dim Lv As ListView = Member(Frm, Target), At As Drawing.Point = Lv.PointToScreen(New Drawing.Point(5, 5))
+                                          Dim Data As New DataObject(New CDragDropData With {.ListviewName = CType(Member(Frm, From), ListView).Name})
+                                          Invoke(Frm, "ListViewDragDrop", Lv, New DragEventArgs(Data, 0, At.X, At.Y, DragDropEffects.Copy, DragDropEffects.Copy))
+                                      End Sub
+                           Drop("LvRemote", "LvLocal")
+                           WaitRows(Frm, "LvUploads", 2)
+                           SelectRemote(Frm, "dd.txt")
+                           Drop("LvLocal", "LvRemote")
+                           WaitRows(Frm, "LVDownloads", 1)
+                       End Sub)
+        Assert.Equal("toolbar", File.ReadAllText(Path.Combine(FtpRoot, "tb.txt")))
+        Assert.Equal("dragged up", File.ReadAllText(Path.Combine(FtpRoot, "dr.txt")))
+        Assert.Equal("dragged down", File.ReadAllText(Path.Combine(Local, "dd.txt")))
+    End Sub
+
     ''' <summary>A failed download, resubmitted once its file is there, comes down.</summary>
     <Fact>
     Public Sub ResubmittedFailureIsDownloaded()
