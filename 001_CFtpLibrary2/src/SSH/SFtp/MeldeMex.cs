@@ -426,17 +426,13 @@ namespace CFtpLibrary2.SSH.SFtp
             m_IsTransferring = true;
             bool success = false;
             string okStateMessage = "Download completed successfully on " + m_FtpDetails.Host + " [" + fullRemoteFilePath + "]";
-            string snapWarning = "Could not update the snapshot.";
             string remotePath = AbsolutePath(fullRemoteFilePath);
             int lastSlash = remotePath.LastIndexOf("/");
             string remoteDir = lastSlash <= 0 ? "/" : remotePath.Substring(0, lastSlash);
             string filename = remotePath.Substring(lastSlash + 1);
             try
             {
-                if (!CFtpSnapShot.UpdateSnapShotTempFile(m_FtpDetails.Bookmark, remoteDir, filename, false, "DownloadFile", "SFTP"))
-                {
-                    CFtpLog.LogMessageSnap(snapWarning, "DownloadFile");
-                }
+                UpdateSnapShot(remoteDir, filename, false, "DownloadFile");
                 string localFile = Path.Combine(FullLocalDirectoryPath, filename);
                 long start = 0;
                 if (action == FtpTransferAction.Resume && File.Exists(localFile))
@@ -471,19 +467,7 @@ namespace CFtpLibrary2.SSH.SFtp
             {
                 CFtpLog.LogMessage(e.Message + " " + fullRemoteFilePath, "DownloadFile in SFTP");
             }
-            if (success)
-            {
-                if (!CFtpSnapShot.UpdateSnapShotTempFile(m_FtpDetails.Bookmark, remoteDir, filename, true, "DownloadFile", "SFTP"))
-                {
-                    CFtpLog.LogMessageSnap(snapWarning, "DownloadFile");
-                }
-            }
-            else
-            {
-                RaiseErrorOccuredEvent("Download failed on " + m_FtpDetails.Host + " [" + fullRemoteFilePath + "]");
-                okStateMessage = "";
-            }
-            return EndTransfer(success, okStateMessage);
+            return EndTransfer(success, okStateMessage, "Download failed on " + m_FtpDetails.Host + " [" + fullRemoteFilePath + "]", remoteDir, filename, "DownloadFile");
         }
 
         public bool UploadFile(string FullLocalFilePath, string FullRemoteDirectoryPath)
@@ -492,14 +476,10 @@ namespace CFtpLibrary2.SSH.SFtp
             m_IsTransferring = true;
             bool success = false;
             string okStateMessage = "Upload completed successfully on " + m_FtpDetails.Host + " [" + FullLocalFilePath + "]";
-            string snapWarning = "Could not update the snapshot.";
             string filename = FullLocalFilePath.Substring(FullLocalFilePath.LastIndexOfAny(new char[] { '\\', '/' }) + 1);
             try
             {
-                if (!CFtpSnapShot.UpdateSnapShotTempFile(m_FtpDetails.Bookmark, FullRemoteDirectoryPath, filename, false, "UploadFile", "SFTP"))
-                {
-                    CFtpLog.LogMessageSnap(snapWarning, "Uploadfile");
-                }
+                UpdateSnapShot(FullRemoteDirectoryPath, filename, false, "UploadFile");
                 string remoteDir = AbsolutePath(FullRemoteDirectoryPath).TrimEnd('/');
                 CreateRemotePath(remoteDir);
                 string remoteFile = remoteDir + "/" + filename;
@@ -517,23 +497,30 @@ namespace CFtpLibrary2.SSH.SFtp
             {
                 CFtpLog.LogMessage(e.Message, "UploadFile in SFTP (" + m_FtpDetails.Host + ") Filename=" + filename);
             }
+            return EndTransfer(success, okStateMessage, "Upload failed on " + m_FtpDetails.Host + " [" + FullLocalFilePath + "]", FullRemoteDirectoryPath, filename, "UploadFile");
+        }
+
+        /// <summary>Marks a file in the site's snapshot temp file: before the transfer (done false) and after it.</summary>
+        private void UpdateSnapShot(string remoteDir, string filename, bool done, string source)
+        {
+            if (!CFtpSnapShot.UpdateSnapShotTempFile(m_FtpDetails.Bookmark, remoteDir, filename, done, source, "SFTP"))
+            {
+                CFtpLog.LogMessageSnap("Could not update the snapshot.", source);
+            }
+        }
+
+        /// <summary>Ends a transfer: the snapshot when it succeeded, else the error; then the state and the connection.</summary>
+        private bool EndTransfer(bool success, string okStateMessage, string failure, string remoteDir, string filename, string source)
+        {
             if (success)
             {
-                if (!CFtpSnapShot.UpdateSnapShotTempFile(m_FtpDetails.Bookmark, FullRemoteDirectoryPath, filename, true, "Uploadfile", "SFTP"))
-                {
-                    CFtpLog.LogMessageSnap(snapWarning, "Uploadfile");
-                }
+                UpdateSnapShot(remoteDir, filename, true, source);
             }
             else
             {
-                RaiseErrorOccuredEvent("Upload failed on " + m_FtpDetails.Host + " [" + FullLocalFilePath + "]");
+                RaiseErrorOccuredEvent(failure);
                 okStateMessage = "";
             }
-            return EndTransfer(success, okStateMessage);
-        }
-
-        private bool EndTransfer(bool success, string okStateMessage)
-        {
             m_IsTransferring = false;
             RaiseStateChangedEvent(CFtpStateChangedEventArgs.StateConstants.IDLE, okStateMessage);
             if (m_Client == null || !m_Client.IsConnected)
