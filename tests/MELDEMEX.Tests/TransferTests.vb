@@ -236,16 +236,20 @@ Public Class TransferTests
                        End Sub)
     End Sub
 
-    ''' <summary>One transfer each way over SFTP, in one window: the upload, then the download in the Downloads tab.</summary>
+    ''' <summary>
+    ''' Transfers each way over SFTP, in one window: the upload, then two downloads of a few MB at once
+    ''' in the Downloads tab (a stalled read fails it).
+    ''' </summary>
     <Fact>
     Public Sub SftpUploadAndDownload()
         Dim Remote As String = "/home/meldetest/issue6"
         If Directory.Exists(Remote) Then Directory.Delete(Remote, True)
         Directory.CreateDirectory(Remote)
         Process.Start("chown", "meldetest " & Remote).WaitForExit()
-        Dim Data() As Byte = Bytes(40000, 4), Back() As Byte = Bytes(40000, 8)
+        Dim Data() As Byte = Bytes(40000, 4), Back() As Byte = Bytes(3000000, 8), Back2() As Byte = Bytes(3000000, 9)
         File.WriteAllBytes(Path.Combine(Local, "s.bin"), Data)
         File.WriteAllBytes(Path.Combine(Remote, "sd.bin"), Back)
+        File.WriteAllBytes(Path.Combine(Remote, "sd2.bin"), Back2)
         Site("i6sftp", Remote, Sftp:=True)
         WithMainWindow(Sub(Frm)
                            Connect(Frm, "i6sftp")
@@ -253,10 +257,11 @@ Public Class TransferTests
                            Member(Frm, "MILocalUpload").PerformClick()
                            WaitRows(Frm, "LvUploads", 1)
                            Assert.Equal(Data, File.ReadAllBytes(Path.Combine(Remote, "s.bin")))
-                           SelectRemote(Frm, "sd.bin")
+                           SelectRemote(Frm, "sd.bin", "sd2.bin")
                            Member(Frm, "MIRemoteDownload").PerformClick()
-                           WaitRows(Frm, "LVDownloads", 1)
+                           WaitRows(Frm, "LVDownloads", 2)
                            Assert.Equal(Back, File.ReadAllBytes(Path.Combine(Local, "sd.bin")))
+                           Assert.Equal(Back2, File.ReadAllBytes(Path.Combine(Local, "sd2.bin")))
                        End Sub)
     End Sub
 
