@@ -19,6 +19,9 @@ Partial Public Class FrmScheduler
             m_FileName = "Schedule.dat"
             SetMenuItemState(False)
             LoadItems()
+            ' The Threads tab is selected first, so that PnlThread has its window before the panels' windows are made
+            ' under it (LvRemote.Initilize, CFtpThread.New); Mono never moves a window made before its parent's.
+            TCScheduler.SelectedIndex = 1
             m_FtpThreadMainPanel = New CFtpPanel
             m_FtpThreadMainPanel.Dock = DockStyle.Top
             m_FtpThreadMainPanel.Visible = False
@@ -78,7 +81,6 @@ Partial Public Class FrmScheduler
 
             End If
             UpdateStatus()
-            TCScheduler.SelectedIndex = 1
 
             Internet.Start()
 

@@ -353,23 +353,39 @@ Public Class TransferTests
                        End Sub)
     End Sub
 
-    ''' <summary>The thread panel's "Cancel thread" stops that worker's download: no row, the file stays partial.</summary>
+    ''' <summary>
+    ''' The Threads tab shows "(Main)" and the busy worker's panel; a right-click on that panel (xdotool, where the
+    ''' screen shows it) > "Cancel thread" stops its download: no row, the file stays partial. The test FTP server is
+    ''' held (SIGSTOP) meanwhile, so that the download is still under way.
+    ''' </summary>
     <Fact>
     Public Sub CancelThreadStopsDownload()
-        File.WriteAllBytes(Path.Combine(FtpRoot, "big.bin"), Bytes(8000000, 9))
+        File.WriteAllBytes(Path.Combine(FtpRoot, "big.bin"), Bytes(64000000, 9))
         Site("i6ftp", "/issue6")
         WithMainWindow(Sub(Frm)
                            Connect(Frm, "i6ftp")
+                           Dim Threads As Control = Member(Frm, "PnlThread")
+                           Dim Shown As Drawing.Rectangle = Threads.RectangleToScreen(Threads.ClientRectangle)
+                           Assert.True(Shown.Contains(CType(Member(Frm, "m_FtpThreadMainPanel"), Control).PointToScreen(New Drawing.Point(1, 1))))
                            SelectRemote(Frm, "big.bin")
                            Member(Frm, "MIRemoteDownload").PerformClick()
                            Dim Target As String = Path.Combine(Local, "big.bin")
                            WaitFor(Function() File.Exists(Target) AndAlso New FileInfo(Target).Length > 0)
+                           Process.Start("pkill", "-STOP -f -- ""-p 2121 -w""").WaitForExit()
                            Dim Worker As Object = CType(Member(Frm, "m_FtpThreads"), Object())(0)
-                           CType(Member(Worker, "CMIThrd"), MenuItem).PerformClick()
+                           Dim Panel As Control = Member(Worker, "m_Panel")
+                           Try
+                               Assert.True(Panel.Visible)
+                               Dim At As Drawing.Point = Panel.PointToScreen(New Drawing.Point(Panel.Width \ 2, Panel.Height \ 2))
+                               Process.Start("xdotool", String.Format("mousemove {0} {1} click 3 sleep 0.5 mousemove {2} {3} click 1", At.X, At.Y, At.X + 40, At.Y + 10))
+                               WaitFor(Function() Not Panel.Visible)
+                           Finally
+                               Process.Start("pkill", "-CONT -f -- ""-p 2121 -w""").WaitForExit()
+                           End Try
                            WaitFor(Function() Worker.State = CFtpThread.StateConstants.IDLE)
                            Threading.Thread.Sleep(3000)
                            Application.DoEvents()
-                           Assert.True(New FileInfo(Target).Length < 8000000)
+                           Assert.True(New FileInfo(Target).Length < 64000000)
                            Assert.Equal(0, Rows(Frm, "LVDownloads") + Rows(Frm, "LvFailures") + Rows(Frm, "LVQueue"))
                        End Sub)
     End Sub
