@@ -75,7 +75,7 @@ Public MustInherit Class CBookmarks
                     Site.Encrypt = CBool(GetSetting("CFTP", lstr_bookmark, "ENCRYPT", "False"))
                     Site.Decrypt = CBool(GetSetting("CFTP", lstr_bookmark, "DECRYPT", "False"))
                     Site.EncOrDecPass = GetSetting("CFTP", lstr_bookmark, "ENCORDECPASS", "")
-                    If Site.EncOrDecPass <> "" Then CBookmarkSite.EncOrDecObj.DecryptString(Site.EncOrDecPass, "<encryption-key>")
+                    If Site.EncOrDecPass <> "" Then Site.EncOrDecPass = CBookmarkSite.EncOrDecObj.DecryptString(Site.EncOrDecPass, "<encryption-key>")
                     Site.IsAnonymous = GetSetting("CFTP", lstr_bookmark, "ISANONYMOUS", "False")
                     Site.Comments = GetSetting("CFTP", lstr_bookmark, "COMMENTS", "")
                     Dir.AddSite(Site)

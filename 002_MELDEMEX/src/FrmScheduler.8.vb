@@ -529,7 +529,8 @@ Partial Public Class FrmScheduler
 
     Private Sub TBFailures_ButtonClick(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolBarButtonClickEventArgs) Handles TBFailures.ButtonClick
         If e.Button Is TBBResubmit Then
-            For Each Item As ListViewItem In LvFailures.Items
+            ' A copy: each Remove shifts the rows of LvFailures.Items, whose loop then passes every other row.
+            For Each Item As ListViewItem In New ArrayList(LvFailures.Items)
                 Item.Remove()
                 If Not m_LvFindItem.FindItem(Item, LVQueue) Then LVQueue.Items.Add(Item)
             Next

@@ -234,6 +234,8 @@ Partial Public Class FrmScheduler
                         CmbLocal.Items.RemoveAt(a)
                     Next
                 End If
+                ' The found entry is selected, as a new one is below.
+                CmbLocal.SelectedIndex = CmbLocal.Items.IndexOf(LblLocalTop.Text)
             Else
                 ' A path not yet in the list is appended and selected, becoming the deepest entry.
                 CmbLocal.Items.Add(LblLocalTop.Text)

@@ -23,6 +23,8 @@ Partial Class options
 	Friend WithEvents txtUploadLog As System.Windows.Forms.TextBox
 	Friend WithEvents lDownloadLog As System.Windows.Forms.Label
 	Friend WithEvents txtDownloadLog As System.Windows.Forms.TextBox
+	Friend WithEvents BtnDownloadPath As System.Windows.Forms.Button
+	Friend WithEvents BtnTMUpload As System.Windows.Forms.Button
 	Friend WithEvents chkDownload As System.Windows.Forms.CheckBox
 	Friend WithEvents chkUpload As System.Windows.Forms.CheckBox
 	Friend WithEvents SaveFileDialog1 As System.Windows.Forms.SaveFileDialog
@@ -100,6 +102,8 @@ Partial Class options
 		Me.txtUploadLog = New System.Windows.Forms.TextBox
 		Me.lDownloadLog = New System.Windows.Forms.Label
 		Me.txtDownloadLog = New System.Windows.Forms.TextBox
+		Me.BtnDownloadPath = New System.Windows.Forms.Button
+		Me.BtnTMUpload = New System.Windows.Forms.Button
 		Me.BtnOk = New System.Windows.Forms.Button
 		Me.BtnCancel = New System.Windows.Forms.Button
 		Me.SaveFileDialog1 = New System.Windows.Forms.SaveFileDialog
@@ -354,9 +358,17 @@ Partial Class options
 		Me.txtUploadLog.Location = New System.Drawing.Point(24, 139)
 		Me.txtUploadLog.Name = "txtUploadLog"
 		Me.txtUploadLog.ReadOnly = True
-		Me.txtUploadLog.Size = New System.Drawing.Size(328, 20)
+		Me.txtUploadLog.Size = New System.Drawing.Size(296, 20)
 		Me.txtUploadLog.TabIndex = 6
 		Me.txtUploadLog.Text = ""
+		'
+		'BtnTMUpload
+		'
+		Me.BtnTMUpload.Location = New System.Drawing.Point(324, 138)
+		Me.BtnTMUpload.Name = "BtnTMUpload"
+		Me.BtnTMUpload.Size = New System.Drawing.Size(28, 22)
+		Me.BtnTMUpload.TabIndex = 7
+		Me.BtnTMUpload.Text = "..."
 		'
 		'lDownloadLog
 		'
@@ -372,9 +384,17 @@ Partial Class options
 		Me.txtDownloadLog.Location = New System.Drawing.Point(24, 94)
 		Me.txtDownloadLog.Name = "txtDownloadLog"
 		Me.txtDownloadLog.ReadOnly = True
-		Me.txtDownloadLog.Size = New System.Drawing.Size(328, 20)
+		Me.txtDownloadLog.Size = New System.Drawing.Size(296, 20)
 		Me.txtDownloadLog.TabIndex = 3
 		Me.txtDownloadLog.Text = ""
+		'
+		'BtnDownloadPath
+		'
+		Me.BtnDownloadPath.Location = New System.Drawing.Point(324, 93)
+		Me.BtnDownloadPath.Name = "BtnDownloadPath"
+		Me.BtnDownloadPath.Size = New System.Drawing.Size(28, 22)
+		Me.BtnDownloadPath.TabIndex = 4
+		Me.BtnDownloadPath.Text = "..."
 		'
 		'BtnOk
 		'
@@ -629,6 +649,8 @@ Partial Class options
 		'GBLogSettings
 		'
 		Me.GBLogSettings.Controls.Add(Me.txtDownloadLog)
+		Me.GBLogSettings.Controls.Add(Me.BtnDownloadPath)
+		Me.GBLogSettings.Controls.Add(Me.BtnTMUpload)
 		Me.GBLogSettings.Controls.Add(Me.lDownloadLog)
 		Me.GBLogSettings.Controls.Add(Me.txtUploadLog)
 		Me.GBLogSettings.Controls.Add(Me.lUploadLog)

@@ -110,13 +110,13 @@ Public Class options
 		SaveSettingstoRegistry()
 	End Sub
 
-	Private Sub BtnDownloadPath_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+	Private Sub BtnDownloadPath_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnDownloadPath.Click
 		If SaveFileDialog1.ShowDialog() = DialogResult.OK Then
 			txtDownloadLog.Text = SaveFileDialog1.FileName
 		End If
 	End Sub
 
-	Private Sub BtnTMUpload_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+	Private Sub BtnTMUpload_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnTMUpload.Click
 		If SaveFileDialog1.ShowDialog() = DialogResult.OK Then
 			txtUploadLog.Text = SaveFileDialog1.FileName
 		End If

@@ -285,6 +285,7 @@ Public Class BrowseTests
                            Assert.Equal("f.txt", Names(LvL))
                            Invoke(Frm, "LvLocal_KeyUp", LvL, New KeyEventArgs(Keys.Back))
                            Assert.Equal(Local, CStr(LvL.Tag))
+                           Assert.Equal(Local, Cmb.Text) ' the path box shows the folder gone up to, found in its history
                            ' Picking a folder from the path history lists it again.
                            Cmb.SelectedIndex = Cmb.FindStringExact("/tmp")
                            Assert.Equal("/tmp", CStr(LvL.Tag))

@@ -12,7 +12,9 @@ Public Class OptionsTests
     <Fact>
     Public Sub OptionsAreSavedAndReachTheConnections()
         Dim Old As Object() = {CConnectionSettings.ConnectionTimeOut, CConnectionSettings.LoginAttempts, CConnectionSettings.DelayLoginRetry,
-                               CConnectionSettings.TrasferAction, CConnectionSettings.IsKeepAlive, CAdministratorSettings.NotifyFailures}
+                               CConnectionSettings.TrasferAction, CConnectionSettings.IsKeepAlive, CAdministratorSettings.NotifyFailures,
+                               CLogSettings.GetLog_Download(), CLogSettings.GetLog_Upload()}
+        Dim DownLog As String = Path.Combine(Path.GetTempPath(), "down.log"), UpLog As String = Path.Combine(Path.GetTempPath(), "up.log")
         CConnectionSettings.LoginAttempts = 5
         Try
             WithMainWindow(Sub(Frm)
@@ -23,6 +25,12 @@ Public Class OptionsTests
                                                         Member(O, "RBRename").Checked = True
                                                         Member(O, "ChkKeepAlive").Checked = Not CConnectionSettings.IsKeepAlive
                                                         Member(O, "ChkSendMail").Checked = True
+                                                        ' The log paths are set through their "..." buttons on the log settings page.
+                                                        Member(O, "OptionTree").SelectedNode = Member(O, "OptionTree").Nodes(0).Nodes(3)
+                                                        SiteTests.OnFileDialog(Member(O, "SaveFileDialog1"), DownLog, "Save As")
+                                                        Member(O, "BtnDownloadPath").PerformClick()
+                                                        SiteTests.OnFileDialog(Member(O, "SaveFileDialog1"), UpLog, "Save As")
+                                                        Member(O, "BtnTMUpload").PerformClick()
                                                         Member(O, "BtnOk").PerformClick()
                                                     End Sub)
                                Click(Frm, "MIOptions")
@@ -32,6 +40,7 @@ Public Class OptionsTests
                                Assert.Equal(1, CConnectionSettings.TrasferAction)
                                Assert.NotEqual(Old(4), CConnectionSettings.IsKeepAlive)
                                Assert.Equal(1, CAdministratorSettings.NotifyFailures)
+                               Assert.Equal({DownLog, UpLog}, {CLogSettings.GetLog_Download(), CLogSettings.GetLog_Upload()})
                                Dim Lv As Object = Member(Frm, "LvRemote")
                                Assert.Equal(7, Member(Lv, "m_TotalLoginRetries"))
                                Assert.Equal(77, Member(Lv, "m_ConTimeOut"))
@@ -40,6 +49,7 @@ Public Class OptionsTests
                                Assert.Equal(6, Member(Worker, "m_DelayLoginRetry"))
                                ' Cancel saves nothing.
                                OnDialog(Of options)(Sub(O)
+                                                        Assert.Equal({DownLog, UpLog}, {Member(O, "txtDownloadLog").Text, Member(O, "txtUploadLog").Text})
                                                         Member(O, "UDLoginAttempts").Value = 9
                                                         Member(O, "BtnCancel").PerformClick()
                                                     End Sub)
@@ -53,6 +63,7 @@ Public Class OptionsTests
             CConnectionSettings.TrasferAction = Old(3)
             CConnectionSettings.IsKeepAlive = Old(4)
             CAdministratorSettings.NotifyFailures = Old(5)
+            CLogSettings.SetLogs(Old(6), Old(7), CLogSettings.GetNoLog4Downlaod().ToString(), CLogSettings.GetNoLog4Upload().ToString())
         End Try
     End Sub
 

@@ -218,12 +218,15 @@ Public Class SiteTests
         End Try
     End Sub
 
-    ''' <summary>When the file dialog Dlg opens (a Mono form), types FileName into it and clicks Open/Save.</summary>
-    Friend Shared Sub OnFileDialog(ByVal Dlg As FileDialog, ByVal FileName As String)
+    ''' <summary>
+    ''' When the file dialog Dlg opens (a Mono form), types FileName into it and clicks Open/Save. Title is the
+    ''' form's title where Dlg sets none (Mono's "Save As").
+    ''' </summary>
+    Friend Shared Sub OnFileDialog(ByVal Dlg As FileDialog, ByVal FileName As String, Optional ByVal Title As String = Nothing)
         OnDialog(Of Form)(Sub(D)
                               CType(GetType(FileDialog).GetField("fileNameComboBox", Flags).GetValue(Dlg), ComboBox).Text = FileName
                               CType(GetType(FileDialog).GetField("openSaveButton", Flags).GetValue(Dlg), Button).PerformClick()
-                          End Sub, Dlg.Title)
+                          End Sub, If(Title, Dlg.Title))
     End Sub
 
     <Fact>
@@ -232,7 +235,8 @@ Public Class SiteTests
         RunSta(Sub()
                    File.Delete(FileName)
                    If GetSetting("CFTP", "i10site", "Type", "") = "" Then SaveSetting("CFTP", "Bookmarks", "Value", GetSetting("CFTP", "Bookmarks", "Value", "") & "i10site" & vbCrLf)
-                   For Each Pair As String() In New String()() {New String() {"Type", "1"}, New String() {"HOST", "127.0.0.1"}, New String() {"PORT", "2121"}, New String() {"USERNAME", "meldetest"}}
+                   For Each Pair As String() In New String()() {New String() {"Type", "1"}, New String() {"HOST", "127.0.0.1"}, New String() {"PORT", "2121"}, New String() {"USERNAME", "meldetest"},
+                                                                 New String() {"ENCORDECPASS", CBookmarkSite.EncOrDecObj.EncryptString("sitekey", "<encryption-key>")}}
                        SaveSetting("CFTP", "i10site", Pair(0), Pair(1))
                    Next
                    Dim O As New options
@@ -250,6 +254,8 @@ Public Class SiteTests
                        Member(F, "BtnImportBookmarks").PerformClick()
                        Assert.Equal({"127.0.0.1", "2121", "meldetest"}, {GetSetting("CFTP", "i10site", "HOST"), GetSetting("CFTP", "i10site", "PORT"), GetSetting("CFTP", "i10site", "USERNAME")})
                        Assert.Contains("i10site" & vbCrLf, GetSetting("CFTP", "Bookmarks", "Value"))
+                       ' The site's key comes back as CFtpThread decrypts it.
+                       Assert.Equal("sitekey", CBookmarkSite.EncOrDecObj.DecryptString(GetSetting("CFTP", "i10site", "ENCORDECPASS"), "<encryption-key>"))
                        F.SelectNode("i10site")
                        Assert.Equal("i10site", Member(F, "TvSites").SelectedNode.Text)
                    Finally

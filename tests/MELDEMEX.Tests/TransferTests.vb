@@ -337,19 +337,21 @@ Public Class TransferTests
         Assert.Equal("dragged down", File.ReadAllText(Path.Combine(Local, "dd.txt")))
     End Sub
 
-    ''' <summary>A failed download, resubmitted once its file is there, comes down.</summary>
+    ''' <summary>Failed downloads, resubmitted once their files are there, come down: every failed row.</summary>
     <Fact>
     Public Sub ResubmittedFailureIsDownloaded()
         Site("i6ftp", "/issue6")
         WithMainWindow(Sub(Frm)
                            Connect(Frm, "i6ftp")
-                           SelectRemote(Frm, "later.txt")
+                           SelectRemote(Frm, "later.txt", "later2.txt")
                            Member(Frm, "MIRemoteDownload").PerformClick()
-                           WaitRows(Frm, "LvFailures", 1)
+                           WaitRows(Frm, "LvFailures", 2)
                            File.WriteAllText(Path.Combine(FtpRoot, "later.txt"), "now here")
+                           File.WriteAllText(Path.Combine(FtpRoot, "later2.txt"), "here too")
                            Invoke(Frm, "TBFailures_ButtonClick", Member(Frm, "TBFailures"), New ToolBarButtonClickEventArgs(Member(Frm, "TBBResubmit")))
-                           WaitRows(Frm, "LVDownloads", 1)
+                           WaitRows(Frm, "LVDownloads", 2)
                            Assert.Equal("now here", File.ReadAllText(Path.Combine(Local, "later.txt")))
+                           Assert.Equal("here too", File.ReadAllText(Path.Combine(Local, "later2.txt")))
                        End Sub)
     End Sub
 
