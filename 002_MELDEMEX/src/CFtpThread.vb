@@ -1266,8 +1266,13 @@ Partial Public Class CFtpThread
     Public Sub CancelTransfer(ByVal Requeue As Boolean)
         Dim Item As ListViewItem = m_ListItem
         m_cancellingTranfer = True
-        ' Abort waits on the session, whose events Invoke the panel: it runs off the UI thread.
-        Dim Stopper As New Thread(AddressOf Abort)
+        ' Abort waits on the session, whose events Invoke the panel: it runs off the UI thread. The worker
+        ' is ended first, as its unwinding still reads replies on the session that Abort's ABOR would race.
+        Dim Worker As Thread = m_Thread
+        Dim Stopper As New Thread(Sub()
+                                      If Not Worker Is Nothing AndAlso Worker.IsAlive Then Worker.Abort() : Worker.Join()
+                                      Abort()
+                                  End Sub)
         Stopper.IsBackground = True
         Stopper.Start()
         If Requeue And Not Item Is Nothing Then AddItemToLv(Item)

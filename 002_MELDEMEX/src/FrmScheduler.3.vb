@@ -103,15 +103,16 @@ Partial Public Class FrmScheduler
                     If LVQueue.Items.Count > 0 And m_FtpThreads(i).State = CFtpThread.StateConstants.IDLE Then m_FtpThreads(i).CheckForFiles()
                 Next
             End If
-            Try
-                Threading.Thread.Sleep(1000)
-            Catch ex As Threading.ThreadInterruptedException
-            End Try
+            m_QueueWake.WaitOne(1000)
         End While
     End Sub
 
+    ' Set by WakeUpQueueThread. An event, not Thread.Interrupt, which would throw wherever the queue thread
+    ' waits next (an Invoke, a lock) and end the program.
+    Private m_QueueWake As New Threading.AutoResetEvent(False)
+
     Public Sub WakeUpQueueThread()
-        If Not m_QueueThread Is Nothing Then m_QueueThread.Interrupt()
+        m_QueueWake.Set()
     End Sub
 
     ''' <summary>

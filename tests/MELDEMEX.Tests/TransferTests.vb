@@ -358,7 +358,7 @@ Public Class TransferTests
     ''' <summary>
     ''' The Threads tab shows "(Main)" and the busy worker's panel; a right-click on that panel (xdotool, where the
     ''' screen shows it) > "Cancel thread" stops its download: no row, the file stays partial. The test FTP server is
-    ''' held (SIGSTOP) meanwhile, so that the download is still under way.
+    ''' held (SIGSTOP) until the click is taken, so that the download is still under way.
     ''' </summary>
     <Fact>
     Public Sub CancelThreadStopsDownload()
@@ -380,11 +380,11 @@ Public Class TransferTests
                                Assert.True(Panel.Visible)
                                Dim At As Drawing.Point = Panel.PointToScreen(New Drawing.Point(Panel.Width \ 2, Panel.Height \ 2))
                                Process.Start("xdotool", String.Format("mousemove {0} {1} click 3 sleep 0.5 mousemove {2} {3} click 1", At.X, At.Y, At.X + 40, At.Y + 10))
-                               WaitFor(Function() Not Panel.Visible)
+                               WaitFor(Function() Member(Worker, "m_cancellingTranfer"))
                            Finally
                                Process.Start("pkill", "-CONT -f -- ""-p 2121 -w""").WaitForExit()
                            End Try
-                           WaitFor(Function() Worker.State = CFtpThread.StateConstants.IDLE)
+                           WaitFor(Function() Not Panel.Visible AndAlso Worker.State = CFtpThread.StateConstants.IDLE)
                            Threading.Thread.Sleep(3000)
                            Application.DoEvents()
                            Assert.True(New FileInfo(Target).Length < 64000000)
