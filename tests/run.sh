@@ -17,6 +17,8 @@ run() { # dll [xunit filter...]
   pid=$!
   while kill -0 $pid 2>/dev/null && ! grep -qE 'Total: [0-9]+, Errors' "$log"; do sleep 1; done
   kill -- -$pid 2>/dev/null; wait $pid 2>/dev/null
+  # The next test's Xvfb may take the same display number: this one (same process group) must be gone first.
+  for _ in $(seq 50); do kill -0 -- -$pid 2>/dev/null || break; sleep 0.2; done
   out=$(cat "$log"); rm -f "$log"
   echo "$out"
   line=$(echo "$out" | grep -E 'Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+, Skipped: [0-9]+' | tail -1)
