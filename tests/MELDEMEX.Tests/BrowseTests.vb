@@ -364,7 +364,6 @@ Public Class BrowseTests
         File.WriteAllText(Local & "/x.txt", "x")
         WithMainWindow(Sub(Frm)
                            Dim Lv = Member(Frm, "LvRemote"), LvL = Member(Frm, "LvLocal"), Cmb = Member(Frm, "CmbLocal"), Text As String = ""
-                           Dim Click = Sub(B As String) Invoke(Frm, "TBScheduler_ButtonClick", Member(Frm, "TBScheduler"), New ToolBarButtonClickEventArgs(Member(Frm, B)))
                            Dim DirInfo = Sub() OnDialog(Of MELDEMEX.DirectoryInfo)(Sub(F)
                                                                                        Text = Member(F, "LblDirValue").Text & "|" & Member(F, "LblTDirsValue").Text & "|" & Member(F, "LblTFilesValue").Text & "|" & Member(F, "LblTSizeValue").Text
                                                                                        Member(F, "BtnOk").PerformClick()
@@ -377,19 +376,19 @@ Public Class BrowseTests
                                                        Text = Member(F, "TxtServer").Text & "|" & Member(F, "TxtResume").Text
                                                        F.Close()
                                                    End Sub)
-                           Click("TBBServerInfo")
+                           ClickToolbar(Frm, "TBBServerInfo")
                            Assert.Equal("UNIX Type: L8|Yes", Text)
                            Invoke(Member(Frm, "PnlRemote"), "OnEnter", EventArgs.Empty)
                            DirInfo()
-                           Click("TBBDirectoryInfo")
+                           ClickToolbar(Frm, "TBBDirectoryInfo")
                            Assert.Equal("/i5/|1|1|0 MB", Text)
-                           Click("TBBCompareDirs")
+                           ClickToolbar(Frm, "TBBCompareDirs")
                            Assert.Equal("d", Picked(Lv))
                            Invoke(Member(Frm, "PnlLocal"), "OnEnter", EventArgs.Empty)
                            DirInfo()
-                           Click("TBBDirectoryInfo")
+                           ClickToolbar(Frm, "TBBDirectoryInfo")
                            Assert.Equal(Local & "|0|2|0 MB", Text)
-                           Click("TBBCompareDirs")
+                           ClickToolbar(Frm, "TBBCompareDirs")
                            Assert.Equal("x.txt", Picked(LvL))
                            ' Deleting folder d queues its recursive delete.
                            SelectOnly(Lv, "d")
