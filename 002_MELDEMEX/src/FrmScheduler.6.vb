@@ -432,12 +432,12 @@ Partial Public Class FrmScheduler
     While (True)
       If DoInt > LVScheduler.Items.Count - 1 Then
         DoInt = 0
-        ' After a full pass over the rows, sleep until the earliest run. An interrupt ends the
+        ' After a full pass over the rows, sleep until the earliest run. WakeUpSchedule ends the
         ' sleep early and starts a new pass.
         iTimeDiff = DateDiff(DateInterval.Second, Now, LastTime)
         If iTimeDiff > 0 Then
           Try
-            Thread.Sleep(iTimeDiff * 1000)
+            m_ScheduleWake.WaitOne(iTimeDiff * 1000)
           Catch ex As System.Threading.ThreadInterruptedException
           End Try
         Else
@@ -688,11 +688,15 @@ Partial Public Class FrmScheduler
   End Sub
 
 
+  ' An event, not Thread.Interrupt: an interrupt throws at the schedule thread's next Invoke, and Mono loses
+  ' one that comes just before its sleep.
+  Private m_ScheduleWake As New AutoResetEvent(False)
+
   ''' <summary>
   ''' Wakes StartSchedule from its sleep, so a new, edited or enabled task counts at once.
   ''' </summary>
   Private Sub WakeUpSchedule()
-    If Not m_ScheduleThread Is Nothing Then m_ScheduleThread.Interrupt()
+    m_ScheduleWake.Set()
   End Sub
 
   Private Sub TBScheduler1_ButtonClick(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolBarButtonClickEventArgs) Handles TBScheduler1.ButtonClick
