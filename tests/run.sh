@@ -9,16 +9,15 @@ export MONO_IOMAP=all
 runner=~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe
 # The settings store (Mono keeps it under HOME) starts empty, as on a new machine.
 export HOME=$(mktemp -d)
-pass=0; fail=0
+pass=0; fail=0; display=100
 run() { # dll [xunit filter...]
   # The runner may not exit by itself (threads of closed windows): it is stopped once it has printed its totals.
   log=$(mktemp)
-  setsid timeout 600 xvfb-run -a mono "$runner" "$@" -noshadow -noappdomain > "$log" 2>&1 &
-  pid=$!
+  # Each test looks for a free display from a number of its own: the last test's Xvfb may still hold its number.
+  setsid timeout 600 xvfb-run -n $display -a mono "$runner" "$@" -noshadow -noappdomain > "$log" 2>&1 &
+  pid=$!; display=$((display + 1))
   while kill -0 $pid 2>/dev/null && ! grep -qE 'Total: [0-9]+, Errors' "$log"; do sleep 1; done
   kill -- -$pid 2>/dev/null; wait $pid 2>/dev/null
-  # The next test's Xvfb may take the same display number: this one (same process group) must be gone first.
-  for _ in $(seq 50); do kill -0 -- -$pid 2>/dev/null || break; sleep 0.2; done
   out=$(cat "$log"); rm -f "$log"
   echo "$out"
   line=$(echo "$out" | grep -E 'Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+, Skipped: [0-9]+' | tail -1)

@@ -55,7 +55,7 @@ Public Class QueueTests
         WithMainWindow(Sub(Frm)
                            Dim R As Object = Member(Frm, "LvRemote")
                            R.Connect("i6b" & Name)
-                           WaitFor(Function() CBool(Member(R, "m_isConnected")) AndAlso Member(R, "m_State") = 1)
+                           Until(Frm, Function() CBool(Member(R, "m_isConnected")) AndAlso Member(R, "m_State") = 1)
                            R.Enabled = True
                            Body(Frm)
                        End Sub)
