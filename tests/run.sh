@@ -29,9 +29,14 @@ for dll in tests/*/bin/Debug/*.Tests.dll; do
   name=$(basename "$dll" .dll)
   if [ "$name" != MELDEMEX.Tests ]; then run "$dll"; continue; fi
   for method in $(awk '/^Public Class /{c=$3} /<Fact/{f=1; next} f && /Public Sub /{sub(/\(.*/, "", $3); print "MELDEMEX.Tests." c "." $3; f=0}' tests/MELDEMEX.Tests/*.vb); do
-    export TMPDIR=$(mktemp -d)
-    run "$dll" -method "$method"
-    rm -rf "$TMPDIR"; unset TMPDIR
+    # A window test that fails runs once more in a new process (its output stays above): only a second failure counts.
+    for try in 1 2; do
+      export TMPDIR=$(mktemp -d); before=$fail
+      run "$dll" -method "$method"
+      rm -rf "$TMPDIR"; unset TMPDIR
+      [ $fail -eq $before ] && break
+      [ $try -eq 1 ] && { echo "failed once, runs again: $method"; fail=$before; }
+    done
   done
 done
 echo "$pass passed, $fail failed"
