@@ -21,9 +21,9 @@ Friend Module Host
         Return Obj.GetType().InvokeMember(Name, BindingFlags.InvokeMethod Or Flags, Nothing, Obj, Args)
     End Function
 
-    ''' <summary>Presses a button of the main window's toolbar (TBScheduler), as its click does.</summary>
-    Public Sub ClickToolbar(ByVal Frm As Object, ByVal Button As String)
-        Invoke(Frm, "TBScheduler_ButtonClick", Member(Frm, "TBScheduler"), New ToolBarButtonClickEventArgs(Member(Frm, Button)))
+    ''' <summary>Presses a button of one of the main window's toolbars, as its click does.</summary>
+    Public Sub ClickToolbar(ByVal Frm As Object, ByVal Bar As String, ByVal Button As String)
+        Invoke(Frm, Bar & "_ButtonClick", Member(Frm, Bar), New ToolBarButtonClickEventArgs(Member(Frm, Button)))
     End Sub
 
     ''' <summary>Runs Body on an STA thread, as Main runs the form, and rethrows what it throws.</summary>

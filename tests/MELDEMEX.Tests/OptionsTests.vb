@@ -161,7 +161,7 @@ Public Class OptionsTests
                                SiteTests.OnBox("OK", Seen)
                                Click(Frm, "MIHelp")
                                SiteTests.OnBox("OK", Seen)
-                               ClickToolbar(Frm, "TBBHelp")
+                               ClickToolbar(Frm, "TBScheduler", "TBBHelp")
                                Assert.Equal({"Help file does not exist. Contact Bluefield Labs for the help file.", "Help file is not installed"}, Seen.ToArray())
                                ' About shows the licence's user (the trial's).
                                Dim User As String = Nothing

@@ -103,10 +103,6 @@ Public Class QueueTests
         SelectIn(R, Name)
     End Sub
 
-    Private Shared Sub Click(ByVal Frm As FrmScheduler, ByVal Bar As String, ByVal Button As String)
-        Invoke(Frm, Bar & "_ButtonClick", Member(Frm, Bar), New ToolBarButtonClickEventArgs(Member(Frm, Button)))
-    End Sub
-
     ''' <summary>A site with ENCRYPT/DECRYPT and a key uploads an encrypted .enc copy and decrypts it on download.</summary>
     <Fact>
     Public Sub SiteEncryptsUploadsAndDecryptsDownloads()
@@ -179,7 +175,7 @@ Public Class QueueTests
         Connected("queue", Sub(Frm)
                       Dim Queue As ListView = Lv(Frm, "LVQueue")
                       Member(Frm, "TBBIdle").Pushed = True
-                      Click(Frm, "TBQueue", "TBBIdle")
+                      ClickToolbar(Frm, "TBQueue", "TBBIdle")
                       Member(Frm, "MILocalRefresh").PerformClick()
                       SelectIn(Lv(Frm, "LvLocal"), "a.txt", "b.txt", "c.txt")
                       Member(Frm, "MILocalUpload").PerformClick()
@@ -192,14 +188,14 @@ Public Class QueueTests
                       Invoke(Frm, "ListViewDragDrop", Queue, New DragEventArgs(Drag, 0, Target.X, Target.Y, DragDropEffects.Move, DragDropEffects.Move))
                       Assert.Equal("c.txt,a.txt,b.txt", Names(Queue))
                       OnFileDialog(Member(Frm, "SaveQueueFileDialog"), Saved)
-                      Click(Frm, "TBQueue", "TBBSaveQueue")
-                      Click(Frm, "TBQueue", "TBBClear")
+                      ClickToolbar(Frm, "TBQueue", "TBBSaveQueue")
+                      ClickToolbar(Frm, "TBQueue", "TBBClear")
                       Assert.Equal(0, Queue.Items.Count)
                       OnFileDialog(Member(Frm, "OpenQueueFileDialog"), Saved)
-                      Click(Frm, "TBQueue", "TBBLoadQueue")
+                      ClickToolbar(Frm, "TBQueue", "TBBLoadQueue")
                       Assert.Equal("c.txt,a.txt,b.txt", Names(Queue))
                       Member(Frm, "TBBIdle").Pushed = False
-                      Click(Frm, "TBQueue", "TBBIdle")
+                      ClickToolbar(Frm, "TBQueue", "TBBIdle")
                       WaitRows(Frm, "LvUploads", 3)
                   End Sub)
         For Each N As String In {"a.txt", "b.txt", "c.txt"}
@@ -221,7 +217,7 @@ Public Class QueueTests
                              SelectRemote(Frm, D, "down.txt")
                              Member(Frm, "MIRemoteDownload").PerformClick()
                              Member(Frm, "TBBIdle").Pushed = False
-                             Click(Frm, "TBQueue", "TBBIdle")
+                             ClickToolbar(Frm, "TBQueue", "TBBIdle")
                              WaitRows(Frm, "LvUploads", 1)
                              WaitRows(Frm, "LVDownloads", 1)
                          End Sub)

@@ -79,7 +79,7 @@ Public Class ScheduleTests
     Public Sub UploadTaskMarkedDeleteIsRemovedAfterItsRun()
         WithMainWindow(Sub(Frm)
                            FillTask(2, "/issue7/", Local & "/up", Now.AddSeconds(4), DeleteWhenDone:=True)
-                           Toolbar(Frm, "TBBNew")
+                           ClickToolbar(Frm, "TBScheduler1", "TBBNew")
                            Assert.Equal("Upload", Rows(Frm).Items(0).SubItems(2).Text)
                            WaitFor(Function() Rows(Frm).Items.Count = 0, 30)
                            WaitFor(Function() File.Exists(FtpRoot & "/up/b.txt") AndAlso New FileInfo(FtpRoot & "/up/b.txt").Length > 0, 60)
@@ -116,12 +116,12 @@ Public Class ScheduleTests
                            Invoke(Frm, "LVScheduler_DoubleClick", Nothing, EventArgs.Empty)
                            Assert.Equal(Local & "/dl2\", Rows(Frm).Items(1).SubItems(3).Text)
                            ' Disabled, the due task does not run; enabled again, it does.
-                           Toolbar(Frm, "TBBDisableAll")
+                           ClickToolbar(Frm, "TBScheduler1", "TBBDisableAll")
                            Assert.Equal(21, Rows(Frm).Items(1).ImageIndex)
                            Dim Until As Date = Now.AddSeconds(6)
                            WaitFor(Function() Now > Until)
                            Assert.False(File.Exists(Local & "/dl2/a.txt"))
-                           Toolbar(Frm, "TBBEnableAll")
+                           ClickToolbar(Frm, "TBScheduler1", "TBBEnableAll")
                            Assert.Equal(2, Rows(Frm).Items(1).ImageIndex)
                            WaitFor(Function() File.Exists(Local & "/dl2/a.txt"), 60)
                            Assert.Equal("-", Rows(Frm).Items(1).SubItems(7).Text)
@@ -135,7 +135,7 @@ Public Class ScheduleTests
                            Assert.Equal(1, Rows(Frm).Items.Count)
                            Assert.NotEqual("-", Rows(Frm).Items(0).SubItems(7).Text)
                            Rows(Frm).Items(0).Selected = True
-                           Toolbar(Frm, "TBBStart")
+                           ClickToolbar(Frm, "TBScheduler1", "TBBStart")
                            WaitFor(Function() File.Exists(Got) AndAlso New FileInfo(Got).Length > 0, 60)
                        End Sub)
     End Sub
@@ -282,16 +282,12 @@ Public Class ScheduleTests
                            Member(Frm, "MINew").PerformClick()
                            FillTask(2, "/issue7/", Local & "/up", Now.AddDays(1), Schedule:=1)
                            Member(Frm, "MINew").PerformClick()
-                           Toolbar(Frm, "TBBStartAll")
+                           ClickToolbar(Frm, "TBScheduler1", "TBBStartAll")
                            WaitFor(Function() File.Exists(Local & "/dl/a.txt") AndAlso New FileInfo(Local & "/dl/a.txt").Length > 0, 60)
                            WaitFor(Function() File.Exists(FtpRoot & "/up/b.txt") AndAlso New FileInfo(FtpRoot & "/up/b.txt").Length > 0, 60)
                            Assert.Equal(File.ReadAllText(FtpRoot & "/src/a.txt"), File.ReadAllText(Local & "/dl/a.txt"))
                            Assert.Equal(File.ReadAllText(Local & "/up/b.txt"), File.ReadAllText(FtpRoot & "/up/b.txt"))
                        End Sub)
-    End Sub
-
-    Private Shared Sub Toolbar(ByVal Frm As FrmScheduler, ByVal Button As String)
-        Invoke(Frm, "TBScheduler1_ButtonClick", Nothing, New ToolBarButtonClickEventArgs(Member(Frm, Button)))
     End Sub
 End Class
 

@@ -161,7 +161,7 @@ Public Class TransferTests
         WithMainWindow(Sub(Frm)
                            Dim Idle As ToolBarButton = Member(Frm, "TBBIdle")
                            Idle.Pushed = True
-                           Invoke(Frm, "TBQueue_ButtonClick", Member(Frm, "TBQueue"), New ToolBarButtonClickEventArgs(Idle))
+                           ClickToolbar(Frm, "TBQueue", "TBBIdle")
                            Connect(Frm, "i6ftp")
                            SelectLocal(Frm, "q1.txt")
                            Member(Frm, "MILocalUpload").PerformClick()
@@ -175,7 +175,7 @@ Public Class TransferTests
                            Assert.True(Idle.Pushed)
                            Assert.Equal(1, Rows(Frm, "LVQueue"))
                            Idle.Pushed = False
-                           Invoke(Frm, "TBQueue_ButtonClick", Member(Frm, "TBQueue"), New ToolBarButtonClickEventArgs(Idle))
+                           ClickToolbar(Frm, "TBQueue", "TBBIdle")
                            WaitRows(Frm, "LvUploads", 1)
                            Assert.Equal("queued one", File.ReadAllText(Path.Combine(FtpRoot, "q1.txt")))
                        End Sub)
@@ -204,10 +204,10 @@ Public Class TransferTests
                                WaitFor(Function() File.Exists(Log) AndAlso New FileInfo(Log).Length > Before AndAlso File.ReadAllText(Log).Contains("/issue6/late.txt"))
                                Dim Idle As ToolBarButton = Member(Frm, "TBBIdle")
                                Idle.Pushed = True
-                               Invoke(Frm, "TBFailures_ButtonClick", Member(Frm, "TBFailures"), New ToolBarButtonClickEventArgs(Member(Frm, "TBBResubmit")))
+                               ClickToolbar(Frm, "TBFailures", "TBBResubmit")
                                Assert.Equal(0, Rows(Frm, "LvFailures"))
                                Assert.Equal(1, Rows(Frm, "LVQueue"))
-                               Invoke(Frm, "TBQueue_ButtonClick", Member(Frm, "TBQueue"), New ToolBarButtonClickEventArgs(Member(Frm, "TBBClear")))
+                               ClickToolbar(Frm, "TBQueue", "TBBClear")
                                Assert.Equal(0, Rows(Frm, "LVQueue"))
                                Idle.Pushed = False
                                Member(Frm, "UPAttempts").Value = 1
@@ -300,7 +300,7 @@ Public Class TransferTests
         WithMainWindow(Sub(Frm)
                            Connect(Frm, "i6ftp")
                            SelectRemote(Frm, "rdir")
-                           ClickToolbar(Frm, "TBBDownload")
+                           ClickToolbar(Frm, "TBScheduler", "TBBDownload")
                            WaitRows(Frm, "LVDownloads", 2)
                            Assert.Equal(Data, File.ReadAllBytes(Path.Combine(Local, "rdir", "s", "y.bin")))
                            Assert.Equal("ex", File.ReadAllText(Path.Combine(Local, "rdir", "x.txt")))
@@ -318,7 +318,7 @@ Public Class TransferTests
         WithMainWindow(Sub(Frm)
                            Connect(Frm, "i6ftp")
                            SelectLocal(Frm, "tb.txt")
-                           ClickToolbar(Frm, "TBBUpload")
+                           ClickToolbar(Frm, "TBScheduler", "TBBUpload")
                            WaitRows(Frm, "LvUploads", 1)
                            SelectLocal(Frm, "dr.txt")
                            Dim Drop = Sub(Target As String, From As String)
@@ -348,7 +348,7 @@ Public Class TransferTests
                            WaitRows(Frm, "LvFailures", 2)
                            File.WriteAllText(Path.Combine(FtpRoot, "later.txt"), "now here")
                            File.WriteAllText(Path.Combine(FtpRoot, "later2.txt"), "here too")
-                           Invoke(Frm, "TBFailures_ButtonClick", Member(Frm, "TBFailures"), New ToolBarButtonClickEventArgs(Member(Frm, "TBBResubmit")))
+                           ClickToolbar(Frm, "TBFailures", "TBBResubmit")
                            WaitRows(Frm, "LVDownloads", 2)
                            Assert.Equal("now here", File.ReadAllText(Path.Combine(Local, "later.txt")))
                            Assert.Equal("here too", File.ReadAllText(Path.Combine(Local, "later2.txt")))
