@@ -85,6 +85,8 @@ Public Class FrmSites
         StrCStruct = GetSetting("CFTP", ParentReg, "Value", "")
         StrCStruct = StrCStruct & Name & vbCrLf
         SaveSetting("CFTP", ParentReg, "Value", StrCStruct & "")
+        ' The parent is a folder, the root too: CBookmarks finds a folder by its Type.
+        SaveSetting("CFTP", ParentReg, "Type", "0")
         SaveSetting("CFTP", Name, "Type", Type)
 
         Dim EncOrDecPass As String

@@ -39,13 +39,7 @@ Public Class SiteTests
                    Dim F As New FrmSites
                    F.Show()
                    Try
-                       Member(F, "TvSites").SelectedNode = Member(F, "TvSites").Nodes(0)
-                       Member(F, "BtnAddSite").PerformClick()
-                       Dim Node As TreeNode = Member(F, "TvSites").SelectedNode
-                       Node.EndEdit(True)
-                       Invoke(F, "TvSites_AfterLabelEdit", Member(F, "TvSites"), New NodeLabelEditEventArgs(Node, "i8site"))
-                       Node.Text = "i8site"
-                       Member(F, "TvSites").SelectedNode = Member(F, "TvSites").Nodes(0)
+                       AddSite(F, "i8site")
                        F.SelectNode("i8site")
                        Member(F, "RbNormal").PerformClick()
                        For Each Pair As Object() In New Object()() {New Object() {Member(F, "TxtHost"), "127.0.0.1"}, New Object() {Member(F, "TxtPort"), "2121"},
@@ -218,6 +212,17 @@ Public Class SiteTests
         End Try
     End Sub
 
+    ''' <summary>Add Site at the root, named Name as the user types it over "New Item".</summary>
+    Private Shared Sub AddSite(ByVal F As FrmSites, ByVal Name As String)
+        Member(F, "TvSites").SelectedNode = Member(F, "TvSites").Nodes(0)
+        Member(F, "BtnAddSite").PerformClick()
+        Dim Node As TreeNode = Member(F, "TvSites").SelectedNode
+        Node.EndEdit(True)
+        Invoke(F, "TvSites_AfterLabelEdit", Member(F, "TvSites"), New NodeLabelEditEventArgs(Node, Name))
+        Node.Text = Name
+        Member(F, "TvSites").SelectedNode = Member(F, "TvSites").Nodes(0)
+    End Sub
+
     ''' <summary>
     ''' When the file dialog Dlg opens (a Mono form), types FileName into it and clicks Open/Save. Title is the
     ''' form's title where Dlg sets none (Mono's "Save As").
@@ -249,20 +254,26 @@ Public Class SiteTests
                    Dim F As New FrmSites
                    F.Show()
                    Try
+                       ' The root already holds a site that the file does not: the import keeps it.
+                       AddSite(F, "i10keep")
                        OnFileDialog(Member(F, "OpenFileDialog1"), FileName)
                        OnBox("OK")
                        Member(F, "BtnImportBookmarks").PerformClick()
                        Assert.Equal({"127.0.0.1", "2121", "meldetest"}, {GetSetting("CFTP", "i10site", "HOST"), GetSetting("CFTP", "i10site", "PORT"), GetSetting("CFTP", "i10site", "USERNAME")})
-                       Assert.Contains("i10site" & vbCrLf, GetSetting("CFTP", "Bookmarks", "Value"))
+                       Assert.Contains("i10keep" & vbCrLf & "i10site" & vbCrLf, GetSetting("CFTP", "Bookmarks", "Value"))
                        ' The site's key comes back as CFtpThread decrypts it.
                        Assert.Equal("sitekey", CBookmarkSite.EncOrDecObj.DecryptString(GetSetting("CFTP", "i10site", "ENCORDECPASS"), "<encryption-key>"))
-                       F.SelectNode("i10site")
-                       Assert.Equal("i10site", Member(F, "TvSites").SelectedNode.Text)
+                       For Each Name As String In {"i10keep", "i10site"}
+                           F.SelectNode(Name)
+                           Assert.Equal(Name, Member(F, "TvSites").SelectedNode.Text)
+                       Next
                    Finally
                        F.Close()
                        File.Delete(FileName)
-                       DeleteSetting("CFTP", "i10site")
-                       SaveSetting("CFTP", "Bookmarks", "Value", Replace(GetSetting("CFTP", "Bookmarks", "Value", ""), "i10site" & vbCrLf, ""))
+                       For Each Name As String In {"i10keep", "i10site"}
+                           DeleteSetting("CFTP", Name)
+                           SaveSetting("CFTP", "Bookmarks", "Value", Replace(GetSetting("CFTP", "Bookmarks", "Value", ""), Name & vbCrLf, ""))
+                       Next
                    End Try
                End Sub)
     End Sub
