@@ -96,6 +96,7 @@ Partial Public Class FrmScheduler
     End Sub
 
     Private Sub BtnLocalFolderup_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnLocalFolderup.Click
+        If LvLocal.Tag Is Nothing Then Exit Sub
         Dim Up As String = IO.Path.GetFullPath(IO.Path.Combine(CStr(LvLocal.Tag), ".."))
         CCommonMethods.ListFiles(Up, LvLocal, Me)
         LblLocalTop.Text = Up

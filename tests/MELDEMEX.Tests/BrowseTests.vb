@@ -252,7 +252,7 @@ Public Class BrowseTests
                            WaitFor(Function() Not Member(Frm, "TBBDisconnect").Enabled AndAlso Not Member(Lv, "m_isConnected"))
                        End Sub)
     End Sub
-    ''' <summary>Local pane: the menus fill, folder navigation, Copy and Paste of a file, the directory information.</summary>
+    ''' <summary>Local pane: the menus fill, folder navigation (up with no folder listed too), Copy and Paste of a file, the directory information.</summary>
     <Fact>
     Public Sub LocalPane()
         Dim Local As String = "/tmp/i5local"
@@ -261,6 +261,10 @@ Public Class BrowseTests
         File.WriteAllText(Local & "/f.txt", "ffff")
         WithMainWindow(Sub(Frm)
                            Dim LvL = Member(Frm, "LvLocal")
+                           ' A fresh start lists no local folder here (its "c:\" is no drive): folder up does nothing.
+                           Assert.Null(LvL.Tag)
+                           Member(Frm, "BtnLocalFolderup").PerformClick()
+                           Assert.Null(LvL.Tag)
                            ' The Local menu is filled from the start, lent to the context menu while it is open, and given back.
                            Assert.Equal(17, Member(Frm, "MILocal").MenuItems.Count)
                            Invoke(Member(Frm, "CMLocal"), "OnPopup", EventArgs.Empty)
