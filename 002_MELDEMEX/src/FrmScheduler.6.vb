@@ -436,10 +436,7 @@ Partial Public Class FrmScheduler
         ' sleep early and starts a new pass.
         iTimeDiff = DateDiff(DateInterval.Second, Now, LastTime)
         If iTimeDiff > 0 Then
-          Try
-            m_ScheduleWake.WaitOne(iTimeDiff * 1000)
-          Catch ex As System.Threading.ThreadInterruptedException
-          End Try
+          m_ScheduleWake.WaitOne(iTimeDiff * 1000)
         Else
           ' The earliest run has already passed, so reset the horizon and scan again without
           ' sleeping.
