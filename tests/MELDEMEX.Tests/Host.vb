@@ -26,6 +26,12 @@ Friend Module Host
         Invoke(Frm, Bar & "_ButtonClick", Member(Frm, Bar), New ToolBarButtonClickEventArgs(Member(Frm, Button)))
     End Sub
 
+    ''' <summary>Deletes a site's settings and its line in the root's list.</summary>
+    Public Sub RemoveSite(ByVal Name As String)
+        DeleteSetting("CFTP", Name)
+        SaveSetting("CFTP", "Bookmarks", "Value", Replace(GetSetting("CFTP", "Bookmarks", "Value", ""), Name & vbCrLf, ""))
+    End Sub
+
     ''' <summary>Runs Body on an STA thread, as Main runs the form, and rethrows what it throws.</summary>
     Public Sub RunSta(ByVal Body As System.Action)
         Dim Failure As Exception = Nothing

@@ -29,8 +29,7 @@ Public Class ScheduleTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         File.Delete(Dat)
-        DeleteSetting("CFTP", "i7site")
-        SaveSetting("CFTP", "Bookmarks", "Value", Replace(GetSetting("CFTP", "Bookmarks", "Value", ""), "i7site" & vbCrLf, "") & "")
+        RemoveSite("i7site")
     End Sub
 
     ''' <summary>When FrmTaskSettings opens: site, action, one remote row (through "Add" and FrmRemotePath), local path, start; OK.</summary>

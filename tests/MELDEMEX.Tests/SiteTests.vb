@@ -31,10 +31,7 @@ Public Class SiteTests
     Private Shared Sub WithSite(ByVal Body As Action(Of FrmSites))
         RunSta(Sub()
                    For Each Name As String In New String() {"i8site", "i8site_1", "i8site_2"}
-                       If GetSetting("CFTP", Name, "Type", "") <> "" Then
-                           DeleteSetting("CFTP", Name)
-                           SaveSetting("CFTP", "Bookmarks", "Value", Replace(GetSetting("CFTP", "Bookmarks", "Value", ""), Name & vbCrLf, ""))
-                       End If
+                       If GetSetting("CFTP", Name, "Type", "") <> "" Then RemoveSite(Name)
                    Next
                    Dim F As New FrmSites
                    F.Show()
@@ -249,8 +246,7 @@ Public Class SiteTests
                    Invoke(O, "BtnExportBookmarks_Click", Nothing, EventArgs.Empty)
                    O.Close()
                    Assert.True(File.Exists(FileName))
-                   DeleteSetting("CFTP", "i10site")
-                   SaveSetting("CFTP", "Bookmarks", "Value", Replace(GetSetting("CFTP", "Bookmarks", "Value", ""), "i10site" & vbCrLf, ""))
+                   RemoveSite("i10site")
                    Dim F As New FrmSites
                    F.Show()
                    Try
@@ -270,10 +266,8 @@ Public Class SiteTests
                    Finally
                        F.Close()
                        File.Delete(FileName)
-                       For Each Name As String In {"i10keep", "i10site"}
-                           DeleteSetting("CFTP", Name)
-                           SaveSetting("CFTP", "Bookmarks", "Value", Replace(GetSetting("CFTP", "Bookmarks", "Value", ""), Name & vbCrLf, ""))
-                       Next
+                       RemoveSite("i10keep")
+                       RemoveSite("i10site")
                    End Try
                End Sub)
     End Sub
