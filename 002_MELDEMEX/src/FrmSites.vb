@@ -320,8 +320,8 @@ Public Class FrmSites
         'Remove the child node text from the parent node in registry
         StrCStruct = GetSetting("CFTP", ParentReg, "Value", "")
         ' Each entry ends with vbCrLf, so removing StrReg & vbCrLf drops both the name and its
-        ' separator.
-        StrCStruct = Replace(StrCStruct, StrReg & vbCrLf, "")
+        ' separator. A leading vbCrLf makes only a whole entry match, not the end of a longer name.
+        StrCStruct = Mid(Replace(vbCrLf & StrCStruct, vbCrLf & StrReg & vbCrLf, vbCrLf), 3)
         SaveSetting("CFTP", ParentReg, "Value", StrCStruct)
 
     End Sub
@@ -531,6 +531,8 @@ Public Class FrmSites
             StrEncrypt = GetSetting("CFTP", e.Node.Text, "ENCRYPT", "False")
             StrDecrypt = GetSetting("CFTP", e.Node.Text, "DECRYPT", "False")
             EncOrDecPass = GetSetting("CFTP", e.Node.Text, "ENCORDECPASS", "")
+            ' AddRegEntries encrypts field 8 itself, so the stored key is decrypted first.
+            If EncOrDecPass <> "" Then EncOrDecPass = CBookmarkSite.EncOrDecObj.DecryptString(EncOrDecPass, "<encryption-key>")
 
             StrValue = StrHost & vbCrLf & StrPort & vbCrLf & StrUserName & vbCrLf & StrPassword & vbCrLf & StrStartupDir & vbCrLf & StrServerType & vbCrLf & StrEncrypt & vbCrLf & StrDecrypt & vbCrLf & EncOrDecPass & vbCrLf & GetSetting("CFTP", e.Node.Text, "ISANONYMOUS", "FALSE") & vbCrLf & GetSetting("CFTP", e.Node.Text, "COMMENTS", "")
         End If

@@ -30,7 +30,7 @@ Public Class SiteTests
     ''' <summary>Opens the Site Manager with a site i8site (127.0.0.1:2121, meldetest) made through its own buttons and fields.</summary>
     Private Shared Sub WithSite(ByVal Body As Action(Of FrmSites))
         RunSta(Sub()
-                   For Each Name As String In New String() {"i8site", "i8site_1", "i8site_2"}
+                   For Each Name As String In New String() {"i8site", "i8site_1", "i8site_2", "my_i8site_1"}
                        If GetSetting("CFTP", Name, "Type", "") <> "" Then RemoveSite(Name)
                    Next
                    Dim F As New FrmSites
@@ -64,7 +64,10 @@ Public Class SiteTests
                      ' Test: the connection check against the local server.
                      Member(F, "BtnConnection").PerformClick()
                      WaitFor(Function() Member(F, "LblConnection").Text = "Connection successful")
-                     ' Clone, then delete the clone (Yes in the confirmation).
+                     ' Clone, then delete the clone (Yes in the confirmation); a site whose name ends with the
+                     ' clone's stays listed.
+                     AddSite(F, "my_i8site_1")
+                     F.SelectNode("i8site")
                      Member(F, "btnClone").PerformClick()
                      Member(F, "TvSites").SelectedNode.EndEdit(True)
                      Assert.Equal("meldetest", GetSetting("CFTP", "i8site_1", "USERNAME"))
@@ -72,7 +75,8 @@ Public Class SiteTests
                      OnBox("Yes")
                      Member(F, "BtnDel").PerformClick()
                      Assert.Equal("", GetSetting("CFTP", "i8site_1", "HOST", ""))
-                     Assert.DoesNotContain("i8site_1" & vbCrLf, GetSetting("CFTP", "Bookmarks", "Value"))
+                     Assert.DoesNotContain(vbCrLf & "i8site_1" & vbCrLf, vbCrLf & GetSetting("CFTP", "Bookmarks", "Value"))
+                     Assert.Contains(vbCrLf & "my_i8site_1" & vbCrLf, vbCrLf & GetSetting("CFTP", "Bookmarks", "Value"))
                      ' Anonymous login, then back.
                      F.SelectNode("i8site")
                      Member(F, "RbAnonymous").Checked = True
@@ -164,6 +168,11 @@ Public Class SiteTests
                          Member(F, "BtnApply").PerformClick()
                          Assert.Equal({False, True}, OkEnabled.ToArray())
                          Assert.Equal("i8secret", CBookmarkSite.EncOrDecObj.DecryptString(GetSetting("CFTP", "i8site", "ENCORDECPASS"), "<encryption-key>"))
+                         ' A renamed site keeps its key.
+                         Dim Node As TreeNode = Member(F, "TvSites").SelectedNode
+                         Invoke(F, "TvSites_AfterLabelEdit", Member(F, "TvSites"), New NodeLabelEditEventArgs(Node, "i8site_2"))
+                         Node.Text = "i8site_2"
+                         Assert.Equal("i8secret", CBookmarkSite.EncOrDecObj.DecryptString(GetSetting("CFTP", "i8site_2", "ENCORDECPASS"), "<encryption-key>"))
                          ' Forgot Key mails it to the administrator.
                          Dim Seen As New List(Of String)
                          OnBox("OK", Seen)
