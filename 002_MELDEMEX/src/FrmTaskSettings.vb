@@ -140,8 +140,9 @@ Public Class FrmTaskSettings
             TxtLocal.Text = System.IO.Path.GetFullPath(TxtLocal.Text)
 
             ' A path that exists as neither a folder nor a file is created as a folder, so the
-            ' folder check below then passes.
+            ' folder check below then passes. The file of an upload must exist already.
             If Not System.IO.Directory.Exists(TxtLocal.Text) AndAlso Not System.IO.File.Exists(TxtLocal.Text) Then
+                If CMBAction.SelectedIndex = 2 AndAlso Not CBIsLocalFolder.Checked AndAlso Not TxtLocal.Text.EndsWith("\") Then Throw New Exception("Local file does not exist.")
                 System.IO.Directory.CreateDirectory(TxtLocal.Text)
             End If
 

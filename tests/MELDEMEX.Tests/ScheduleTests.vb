@@ -87,6 +87,25 @@ Public Class ScheduleTests
         Assert.Equal(0L, New FileInfo(Dat).Length)
     End Sub
 
+    ''' <summary>An upload of a file that is not there is refused, and no folder is made in its place.</summary>
+    <Fact>
+    Public Sub UploadOfAMissingFileIsRefused()
+        ' The task's site is listed in the Site Manager, as the user's sites are.
+        SaveSetting("CFTP", "Bookmarks", "Value", GetSetting("CFTP", "Bookmarks", "Value", "") & "i7site" & vbCrLf)
+        WithMainWindow(Sub(Frm)
+                           Dim D As New FrmTaskSettings
+                           Member(D, "TxtSite").Text = "i7site"
+                           Member(D, "CMBAction").SelectedIndex = 2
+                           Member(D, "Lstremotes").Items.Add("/issue7/")
+                           Member(D, "TxtLocal").Text = Local & "/up/missing.txt"
+                           Member(D, "CBIsLocalFolder").Checked = False
+                           Dim Ex As Exception = Assert.ThrowsAny(Of Exception)(Sub() Invoke(D, "ValidateForm"))
+                           Assert.Equal("Local file does not exist.", Ex.InnerException.Message)
+                           Assert.False(Directory.Exists(Local & "/up/missing.txt"))
+                           D.Dispose()
+                       End Sub)
+    End Sub
+
     ''' <summary>
     ''' Each window runs one transfer: a CFtpThread worker does not run a second folder download on its
     ''' session (left to issue 6), and a new window has new workers.
