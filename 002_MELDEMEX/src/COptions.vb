@@ -520,6 +520,7 @@ Public Class CFtpThreadConnectionCheck
             (m_Thread.ThreadState And System.Threading.ThreadState.Running) = System.Threading.ThreadState.Running) Then
             m_Thread.Abort()
         End If
+        m_Take = False
         m_BookMark = Bookmark
         m_Thread = New System.Threading.Thread(AddressOf Connect)
         ' Background thread, so a pending check does not keep the application open on exit.
@@ -537,7 +538,11 @@ Public Class CFtpThreadConnectionCheck
         m_FtpSession.Connect()
         If m_FtpSession.IsConnected Then
             m_FtpSession.Disconnect()
-            m_Label.Text = "Connection successful"
+            Try
+                m_Label.Invoke(New SetLabelText(AddressOf SetText), New Object() {"Connection successful"})
+            Catch ex As Exception
+
+            End Try
         Else
             ' m_Take is set by the login-failure and error handlers, so this generic message does
             ' not overwrite their more specific one.
