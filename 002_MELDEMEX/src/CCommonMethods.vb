@@ -43,6 +43,7 @@ Module CCommonMethods
     Private Const FO_DELETE As Short = &H3
     Private Const FOF_ALLOWUNDO As Short = &H40 ' Flag for sending file to recycle bin
     Private Const FOF_NOCONFIRMATION As Short = &H10 ' Suppress confirmation dialog box
+    Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
     Public Declare Function ShellExecute Lib "Shell32.dll" Alias "ShellExecuteA" (ByVal hwnd As Integer, ByVal Operation As String, ByVal OpenFile As String, ByVal Parameters As String, ByVal DefaultDirectory As String, ByVal ShowCmd As Integer) As Boolean
 
     Public Sub ComboDrives(ByVal CmbDrives As System.Windows.Forms.ComboBox, ByVal FormParent As System.Windows.Forms.Form, ByRef DriveCount As Integer)
@@ -255,6 +256,8 @@ Module CCommonMethods
             myicon = Icon.FromHandle(ShInfo.hIcon)
 
             imageList1.Images.Add(myicon)
+            ' The list keeps its own copy of the icon, so the shell's handle is released.
+            DestroyIcon(ShInfo.hIcon)
             index = imageList1.Images.Count - 1
 
         Catch ex As Exception
@@ -299,6 +302,8 @@ Module CCommonMethods
                 myicon = Icon.FromHandle(ShInfo.hIcon)
 
                 imageList1.Images.Add(myicon)
+                ' The list keeps its own copy of the icon, so the shell's handle is released.
+                DestroyIcon(ShInfo.hIcon)
                 index = imageList1.Images.Count - 1
                 Icon_Collection.Add(index, fileextension)
 
@@ -347,6 +352,8 @@ Module CCommonMethods
                 myicon = Icon.FromHandle(ShInfo.hIcon)
 
                 imageList1.Images.Add(myicon)
+                ' The list keeps its own copy of the icon, so the shell's handle is released.
+                DestroyIcon(ShInfo.hIcon)
                 index = imageList1.Images.Count - 1
                 IconCollection.Add(index, fileextension)
 
