@@ -86,7 +86,7 @@ Public MustInherit Class CBookmarks
     End Function
     ''' <summary>
     ''' Writes the whole tree from the root as an encrypted BinaryFormatter file. If reading the
-    ''' registry or opening the file throws, the error is logged and the result is False.
+    ''' registry, opening or writing the file throws, the error is logged and the result is False.
     ''' </summary>
     Public Shared Function ExportBookmarks(ByVal filepath As String) As Boolean
         Try
@@ -109,6 +109,7 @@ Public MustInherit Class CBookmarks
                     cryptoStream.FlushFinalBlock()
                 Catch ex As Exception
                     Common.CFtpLog.LogMessage(ex.Message, "ExportBookmarks")
+                    Return False
                 Finally
                     stream.Close()
                 End Try
