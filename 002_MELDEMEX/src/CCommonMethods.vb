@@ -378,11 +378,11 @@ Module CCommonMethods
             Dictionary.Add(Dictionary.Count, item)
             Dictionary.Add(Dictionary.Count, item1)
 
-            Dim fsDirectory As New FileStream(IO.Path.Combine(IO.Path.GetTempPath(), "TransferStatus.dat"), FileMode.OpenOrCreate, FileAccess.Write)
-            fsDirectory.SetLength(0)
-            Dim formater As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
-            formater.Serialize(fsDirectory, Dictionary)
-            fsDirectory.Close()
+            Using fsDirectory As New FileStream(IO.Path.Combine(IO.Path.GetTempPath(), "TransferStatus.dat"), FileMode.OpenOrCreate, FileAccess.Write)
+                fsDirectory.SetLength(0)
+                Dim formater As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
+                formater.Serialize(fsDirectory, Dictionary)
+            End Using
         Catch ex As Exception
             CFtpLog.LogMessage("Could not store the tranfer status" & ex.Message, "SaveTransferStatus")
         End Try
@@ -391,10 +391,10 @@ Module CCommonMethods
         Try
             items = Nothing
             If File.Exists(IO.Path.Combine(IO.Path.GetTempPath(), "TransferStatus.dat")) Then
-                Dim fsDirectory As New FileStream(IO.Path.Combine(IO.Path.GetTempPath(), "TransferStatus.dat"), FileMode.Open, FileAccess.Read)
-                Dim formater As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
-                items = CType(formater.Deserialize(fsDirectory), System.Collections.Hashtable)
-                fsDirectory.Close()
+                Using fsDirectory As New FileStream(IO.Path.Combine(IO.Path.GetTempPath(), "TransferStatus.dat"), FileMode.Open, FileAccess.Read)
+                    Dim formater As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
+                    items = CType(formater.Deserialize(fsDirectory), System.Collections.Hashtable)
+                End Using
                 File.Delete(IO.Path.Combine(IO.Path.GetTempPath(), "TransferStatus.dat"))
                 Return True
             End If
