@@ -368,14 +368,17 @@ Public Class CAdministratorSettings
             passdlg.TxtResult.PasswordChar = "*"c
             passdlg.BtnForgotPassword.Visible = True
             dlgresult = passdlg.ShowDialog()
+            strPassword = passdlg.TxtResult.Text
+            passdlg.Dispose()
             If dlgresult = Windows.Forms.DialogResult.OK Then
-                Return ValidatePassword(passdlg.TxtResult.Text)
+                Return ValidatePassword(strPassword)
             ElseIf dlgresult = Windows.Forms.DialogResult.Yes Then
                 Return -1
             Else
                 Return 0
             End If
         Else
+            passdlg.Dispose()
             Return 1
         End If
     End Function

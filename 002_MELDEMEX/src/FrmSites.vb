@@ -648,9 +648,11 @@ Public Class FrmSites
         End If
         CInputDlg.ShowDialog()
         If CInputDlg.DialogResult = DialogResult.Cancel Then
+            CInputDlg.Dispose()
             Return False
         End If
         StrResult = CInputDlg.TxtResult.Text
+        CInputDlg.Dispose()
         CInputDlg = Nothing
         Return True
     End Function
