@@ -544,7 +544,12 @@ Public Class FrmTaskSettings
             .RemoteProperties.Interval = CInt(listviewitem.SubItems(5).Text)
         End With
         Dim Dlg As New FrmRemotePath
-        GetValueToDialog(Remotepath, Dlg)
+        ' True means the user wants to choose a site first, as in AddNewTask.
+        If GetValueToDialog(Remotepath, Dlg) Then
+            TCTaskSettings.SelectedTab = TPTask
+            BtnSites.Focus()
+            Exit Sub
+        End If
         With Dlg
             .Text &= " [Edit Task]"
 
