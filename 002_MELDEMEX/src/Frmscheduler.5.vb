@@ -48,8 +48,10 @@ Partial Public Class FrmScheduler
                 Dim READArray() As Byte
                 READFile = New FileStream(UPPath, FileMode.Open, FileAccess.Read)
                 ReDim READArray(255)
-                UPAttempts.Value = READFile.ReadByte
+                Dim Attempts As Integer = READFile.ReadByte
                 READFile.Close()
+                ' An empty file (-1) keeps the default.
+                If Attempts <> -1 Then UPAttempts.Value = Attempts
             End If
             LvLocal.ListViewItemSorter = (New CFtpLvSortOrder(0, SortOrder.Ascending, CFtpLvSortOrder.SortType.SortGeneral))
 

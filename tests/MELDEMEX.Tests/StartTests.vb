@@ -24,12 +24,16 @@ Public Class StartTests
         Using S As New FileStream(Dat, FileMode.Create)
             Call New Runtime.Serialization.Formatters.Binary.BinaryFormatter().Serialize(S, Task)
         End Using
+        ' An empty max attempts file (no byte to read) keeps the default.
+        Dim Attempts As String = Path.Combine(Path.GetTempPath(), "FtpMaxAttempts.dat")
+        File.WriteAllBytes(Attempts, New Byte() {})
         Try
             RunSta(Sub()
                        Dim Frm As New FrmScheduler
                        Frm.Show()
                        Application.DoEvents()
                        Assert.True(Frm.Visible)
+                       Assert.Equal(1D, Member(Frm, "UPAttempts").Value)
                        Assert.Equal("a.txt", Member(Frm, "LvLocal").Items(0).Text)
                        Assert.Equal("TestSite", Member(Frm, "LVScheduler").Items(0).Text)
                        Assert.Equal(16, Member(Frm, "PnlThread").Controls.Count)
@@ -40,6 +44,7 @@ Public Class StartTests
                    End Sub)
         Finally
             File.Delete(Dat)
+            File.Delete(Attempts)
             File.Delete(PrevDir)
             File.Delete(LicFile)
             Directory.Delete(Local, True)
