@@ -69,7 +69,8 @@ Partial Public Class FrmScheduler
             sender.Name = LVQueue.Name Then
                 'move items in listview
                 Try
-                    If dlLocalQueue Is Nothing Then Exit Sub
+                    ' A drop onto one of the dragged items moves nothing.
+                    If dlLocalQueue Is Nothing OrElse dlLocalQueue.Selected Then Exit Sub
                     Dim item As ListViewItem
                     ' Each selected item is taken out and reinserted at the drop target's current
                     ' index, so the dragged items end up placed around the target.

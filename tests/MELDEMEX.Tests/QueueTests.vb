@@ -187,6 +187,13 @@ Public Class QueueTests
                       Dim Target As Point = Queue.PointToScreen(Queue.Items(0).Bounds.Location + New Size(3, 3))
                       Invoke(Frm, "ListViewDragDrop", Queue, New DragEventArgs(Drag, 0, Target.X, Target.Y, DragDropEffects.Move, DragDropEffects.Move))
                       Assert.Equal("c.txt,a.txt,b.txt", Names(Queue))
+                      ' Drop a.txt and b.txt onto b.txt itself: nothing moves.
+                      SelectIn(Queue, "")
+                      Queue.Items(1).Selected = True
+                      Queue.Items(2).Selected = True
+                      Target = Queue.PointToScreen(Queue.Items(2).Bounds.Location + New Size(3, 3))
+                      Invoke(Frm, "ListViewDragDrop", Queue, New DragEventArgs(Drag, 0, Target.X, Target.Y, DragDropEffects.Move, DragDropEffects.Move))
+                      Assert.Equal("c.txt,a.txt,b.txt", Names(Queue))
                       OnFileDialog(Member(Frm, "SaveQueueFileDialog"), Saved)
                       ClickToolbar(Frm, "TBQueue", "TBBSaveQueue")
                       ClickToolbar(Frm, "TBQueue", "TBBClear")
