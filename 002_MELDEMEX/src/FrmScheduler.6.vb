@@ -287,6 +287,8 @@ Partial Public Class FrmScheduler
       Case 2 'Weekly
         If Obj.LastRunTime <> "" Then
           LastRunTime = Format(LastRunTime, "d") & " " & Format(Date.Parse(Obj.ScheduleSettings.StartDate), "T")
+          ' A run on a Sunday ends its week: the weeks between are skipped, as from an unselected Sunday below.
+          If LastRunTime.DayOfWeek = DayOfWeek.Sunday Then LastRunTime = DateAdd(DateInterval.Day, (Frequency - 1) * 7, LastRunTime)
         Else
           ' Step back one day so the first pass of the loop tests the starting day itself.
           LastRunTime = DateAdd(DateInterval.Day, -1, LastRunTime)

@@ -346,6 +346,12 @@ Public Class CalculateNextRuntimeTests
         Assert.Equal(Text(Want), NextRun(T))
         T.WeeklyProperties = New Weekly
         Assert.Equal("-", NextRun(T))
+        ' Every two weeks on Monday and Sunday: a run on a Sunday skips the next week.
+        Dim Sunday As Date = Now.Date.AddDays(-7 - Now.DayOfWeek).AddHours(10)
+        T.WeeklyProperties = New Weekly With {.Monday = True, .Sunday = True}
+        T.ScheduleSettings.Frequency = 2
+        T.LastRunTime = Text(Sunday)
+        Assert.Equal(Text(Sunday.AddDays(8)), NextRun(T))
     End Sub
 
     ''' <summary>Only the month after next is chosen: the 20th of it, or its second Monday.</summary>
