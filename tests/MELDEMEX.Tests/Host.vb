@@ -29,7 +29,7 @@ Friend Module Host
     ''' <summary>Deletes a site's settings and its line in the root's list.</summary>
     Public Sub RemoveSite(ByVal Name As String)
         DeleteSetting("CFTP", Name)
-        SaveSetting("CFTP", "Bookmarks", "Value", Replace(GetSetting("CFTP", "Bookmarks", "Value", ""), Name & vbCrLf, ""))
+        SaveSetting("CFTP", "Bookmarks", "Value", If(Replace(GetSetting("CFTP", "Bookmarks", "Value", ""), Name & vbCrLf, ""), "")) ' Replace gives Nothing for an empty list
     End Sub
 
     ''' <summary>Runs Body on an STA thread, as Main runs the form, and rethrows what it throws.</summary>
