@@ -446,44 +446,48 @@ Partial Public Class FrmScheduler
         End If
 
       Else
-        LviScheduleItem = LVScheduler.Items(DoInt)
-        ' Rows showing "-" and disabled tasks are skipped.
-        If LviScheduleItem.SubItems(7).Text <> "-" And _
-            (CType(m_TaskCollection.Item(DoInt + 1), CTasksettings).TaskSettings.Enabled = True) Then
+        ' The rows and tasks are read and written on the form's thread, where the user adds and deletes them.
+        Me.Invoke(New MethodInvoker(Sub()
+          If DoInt > LVScheduler.Items.Count - 1 Then Exit Sub ' a row deleted since the check above
+          LviScheduleItem = LVScheduler.Items(DoInt)
+          ' Rows showing "-" and disabled tasks are skipped.
+          If LviScheduleItem.SubItems(7).Text <> "-" And _
+              (CType(m_TaskCollection.Item(DoInt + 1), CTasksettings).TaskSettings.Enabled = True) Then
 
-          DoTime = Date.Parse(LviScheduleItem.SubItems(7).Text)
-          If DoTime <= Now() Then
-            Dim param(0) As Object
-            'Add to queue.
-            param(0) = DoInt + 1
-            ' Invoke runs ProcessItem on the form's thread and waits for it. The argument is the
-            ' 1-based collection index.
-            LVQueue.Invoke(New AddToQueueDelegate(AddressOf ProcessItem), param)
-            LviScheduleItem.SubItems(6).Text = Now().ToString("MMM-dd-yyyy hh:mm:ss tt")
-            ' LastRunTime must be stored before the next run is calculated, because the
-            ' calculation starts from it.
-            CType(m_TaskCollection.Item(DoInt + 1), CTasksettings).LastRunTime = LviScheduleItem.SubItems(6).Text
-            LviScheduleItem.SubItems(7).Text = Me.CalculateNextRuntime(CType(m_TaskCollection.Item(DoInt + 1), CTasksettings))
-            CType(m_TaskCollection.Item(DoInt + 1), CTasksettings).NextRunTime = LviScheduleItem.SubItems(7).Text
-            If LviScheduleItem.SubItems(7).Text = "-" Then
-              ' A task with no further run is given a time two days ahead so it does not pull
-              ' LastTime earlier.
-              DoTime = Now.AddDays(2)
-            Else
-              DoTime = Date.Parse(LviScheduleItem.SubItems(7).Text)
+            DoTime = Date.Parse(LviScheduleItem.SubItems(7).Text)
+            If DoTime <= Now() Then
+              Dim param(0) As Object
+              'Add to queue.
+              param(0) = DoInt + 1
+              ' Invoke runs ProcessItem on the form's thread and waits for it. The argument is the
+              ' 1-based collection index.
+              LVQueue.Invoke(New AddToQueueDelegate(AddressOf ProcessItem), param)
+              LviScheduleItem.SubItems(6).Text = Now().ToString("MMM-dd-yyyy hh:mm:ss tt")
+              ' LastRunTime must be stored before the next run is calculated, because the
+              ' calculation starts from it.
+              CType(m_TaskCollection.Item(DoInt + 1), CTasksettings).LastRunTime = LviScheduleItem.SubItems(6).Text
+              LviScheduleItem.SubItems(7).Text = Me.CalculateNextRuntime(CType(m_TaskCollection.Item(DoInt + 1), CTasksettings))
+              CType(m_TaskCollection.Item(DoInt + 1), CTasksettings).NextRunTime = LviScheduleItem.SubItems(7).Text
+              If LviScheduleItem.SubItems(7).Text = "-" Then
+                ' A task with no further run is given a time two days ahead so it does not pull
+                ' LastTime earlier.
+                DoTime = Now.AddDays(2)
+              Else
+                DoTime = Date.Parse(LviScheduleItem.SubItems(7).Text)
+              End If
+              Dim args(0) As Object
+              args(0) = Nothing
+              ' All tasks are saved after each run so the last and next times persist.
+              Me.Invoke(New SaveToFileDelegate(AddressOf SaveToFile), args)
+              ' A task marked for deletion is removed only once it has no further run.
+              If CType(m_TaskCollection.Item(DoInt + 1), CTasksettings).TaskSettings.Delete = True And LviScheduleItem.SubItems(7).Text = "-" Then
+                Me.Invoke(New DeleteScheduleDelegate(AddressOf Me.DeleteItem), New Object() {LviScheduleItem})
+              End If
             End If
-            Dim args(0) As Object
-            args(0) = Nothing
-            ' All tasks are saved after each run so the last and next times persist.
-            Me.Invoke(New SaveToFileDelegate(AddressOf SaveToFile), args)
-            ' A task marked for deletion is removed only once it has no further run.
-            If CType(m_TaskCollection.Item(DoInt + 1), CTasksettings).TaskSettings.Delete = True And LviScheduleItem.SubItems(7).Text = "-" Then
-              Me.Invoke(New DeleteScheduleDelegate(AddressOf Me.DeleteItem), New Object() {LviScheduleItem})
-            End If
+            LastTime = IIf(DoTime < LastTime, DoTime, LastTime)
+
           End If
-          LastTime = IIf(DoTime < LastTime, DoTime, LastTime)
-
-        End If
+        End Sub))
         DoInt += 1
       End If
     End While

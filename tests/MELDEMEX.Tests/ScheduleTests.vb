@@ -61,6 +61,8 @@ Public Class ScheduleTests
 
     <Fact>
     Public Sub OneTimeTaskDownloadsAtItsTime()
+        ' As under a debugger: a control used off its own thread throws (the schedule thread wrote the row's times).
+        Control.CheckForIllegalCrossThreadCalls = True
         WithMainWindow(Sub(Frm)
                            FillTask(0, "/issue7/src/", Local & "/dl", Now.AddSeconds(4))
                            Member(Frm, "MINew").PerformClick()
@@ -72,6 +74,7 @@ Public Class ScheduleTests
                            Assert.NotEqual("", Rows(Frm).Items(0).SubItems(6).Text)
                            Assert.Equal("-", Rows(Frm).Items(0).SubItems(7).Text)
                        End Sub)
+        Control.CheckForIllegalCrossThreadCalls = False
     End Sub
 
     <Fact>
