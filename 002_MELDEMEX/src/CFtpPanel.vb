@@ -55,11 +55,13 @@ Public Class CFtpPanel
     End Property
 
     Protected Overrides Sub OnTextChanged(ByVal e As System.EventArgs)
+        MyBase.OnTextChanged(e)
         DrawText()
     End Sub
 
 
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
+        MyBase.OnPaint(e)
         If m_BlnShowProgress Then DrawProgressBar()
         DrawImage()
         DrawText()
@@ -145,8 +147,8 @@ Public Class CFtpPanel
 
             g.DrawString(Me.Text, Me.Font, SystemBrushes.WindowText, rect)
             ' draw bottom line
-            g.DrawLine(New Pen(Color.Black), 0, Me.Height - 2, Me.Width, Me.Height - 2)
-            g.DrawLine(New Pen(Color.White), 0, Me.Height - 1, Me.Width, Me.Height - 1)
+            g.DrawLine(Pens.Black, 0, Me.Height - 2, Me.Width, Me.Height - 2)
+            g.DrawLine(Pens.White, 0, Me.Height - 1, Me.Width, Me.Height - 1)
             g.Dispose()
         Catch ex As Exception
         End Try
