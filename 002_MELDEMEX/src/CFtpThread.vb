@@ -1025,9 +1025,9 @@ Partial Public Class CFtpThread
 
         Errmsg(0) = "!" & e.ErrorMessage
         If m_FailureRetry >= m_MaxAttempts Then
-            Errmsg(1) = Color.SaddleBrown
+            Errmsg(1) = Color.Red
         Else
-            Errmsg(1) = Color.Red ' We could have retries left, so if it succeedes during ther retries then the red error messages look ugly
+            Errmsg(1) = Color.SaddleBrown ' We could have retries left, so if it succeedes during ther retries then the red error messages look ugly
         End If
         Try
             m_Parent.RFTSvrMsg.Invoke(New RtfDelegate(AddressOf SetRtfText), Errmsg)
