@@ -149,6 +149,7 @@ Public Class FrmRemotePath
         If FrmScheduler.ShowDialog = Windows.Forms.DialogResult.OK Then
             TxtRemote.Text = FrmScheduler.LblSelectedPath.Text
         End If
+        FrmScheduler.Dispose()
 
     End Sub
 
