@@ -103,7 +103,7 @@ Partial Public Class FrmScheduler
         Dim AppActivated As Integer
         Dim hwnd As Integer
         hwnd = FindWindow(vbNullString, wTitle)
-        If hwnd = 0 Then Exit Sub
+        If hwnd = 0 Then Me.Text = wTitle : Exit Sub
         AppActivated = OpenIcon(hwnd)
         'Activate the window the window.
         AppActivated = SetForegroundWindow(hwnd)
