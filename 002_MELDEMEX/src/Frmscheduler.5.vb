@@ -48,8 +48,10 @@ Partial Public Class FrmScheduler
                 Dim READArray() As Byte
                 READFile = New FileStream(UPPath, FileMode.Open, FileAccess.Read)
                 ReDim READArray(255)
-                UPAttempts.Value = READFile.ReadByte
+                Dim Attempts As Integer = READFile.ReadByte
                 READFile.Close()
+                ' An empty file (-1) keeps the default.
+                If Attempts <> -1 Then UPAttempts.Value = Attempts
             End If
             LvLocal.ListViewItemSorter = (New CFtpLvSortOrder(0, SortOrder.Ascending, CFtpLvSortOrder.SortType.SortGeneral))
 
@@ -101,7 +103,7 @@ Partial Public Class FrmScheduler
         Dim AppActivated As Integer
         Dim hwnd As Integer
         hwnd = FindWindow(vbNullString, wTitle)
-        If hwnd = 0 Then Exit Sub
+        If hwnd = 0 Then Me.Text = wTitle : Exit Sub
         AppActivated = OpenIcon(hwnd)
         'Activate the window the window.
         AppActivated = SetForegroundWindow(hwnd)

@@ -61,6 +61,8 @@ Public Class ScheduleTests
 
     <Fact>
     Public Sub OneTimeTaskDownloadsAtItsTime()
+        ' As under a debugger: a control used off its own thread throws (the schedule thread wrote the row's times).
+        Control.CheckForIllegalCrossThreadCalls = True
         WithMainWindow(Sub(Frm)
                            FillTask(0, "/issue7/src/", Local & "/dl", Now.AddSeconds(4))
                            Member(Frm, "MINew").PerformClick()
@@ -72,6 +74,7 @@ Public Class ScheduleTests
                            Assert.NotEqual("", Rows(Frm).Items(0).SubItems(6).Text)
                            Assert.Equal("-", Rows(Frm).Items(0).SubItems(7).Text)
                        End Sub)
+        Control.CheckForIllegalCrossThreadCalls = False
     End Sub
 
     <Fact>
@@ -365,6 +368,12 @@ Public Class CalculateNextRuntimeTests
         Assert.Equal(Text(Want), NextRun(T))
         T.WeeklyProperties = New Weekly
         Assert.Equal("-", NextRun(T))
+        ' Every two weeks on Monday and Sunday: a run on a Sunday skips the next week.
+        Dim Sunday As Date = Now.Date.AddDays(-7 - Now.DayOfWeek).AddHours(10)
+        T.WeeklyProperties = New Weekly With {.Monday = True, .Sunday = True}
+        T.ScheduleSettings.Frequency = 2
+        T.LastRunTime = Text(Sunday)
+        Assert.Equal(Text(Sunday.AddDays(8)), NextRun(T))
     End Sub
 
     ''' <summary>Only the month after next is chosen: the 20th of it, or its second Monday.</summary>
