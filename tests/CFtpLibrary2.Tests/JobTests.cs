@@ -1,7 +1,9 @@
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Text;
 using CFtpLibrary2.Core;
+using CFtpLibrary2.Ftp;
 using CFtpLibrary2.FtpClient;
 using Xunit;
 
@@ -67,6 +69,23 @@ namespace CFtpLibrary2.Tests
                 Assert.False(main.IsConnected);
                 Assert.Equal(CFtpStateChangedEventArgs.StateConstants.NOTCONNECTED, states.Last());
             }
+        }
+
+        [Fact]
+        public void RepliesThatArriveTogetherAreReadOneByOne()
+        {
+            MemoryStream control = new MemoryStream(Encoding.ASCII.GetBytes("150 Opening data connection\r\n226 Transfer complete\r\n"));
+            Assert.Equal(150, new CFtpResponse(control).ResponseCode);
+            Assert.Equal(226, new CFtpResponse(control).ResponseCode);
+        }
+
+        [Fact]
+        public void MultiLineReplyWithPlainTextLinesIsRead()
+        {
+            MemoryStream control = new MemoryStream(Encoding.ASCII.GetBytes("230-Welcome\r\nPlease behave.\r\n230 Logged in\r\n"));
+            CFtpResponse reply = new CFtpResponse(control);
+            Assert.Equal(230, reply.ResponseCode);
+            Assert.Equal(3, reply.Responses.Count);
         }
 
         [Theory]

@@ -1,6 +1,8 @@
 using System;
 using System.Collections;
+using System.Globalization;
 using System.IO;
+using System.Runtime.CompilerServices;
 using System.Text;
 using CFtpLibrary2.Core;
 using CFtpLibrary2.Common;
@@ -31,6 +33,7 @@ namespace CFtpLibrary2.Ftp
         
         private Queue m_Responses;
         private int m_Responsecode;
+        private static ConditionalWeakTable<Stream, TextReader> m_Readers = new ConditionalWeakTable<Stream, TextReader>();
 
         public int ResponseCode
         {
@@ -51,17 +54,23 @@ namespace CFtpLibrary2.Ftp
         public CFtpResponse(Stream m)
         {
             string line;
-            TextReader reader = new StreamReader(m);
+            // One reader per connection, so a reply that came with this one stays for the next
+            TextReader reader = m_Readers.GetValue(m, s => new StreamReader(s));
             m_Responses = new Queue();
+            int first = -1;
             while(true)
             {
                 try
                 {
                     line = GetLine(reader);
-                    m_Responsecode = -1;
-                    if(!line.StartsWith(" "))
+                    // Inner lines of a multi-line reply may start with any text
+                    if(line.Length < 3 || !int.TryParse(line.Substring(0,3), NumberStyles.None, CultureInfo.InvariantCulture, out m_Responsecode))
                     {
-                        m_Responsecode = int.Parse(line.Substring(0,3));
+                        m_Responsecode = -1;
+                    }
+                    if(first == -1)
+                    {
+                        first = m_Responsecode;
                     }
                 }
                 catch(Exception ex)
@@ -81,7 +90,8 @@ namespace CFtpLibrary2.Ftp
                         continue;
                     }
                 }
-                if(reader.Peek() == -1)
+                // The reply ends at its code's last line; a reply sent after it is left for the next
+                if(m_Responsecode != -1 && m_Responsecode == first)
                 {
                     break;
                 }
