@@ -1,7 +1,9 @@
+using System.Collections;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Text;
+using CFtpLibrary2.Common;
 using CFtpLibrary2.Core;
 using CFtpLibrary2.Ftp;
 using CFtpLibrary2.FtpClient;
@@ -238,6 +240,9 @@ namespace CFtpLibrary2.Tests
                 CFtpTransferThread transfer = Transfer(site, queued);
                 Assert.True(transfer.SnapshotSite(site.Dir + "/snap"));
                 Assert.Empty(queued);
+                CFtpDirectory saved = CFtpSnapShot.GetSnapShot(site.Bookmark).Directory;
+                saved.Refresh(new Queue(new[] { "-rw-r--r-- 1 ftp ftp 3 Sep 24 15:50 old.txt" }));
+                Assert.Equal("old.txt", saved.Files.Single().Name);
 
                 site.Put("snap/in/new.txt", "new");
                 Assert.True(transfer.DownloadUsingSnapShot(site.Dir + "/snap", site.Local, 0, ""));

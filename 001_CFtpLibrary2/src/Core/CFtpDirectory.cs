@@ -1,6 +1,7 @@
 using System;
 using System.Text.RegularExpressions;
 using System.Collections;
+using System.Runtime.Serialization;
 using CFtpLibrary2.Common;
 
 namespace CFtpLibrary2.Core
@@ -127,6 +128,23 @@ namespace CFtpLibrary2.Core
 			// Must be set before loading, because every parsed entry copies this flag.
 			this.m_isDownloaded = Downloaded;
 			this.LoadDirectoryItems(List);
+		}
+
+		/// <summary>
+		/// The expressions are not serialized, so a deserialized snapshot takes them from a new
+		/// instance before it parses a listing.
+		/// </summary>
+		[OnDeserialized()]
+		private void OnDeserialized(StreamingContext context)
+		{
+			CFtpDirectory parser = new CFtpDirectory("/");
+			this.m_UnixListLineExpression = parser.m_UnixListLineExpression;
+			this.m_UnixListLineExpression1 = parser.m_UnixListLineExpression1;
+			this.m_UnixListLineExpression2 = parser.m_UnixListLineExpression2;
+			this.m_UnixListLineExpression3 = parser.m_UnixListLineExpression3;
+			this.m_UnixListLineExpression4 = parser.m_UnixListLineExpression4;
+			this.m_UnixListLineExpression5 = parser.m_UnixListLineExpression5;
+			this.m_DosListLineExpression = parser.m_DosListLineExpression;
 		}
 
 		/// <summary>
