@@ -1,12 +1,17 @@
+using System;
 using System.Collections;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Net;
+using System.Net.Sockets;
 using System.Text;
+using System.Threading;
 using CFtpLibrary2.Common;
 using CFtpLibrary2.Core;
 using CFtpLibrary2.Ftp;
 using CFtpLibrary2.FtpClient;
+using Microsoft.VisualBasic;
 using Xunit;
 
 [assembly: CollectionBehavior(DisableTestParallelization = true)]
@@ -179,6 +184,21 @@ namespace CFtpLibrary2.Tests
             }
         }
 
+        [Fact]
+        public void DownloadWhoseDataConnectionStallsFails()
+        {
+            using (Site site = new Site("active"))
+            using (FakeFtp fake = new FakeFtp(site))
+            {
+                fake.Data = d => { d.Send(new byte[100]); Thread.Sleep(4000); };
+                CFtpTransferThread transfer = Transfer(site, new List<CFtpAddFileToQueueEventArgs>());
+                transfer.ConnectionTimeOut = 1;
+                string downloaded = "";
+                Assert.False(transfer.DownloadFile("/f.bin", site.Local, 0, ref downloaded));
+                transfer.Disconnect();
+            }
+        }
+
         [Theory]
         [InlineData("pasv")]
         [InlineData("active")]
@@ -269,6 +289,76 @@ namespace CFtpLibrary2.Tests
                 Assert.Equal("xEC_1.xml", queued.Single().Filename);
                 Assert.Equal(CFtpAddFileToQueueEventArgs.ActionType.DownloadandDelete, queued.Single().Action);
                 transfer.Disconnect();
+            }
+        }
+
+        /// <summary>
+        /// A one-session FTP server on 127.0.0.1 that the site points to, for what the local
+        /// servers never do: it answers the login, runs AfterLogin after the login's PWD, and
+        /// hands RETR's active data connection to Data before it replies 226.
+        /// </summary>
+        private sealed class FakeFtp : IDisposable
+        {
+            private readonly TcpListener m_Listener = new TcpListener(IPAddress.Loopback, 0);
+            private int m_DataPort;
+            public Action<StreamWriter> AfterLogin = w => { };
+            public Action<Socket> Data = d => { };
+
+            public FakeFtp(Site site)
+            {
+                m_Listener.Start();
+                Interaction.SaveSetting("CFTP", site.Bookmark, "PORT", ((IPEndPoint)m_Listener.LocalEndpoint).Port.ToString());
+                new Thread(Serve) { IsBackground = true }.Start();
+            }
+
+            private void Serve()
+            {
+                using (TcpClient client = m_Listener.AcceptTcpClient())
+                {
+                    StreamReader r = new StreamReader(client.GetStream());
+                    StreamWriter w = new StreamWriter(client.GetStream()) { AutoFlush = true, NewLine = "\r\n" };
+                    w.WriteLine("220 fake");
+                    bool loggedIn = false;
+                    for (string line = r.ReadLine(); line != null; line = r.ReadLine())
+                    {
+                        switch (line.Split(' ')[0])
+                        {
+                            case "USER": w.WriteLine("331 password"); break;
+                            case "PASS": w.WriteLine("230 logged in"); break;
+                            case "REST": w.WriteLine("350 restarting"); break;
+                            case "SYST": w.WriteLine("215 UNIX Type: L8"); break;
+                            case "CWD": w.WriteLine("250 changed"); break;
+                            case "SIZE": w.WriteLine("213 1000"); break;
+                            case "PWD":
+                                w.WriteLine("257 \"/\"");
+                                if (!loggedIn)
+                                {
+                                    loggedIn = true;
+                                    AfterLogin(w);
+                                }
+                                break;
+                            case "PORT":
+                                string[] hostPort = line.Substring(5).Split(',');
+                                m_DataPort = int.Parse(hostPort[4]) * 256 + int.Parse(hostPort[5]);
+                                w.WriteLine("200 port");
+                                break;
+                            case "RETR":
+                                w.WriteLine("150 opening");
+                                using (TcpClient data = new TcpClient("127.0.0.1", m_DataPort))
+                                {
+                                    Data(data.Client);
+                                }
+                                w.WriteLine("226 done");
+                                break;
+                            default: w.WriteLine("200 ok"); break;
+                        }
+                    }
+                }
+            }
+
+            public void Dispose()
+            {
+                m_Listener.Stop();
             }
         }
     }

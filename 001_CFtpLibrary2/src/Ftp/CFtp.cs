@@ -587,6 +587,7 @@ namespace CFtpLibrary2.Ftp
                     catch (Exception E)
                     {
                         CFtpLog.LogMessage((E.Message + E.Source + step), "Download File Reading");
+                        throw;
                     }
 
                     if (m_FlagAbort)
