@@ -95,6 +95,21 @@ namespace CFtpLibrary2.Tests
             Assert.Equal(3, reply.Responses.Count);
         }
 
+        [Fact]
+        public void ReplyWaitingOnAnIdleConnectionClosesIt()
+        {
+            using (Site site = new Site("pasv"))
+            using (FakeFtp fake = new FakeFtp(site))
+            {
+                fake.AfterLogin = w => { Thread.Sleep(300); w.WriteLine("200 late"); };
+                CFtpMainThread main = Main(site, new List<CFtpDirectory>(), new List<string>());
+                Assert.True(main.Connect(false));
+                Thread.Sleep(1000);
+                main.GetConnectionTimeOut(false);
+                Assert.False(main.IsConnected);
+            }
+        }
+
         [Theory]
         [InlineData("pasv")]
         [InlineData("sftp")]

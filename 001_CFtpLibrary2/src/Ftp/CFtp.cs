@@ -1515,7 +1515,7 @@ namespace CFtpLibrary2.Ftp
                 }
 
                 GetServerResponse(false);
-                s.Close();
+                Close();
                 return false;
 
             }
