@@ -7,6 +7,7 @@ using System.Net;
 using System.Net.Sockets;
 using System.Text;
 using System.Threading;
+using System.Threading.Tasks;
 using CFtpLibrary2.Common;
 using CFtpLibrary2.Core;
 using CFtpLibrary2.Ftp;
@@ -283,6 +284,19 @@ namespace CFtpLibrary2.Tests
                 Assert.True(transfer.DownloadUsingSnapShot(site.Dir + "/snap", site.Local, 0, ""));
                 Assert.Equal("new.txt", queued.Single().Filename);
                 Assert.Equal(CFtpAddFileToQueueEventArgs.ActionType.Download, queued.Single().Action);
+                transfer.Disconnect();
+            }
+        }
+
+        [Fact]
+        public void SnapshotOfAFolderThatIsNotThereFails()
+        {
+            using (Site site = new Site("pasv"))
+            {
+                CFtpTransferThread transfer = Transfer(site, new List<CFtpAddFileToQueueEventArgs>());
+                Task<bool> snapshot = Task.Run(() => transfer.SnapshotSite(site.Dir + "/gone"));
+                Assert.True(snapshot.Wait(TimeSpan.FromSeconds(120)));
+                Assert.False(snapshot.Result);
                 transfer.Disconnect();
             }
         }

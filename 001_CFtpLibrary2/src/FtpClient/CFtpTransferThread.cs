@@ -525,9 +525,9 @@ namespace CFtpLibrary2.FtpClient
 
             if (!this.ChangeDirectory(FullRemotePath, false))
             {
-                // Waits 30 seconds, reconnects and retries with no attempt limit. The call does
-                // not return until the folder can be entered.
-                for (; ; )
+                // Waits 30 seconds, reconnects and retries once, as Compare does. A folder that
+                // still cannot be entered throws, which ends the snapshot.
+                for (int attempt = 1; ; attempt++)
                 {
                     m_Ftp_GettingListInSnapshot("1BuildSnapShot", "Ftp Disconnected please wait to connect again");
                     System.Threading.Thread.Sleep(30000);
@@ -537,6 +537,8 @@ namespace CFtpLibrary2.FtpClient
 
                     if (this.ChangeDirectory(FullRemotePath, false))
                         break ;
+                    if (attempt == 1)
+                        throw new CFtpException("Could not open directory [" + FullRemotePath + "]");
                 }
             }
     
@@ -546,9 +548,9 @@ namespace CFtpLibrary2.FtpClient
 
             if (!m_Ftp.GetList(ref dir, isdownloaded))
             {
-                // Same unbounded retry for the listing. Each attempt re-enters the folder first,
+                // Same single retry for the listing. The attempt re-enters the folder first,
                 // because reconnecting resets the working directory.
-                for (; ; )
+                for (int attempt = 1; ; attempt++)
                 {
                     m_Ftp_GettingListInSnapshot("1BuildSnapShot", "Ftp Disconnected please wait to connect again");
                     System.Threading.Thread.Sleep(30000);
@@ -563,6 +565,8 @@ namespace CFtpLibrary2.FtpClient
                             break;
                         }
                     }
+                    if (attempt == 1)
+                        throw new CFtpException("Could not list directory [" + FullRemotePath + "]");
                 }
             }
 
@@ -627,7 +631,7 @@ namespace CFtpLibrary2.FtpClient
             CFtpLog.LogMessageSnap("-- Started Comparing path(" + currentfolder + ") with remote server (" + this.Bookmark + ")", "Compare");
             CFtpLog.LogMessageSnap("-- Retrieveing path(" + currentfolder + ") from remote server (" + this.Bookmark + ")", "Compare");
 
-            // Unlike BuildSnapShot, Compare retries only once after 30 seconds and then throws.
+            // Like BuildSnapShot, Compare retries only once after 30 seconds and then throws.
             // The exception ends the whole DownloadUsingSnapShot run.
             if (!this.ChangeDirectory(currentfolder, false))
             {
