@@ -111,6 +111,22 @@ namespace CFtpLibrary2.Tests
             }
         }
 
+        [Fact]
+        public void ActiveListingAfterDisconnectFailsWithoutEndingTheProcess()
+        {
+            using (Site site = new Site("active"))
+            {
+                List<string> errors = new List<string>();
+                CFtpMainThread main = Main(site, new List<CFtpDirectory>(), errors);
+                Assert.True(main.Connect(true));
+                main.Disconnect();
+                main.RefreshCurrentDirectory();
+                Assert.Contains("LIST ERROR", errors);
+                GC.Collect();
+                GC.WaitForPendingFinalizers();
+            }
+        }
+
         [Theory]
         [InlineData("pasv")]
         [InlineData("sftp")]

@@ -37,13 +37,17 @@ namespace CFtpLibrary2.Ftp
             this.m_Thread.SendCommand("PORT " + str1, false);
             if (this.m_Thread.LastResponse.ResponseCode != 200)
             {
+               this.m_TcpListener.Stop();
                throw new CFtpException("Could not build data connection");
             }
         }
 
         ~CFtpActiveDataStream()
         {
-            this.m_TcpListener.Stop();
+            if (this.m_TcpListener != null)
+            {
+                this.m_TcpListener.Stop();
+            }
             this.m_StreamReader = null;
             this.m_Stream = null;
             this.m_TcpListener = null;
@@ -73,8 +77,13 @@ namespace CFtpLibrary2.Ftp
                     this.m_TcpListener.Start();
                     break;
                 }
-                catch (SocketException)
+                catch (SocketException e)
                 {
+                    // No port binds to an address that is not of this host
+                    if (e.SocketErrorCode == SocketError.AddressNotAvailable)
+                    {
+                        throw;
+                    }
                     continue;
                 }
             }
@@ -122,6 +131,7 @@ namespace CFtpLibrary2.Ftp
                 this.m_StreamReader.Close();
                 this.m_Stream.Close();
                 this.m_TcpClient.Close();
+                this.m_TcpListener.Stop();
             }
             catch (Exception)
             {
