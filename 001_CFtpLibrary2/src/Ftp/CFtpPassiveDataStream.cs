@@ -17,8 +17,8 @@ namespace CFtpLibrary2.Ftp
         public override void Open()
         {
                 m_TcpClient.NoDelay = false;
-                m_TcpClient.ReceiveTimeout = 30000;
-                m_TcpClient.SendTimeout = 30000;
+                m_TcpClient.ReceiveTimeout = m_Thread.ConnectionSettings.ConnectionTimeout * 1000;
+                m_TcpClient.SendTimeout = m_Thread.ConnectionSettings.ConnectionTimeout * 1000;
                 m_Stream = m_TcpClient.GetStream();
                 m_StreamReader = new StreamReader(m_Stream);
         }
