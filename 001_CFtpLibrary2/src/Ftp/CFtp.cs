@@ -808,6 +808,14 @@ namespace CFtpLibrary2.Ftp
                             }
 
                         }
+                        else
+                        {
+                            throw new CFtpException(((string)(LastResponse.Responses.Peek())));
+                        }
+                    }
+                    else
+                    {
+                        throw new CFtpException(((string)(LastResponse.Responses.Peek())));
                     }
                 }
 
@@ -2611,7 +2619,7 @@ namespace CFtpLibrary2.Ftp
             }
             catch (Exception ex)
             {
-                Microsoft.VisualBasic.Interaction.MsgBox(ex.Message, Microsoft.VisualBasic.MsgBoxStyle.OkOnly, FullRemoteFilePath);
+                CFtpLog.LogMessage(ex.Message, "GetFileCreateTime(" + FullRemoteFilePath + ")");
             }
 
             return FileDateTime;
