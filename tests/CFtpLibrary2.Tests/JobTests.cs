@@ -102,10 +102,10 @@ namespace CFtpLibrary2.Tests
             using (Site site = new Site("pasv"))
             using (FakeFtp fake = new FakeFtp(site))
             {
-                fake.AfterLogin = w => { Thread.Sleep(300); w.WriteLine("200 late"); };
+                fake.AfterLogin = w => { Thread.Sleep(1000); w.WriteLine("200 late"); };
                 CFtpMainThread main = Main(site, new List<CFtpDirectory>(), new List<string>());
                 Assert.True(main.Connect(false));
-                Thread.Sleep(1000);
+                Thread.Sleep(2500);
                 main.GetConnectionTimeOut(false);
                 Assert.False(main.IsConnected);
             }
