@@ -587,6 +587,7 @@ namespace CFtpLibrary2.Ftp
                     catch (Exception E)
                     {
                         CFtpLog.LogMessage((E.Message + E.Source + step), "Download File Reading");
+                        throw;
                     }
 
                     if (m_FlagAbort)
@@ -807,6 +808,14 @@ namespace CFtpLibrary2.Ftp
                             }
 
                         }
+                        else
+                        {
+                            throw new CFtpException(((string)(LastResponse.Responses.Peek())));
+                        }
+                    }
+                    else
+                    {
+                        throw new CFtpException(((string)(LastResponse.Responses.Peek())));
                     }
                 }
 
@@ -1514,7 +1523,7 @@ namespace CFtpLibrary2.Ftp
                 }
 
                 GetServerResponse(false);
-                s.Close();
+                Close();
                 return false;
 
             }
@@ -2610,7 +2619,7 @@ namespace CFtpLibrary2.Ftp
             }
             catch (Exception ex)
             {
-                Microsoft.VisualBasic.Interaction.MsgBox(ex.Message, Microsoft.VisualBasic.MsgBoxStyle.OkOnly, FullRemoteFilePath);
+                CFtpLog.LogMessage(ex.Message, "GetFileCreateTime(" + FullRemoteFilePath + ")");
             }
 
             return FileDateTime;
