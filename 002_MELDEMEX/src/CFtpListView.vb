@@ -1713,10 +1713,13 @@ Partial Public Class CFtpListView
             End If
         Catch
         End Try
-        ' False only for the synchronous reconnects, which must not block in the idle loop.
+        ' False only for the synchronous reconnects, which must not block in the idle loop; it is
+        ' set again for the next change of folder.
         If CallIdle Then
             m_State = StateConstants.IDLE
             IdleProc()
+        Else
+            CallIdle = True
         End If
     End Sub
 

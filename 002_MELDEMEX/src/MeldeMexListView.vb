@@ -568,10 +568,12 @@ NextIt:
 
         End Try
         ' Callers that run ProcessCD on the UI thread clear CallIdle, so the idle wait does not
-        ' hold the form for the whole timeout.
+        ' hold the form for the whole timeout; it is set again for the next change of folder.
         If CallIdle Then
             m_State = StateConstants.IDLE
             IdleProc()
+        Else
+            CallIdle = True
         End If
     End Sub
     Private Sub ParseTimeStamp(ByVal item As FtpItemInfo, ByRef lstitem As ListViewItem)

@@ -123,6 +123,13 @@ Public Class BrowseTests
                            Assert.True(Member(Frm, "MIRemoteCreateDirectory").Enabled)
                            WaitFor(Function() Member(Frm, "TBBServerInfo").Enabled)
                            WaitFor(Function() Not Member(Frm, "TBBDisconnect").Enabled AndAlso Not Member(Lv, "m_isConnected"), 30)
+                           ' Refresh reconnects; a folder opened after it ends idle as well.
+                           Member(Frm, "MIRemoteRefreshDirectory").PerformClick()
+                           Listed(Lv, "a.txt,d")
+                           SelectOnly(Lv, "d")
+                           Invoke(Lv, "OnDoubleClick", EventArgs.Empty)
+                           Listed(Lv, "b.txt")
+                           WaitFor(Function() Not Member(Lv, "m_isConnected"), 30)
                        End Sub)
     End Sub
 
