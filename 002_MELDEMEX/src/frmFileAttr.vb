@@ -79,7 +79,8 @@ Public Class FrmFileAttr
     End Sub
 
     Private Sub setAttribute(ByVal i As Integer, ByVal index As Integer)
-        Dim temp() As Char = TxtAttr.Text.ToCharArray()
+        ' A value shorter than three digits is filled with "0" on the right.
+        Dim temp() As Char = TxtAttr.Text.PadRight(3, "0"c).ToCharArray()
         ' Index 0, 3 or 6 picks digit 0, 1 or 2. A four-digit value shifts this right by one.
         Dim pos As Integer = Math.Floor(i / 3)
         If temp.Length = 4 Then pos += 1

@@ -339,13 +339,20 @@ Public Class BrowseTests
                            Assert.Equal("hello", File.ReadAllText(Ftp & "/d/a.txt"))
                            ' File Attributes: 640 typed in the dialog is applied on the server.
                            SelectOnly(Lv, "b.txt")
+                           Dim Emptied As String = ""
                            OnDialog(Of FrmFileAttr)(Sub(F)
+                                                        ' A box toggled while the value is emptied fills the digits in.
+                                                        Member(F, "TxtAttr").Text = "700"
+                                                        Member(F, "TxtAttr").Text = ""
+                                                        Member(F, "ChORead").Checked = False
+                                                        Emptied = Member(F, "TxtAttr").Text
                                                         Member(F, "TxtAttr").Text = "640"
                                                         Member(F, "BtnOk").PerformClick()
                                                     End Sub)
                            Member(Lv, "MIFileAttributes").PerformClick()
                            WaitFor(Function() CInt(Lv.State) = 1 AndAlso Row(Lv, "b.txt").SubItems(3).Text = "-rw-r-----")
                            Assert.Equal("640", Shell("stat", "-c %a " & Ftp & "/b.txt"))
+                           Assert.Equal("300", Emptied)
                            ' Copy Path: the selected row's full path, then the current folder.
                            SelectOnly(Lv, "b.txt")
                            Member(Frm, "MIRemoteCopyPath").PerformClick()
