@@ -470,6 +470,7 @@ Public Class BrowseTests
                            Invoke(LvL, "OnAfterLabelEdit", Edit)
                            Assert.True(Edit.CancelEdit)
                            Invoke(LvL, "OnAfterLabelEdit", New LabelEditEventArgs(Row(LvL, "f.txt").Index, "g.txt"))
+                           Row(LvL, "f.txt").Text = "g.txt"
                            Assert.Equal("f", File.ReadAllText(Local & "/g.txt"))
                            WaitFor(Function() Names(LvL) = "g.txt,nd")
                            SelectOnly(LvL, "g.txt")
@@ -488,6 +489,15 @@ Public Class BrowseTests
                            File.WriteAllText(Local & "/r.txt", "r")
                            Member(Frm, "MILocalRefresh").PerformClick()
                            Assert.Equal("g.txt,r.txt", Names(LvL))
+                           ' A renamed folder opens under its new name.
+                           Directory.CreateDirectory(Local & "/nd")
+                           Member(Frm, "MILocalRefresh").PerformClick()
+                           Invoke(LvL, "OnAfterLabelEdit", New LabelEditEventArgs(Row(LvL, "nd").Index, "ne"))
+                           Row(LvL, "nd").Text = "ne"
+                           SelectOnly(LvL, "ne")
+                           Answer("MELDEMEX", "OK")
+                           Invoke(Frm, "LvLocal_DoubleClick", LvL, EventArgs.Empty)
+                           Assert.Equal(Local & "/ne", CStr(LvL.Tag))
                        End Sub)
     End Sub
 End Class
