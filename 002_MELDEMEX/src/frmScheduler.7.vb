@@ -608,8 +608,8 @@ Partial Public Class FrmScheduler
             Dim NextRunTime As String
             Dim frm As New FrmTaskSettings
             Dim strbookmark As String
-            ' Scheduling stops while the dialog is open. InitSchedule restarts it only after a
-            ' task is added.
+            ' Scheduling stops while the dialog is open. InitSchedule restarts it once the dialog
+            ' is closed, or after an error.
             StopSchedule()
             Dim x As FrmTaskSettings
             x = frm
@@ -686,6 +686,7 @@ Partial Public Class FrmScheduler
             InitSchedule()
             SaveToFile(Nothing)
         Catch
+            InitSchedule()
         End Try
 
 
