@@ -114,7 +114,8 @@ Partial Public Class FrmScheduler
                 System.IO.Directory.CreateDirectory(Dir + frm.TxtResult.Text)
 
             End If
-        Catch
+        Catch ex As Exception
+            ErrorOccured(ex.Message)
         End Try
     End Sub
 
@@ -521,9 +522,10 @@ Partial Public Class FrmScheduler
     Private Sub StartProcess(ByVal Path As String)
 
         Dim P As New Process
-        ' Exited is raised only when EnableRaisingEvents is set. Its handler disposes the process
-        ' and re-enables the help button.
+        ' Exited is raised only when EnableRaisingEvents is set, and on the form's thread. Its
+        ' handler disposes the process and re-enables the help button.
         P.EnableRaisingEvents = True
+        P.SynchronizingObject = Me
         AddHandler P.Exited, AddressOf OnProcessExit
         P.StartInfo.FileName = Path
         P.StartInfo.ErrorDialog = True
