@@ -221,8 +221,8 @@ Partial Public Class FrmScheduler
     Declare Function SetForegroundWindow Lib "user32" (ByVal hwnd As Integer) As Integer
 
     'Custom declaractions
-    Private Declare Function SetWindowText Lib "user32" Alias "SetWindowTextA" (ByVal hwnd As Long, ByVal lpString As String) As Long
-    Private Declare Function BringWindowToTop Lib "user32" (ByVal hwnd As Long) As Long
+    Private Declare Function SetWindowText Lib "user32" Alias "SetWindowTextA" (ByVal hwnd As IntPtr, ByVal lpString As String) As Integer
+    Private Declare Function BringWindowToTop Lib "user32" (ByVal hwnd As IntPtr) As Integer
 
 
 #End Region
