@@ -1506,6 +1506,7 @@ Partial Public Class CFtpListView
             Next
             m_FtpSession.RefreshCurrentDirectory()
         Catch
+            M_AttrCollection.Clear()
         End Try
         m_RemotePath = ""
         m_State = StateConstants.IDLE
