@@ -419,7 +419,7 @@ Public Class BrowseTests
                        End Sub)
     End Sub
 
-    ''' <summary>The task dialog's Set Remote Path: the remote folder picker lists the site; a picked folder is confirmed.</summary>
+    ''' <summary>The task dialog's Set Remote Path: the remote folder picker lists the site, refreshes after a disconnect; a picked folder is confirmed.</summary>
     <Fact>
     Public Sub RemoteFolderPickerFromTheTaskDialog()
         FtpFolder()
@@ -433,6 +433,16 @@ Public Class BrowseTests
                                                             OnDialog(Of FrmRemotePath)(Sub(R)
                                                                                            OnDialog(Of FormScheduler)(Sub(P)
                                                                                                                           Dim Lv = Member(P, "LvRemote")
+                                                                                                                          WaitFor(Function() Names(Lv) = "a.txt,d" AndAlso Member(P, "BtnOk").Enabled)
+                                                                                                                          ' F5 after a disconnect reconnects; a folder opened after it, and the way back up, are taken.
+                                                                                                                          Lv.Disconnect()
+                                                                                                                          WaitFor(Function() Not Member(Lv, "m_isConnected"))
+                                                                                                                          Invoke(Lv, "OnKeyUp", New KeyEventArgs(Keys.F5))
+                                                                                                                          WaitFor(Function() Names(Lv) = "a.txt,d" AndAlso CInt(Lv.State) = 1)
+                                                                                                                          SelectOnly(Lv, "d")
+                                                                                                                          Invoke(Lv, "OnDoubleClick", EventArgs.Empty)
+                                                                                                                          WaitFor(Function() Names(Lv) = "b.txt")
+                                                                                                                          Member(P, "BtnRemote").PerformClick()
                                                                                                                           WaitFor(Function() Names(Lv) = "a.txt,d" AndAlso Member(P, "BtnOk").Enabled)
                                                                                                                           SelectOnly(Lv, "d")
                                                                                                                           Member(P, "BtnOk").PerformClick()
