@@ -574,12 +574,13 @@ Partial Public Class FrmScheduler
             ' Nothing label means the edit was left unchanged.
             If e.Label <> LvLocal.Items(e.Item).Text And e.Label <> "" Then
 
-                ' Tag holds the full path of the item being renamed, and then its new path. An
-                ' item still found at the old path was not renamed, so the label reverts.
+                ' Tag holds the full path of the item being renamed. The watcher follows a renamed
+                ' file; a renamed folder takes its new path here. An item still found at the old
+                ' path was not renamed, so the label reverts.
                 CCommonMethods.Rename(CStr(LvLocal.Items(e.Item).Tag), e.Label)
                 If IO.File.Exists(CStr(LvLocal.Items(e.Item).Tag)) Or IO.Directory.Exists(CStr(LvLocal.Items(e.Item).Tag)) Then
                     e.CancelEdit = True
-                Else
+                ElseIf LvLocal.Items(e.Item).ImageIndex = 1 Then
                     LvLocal.Items(e.Item).Tag = IO.Path.Combine(IO.Path.GetDirectoryName(CStr(LvLocal.Items(e.Item).Tag)), e.Label)
                 End If
             Else

@@ -480,7 +480,6 @@ Public Class BrowseTests
                            Invoke(LvL, "OnAfterLabelEdit", Edit)
                            Assert.True(Edit.CancelEdit)
                            Invoke(LvL, "OnAfterLabelEdit", New LabelEditEventArgs(Row(LvL, "f.txt").Index, "g.txt"))
-                           Row(LvL, "f.txt").Text = "g.txt"
                            Assert.Equal("f", File.ReadAllText(Local & "/g.txt"))
                            WaitFor(Function() Names(LvL) = "g.txt,nd")
                            SelectOnly(LvL, "g.txt")
