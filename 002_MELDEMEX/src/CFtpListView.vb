@@ -1506,6 +1506,7 @@ Partial Public Class CFtpListView
             Next
             m_FtpSession.RefreshCurrentDirectory()
         Catch
+            M_AttrCollection.Clear()
         End Try
         m_RemotePath = ""
         m_State = StateConstants.IDLE
@@ -1713,10 +1714,13 @@ Partial Public Class CFtpListView
             End If
         Catch
         End Try
-        ' False only for the synchronous reconnects, which must not block in the idle loop.
+        ' False only for the synchronous reconnects, which must not block in the idle loop; it is
+        ' set again for the next change of folder.
         If CallIdle Then
             m_State = StateConstants.IDLE
             IdleProc()
+        Else
+            CallIdle = True
         End If
     End Sub
 

@@ -114,7 +114,8 @@ Partial Public Class FrmScheduler
                 System.IO.Directory.CreateDirectory(Dir + frm.TxtResult.Text)
 
             End If
-        Catch
+        Catch ex As Exception
+            ErrorOccured(ex.Message)
         End Try
     End Sub
 
@@ -521,9 +522,10 @@ Partial Public Class FrmScheduler
     Private Sub StartProcess(ByVal Path As String)
 
         Dim P As New Process
-        ' Exited is raised only when EnableRaisingEvents is set. Its handler disposes the process
-        ' and re-enables the help button.
+        ' Exited is raised only when EnableRaisingEvents is set, and on the form's thread. Its
+        ' handler disposes the process and re-enables the help button.
         P.EnableRaisingEvents = True
+        P.SynchronizingObject = Me
         AddHandler P.Exited, AddressOf OnProcessExit
         P.StartInfo.FileName = Path
         P.StartInfo.ErrorDialog = True
@@ -572,8 +574,15 @@ Partial Public Class FrmScheduler
             ' Nothing label means the edit was left unchanged.
             If e.Label <> LvLocal.Items(e.Item).Text And e.Label <> "" Then
 
-                ' Tag holds the full path of the item being renamed.
+                ' Tag holds the full path of the item being renamed. The watcher follows a renamed
+                ' file; a renamed folder takes its new path here. An item still found at the old
+                ' path was not renamed, so the label reverts.
                 CCommonMethods.Rename(CStr(LvLocal.Items(e.Item).Tag), e.Label)
+                If IO.File.Exists(CStr(LvLocal.Items(e.Item).Tag)) Or IO.Directory.Exists(CStr(LvLocal.Items(e.Item).Tag)) Then
+                    e.CancelEdit = True
+                ElseIf LvLocal.Items(e.Item).ImageIndex = 1 Then
+                    LvLocal.Items(e.Item).Tag = IO.Path.Combine(IO.Path.GetDirectoryName(CStr(LvLocal.Items(e.Item).Tag)), e.Label)
+                End If
             Else
 
                 e.CancelEdit = True
@@ -602,8 +611,8 @@ Partial Public Class FrmScheduler
             Dim NextRunTime As String
             Dim frm As New FrmTaskSettings
             Dim strbookmark As String
-            ' Scheduling stops while the dialog is open. InitSchedule restarts it only after a
-            ' task is added.
+            ' Scheduling stops while the dialog is open. InitSchedule restarts it once the dialog
+            ' is closed, or after an error.
             StopSchedule()
             Dim x As FrmTaskSettings
             x = frm
@@ -680,6 +689,7 @@ Partial Public Class FrmScheduler
             InitSchedule()
             SaveToFile(Nothing)
         Catch
+            InitSchedule()
         End Try
 
 

@@ -123,6 +123,13 @@ Public Class BrowseTests
                            Assert.True(Member(Frm, "MIRemoteCreateDirectory").Enabled)
                            WaitFor(Function() Member(Frm, "TBBServerInfo").Enabled)
                            WaitFor(Function() Not Member(Frm, "TBBDisconnect").Enabled AndAlso Not Member(Lv, "m_isConnected"), 30)
+                           ' Refresh reconnects; a folder opened after it ends idle as well.
+                           Member(Frm, "MIRemoteRefreshDirectory").PerformClick()
+                           Listed(Lv, "a.txt,d")
+                           SelectOnly(Lv, "d")
+                           Invoke(Lv, "OnDoubleClick", EventArgs.Empty)
+                           Listed(Lv, "b.txt")
+                           WaitFor(Function() Not Member(Lv, "m_isConnected"), 30)
                        End Sub)
     End Sub
 
@@ -332,13 +339,20 @@ Public Class BrowseTests
                            Assert.Equal("hello", File.ReadAllText(Ftp & "/d/a.txt"))
                            ' File Attributes: 640 typed in the dialog is applied on the server.
                            SelectOnly(Lv, "b.txt")
+                           Dim Emptied As String = ""
                            OnDialog(Of FrmFileAttr)(Sub(F)
+                                                        ' A box toggled while the value is emptied fills the digits in.
+                                                        Member(F, "TxtAttr").Text = "700"
+                                                        Member(F, "TxtAttr").Text = ""
+                                                        Member(F, "ChORead").Checked = False
+                                                        Emptied = Member(F, "TxtAttr").Text
                                                         Member(F, "TxtAttr").Text = "640"
                                                         Member(F, "BtnOk").PerformClick()
                                                     End Sub)
                            Member(Lv, "MIFileAttributes").PerformClick()
                            WaitFor(Function() CInt(Lv.State) = 1 AndAlso Row(Lv, "b.txt").SubItems(3).Text = "-rw-r-----")
                            Assert.Equal("640", Shell("stat", "-c %a " & Ftp & "/b.txt"))
+                           Assert.Equal("300", Emptied)
                            ' Copy Path: the selected row's full path, then the current folder.
                            SelectOnly(Lv, "b.txt")
                            Member(Frm, "MIRemoteCopyPath").PerformClick()
@@ -405,7 +419,7 @@ Public Class BrowseTests
                        End Sub)
     End Sub
 
-    ''' <summary>The task dialog's Set Remote Path: the remote folder picker lists the site; a picked folder is confirmed.</summary>
+    ''' <summary>The task dialog's Set Remote Path: the remote folder picker lists the site, refreshes after a disconnect; a picked folder is confirmed.</summary>
     <Fact>
     Public Sub RemoteFolderPickerFromTheTaskDialog()
         FtpFolder()
@@ -419,6 +433,16 @@ Public Class BrowseTests
                                                             OnDialog(Of FrmRemotePath)(Sub(R)
                                                                                            OnDialog(Of FormScheduler)(Sub(P)
                                                                                                                           Dim Lv = Member(P, "LvRemote")
+                                                                                                                          WaitFor(Function() Names(Lv) = "a.txt,d" AndAlso Member(P, "BtnOk").Enabled)
+                                                                                                                          ' F5 after a disconnect reconnects; a folder opened after it, and the way back up, are taken.
+                                                                                                                          Lv.Disconnect()
+                                                                                                                          WaitFor(Function() Not Member(Lv, "m_isConnected"))
+                                                                                                                          Invoke(Lv, "OnKeyUp", New KeyEventArgs(Keys.F5))
+                                                                                                                          WaitFor(Function() Names(Lv) = "a.txt,d" AndAlso CInt(Lv.State) = 1)
+                                                                                                                          SelectOnly(Lv, "d")
+                                                                                                                          Invoke(Lv, "OnDoubleClick", EventArgs.Empty)
+                                                                                                                          WaitFor(Function() Names(Lv) = "b.txt")
+                                                                                                                          Member(P, "BtnRemote").PerformClick()
                                                                                                                           WaitFor(Function() Names(Lv) = "a.txt,d" AndAlso Member(P, "BtnOk").Enabled)
                                                                                                                           SelectOnly(Lv, "d")
                                                                                                                           Member(P, "BtnOk").PerformClick()
@@ -474,6 +498,15 @@ Public Class BrowseTests
                            File.WriteAllText(Local & "/r.txt", "r")
                            Member(Frm, "MILocalRefresh").PerformClick()
                            Assert.Equal("g.txt,r.txt", Names(LvL))
+                           ' A renamed folder opens under its new name.
+                           Directory.CreateDirectory(Local & "/nd")
+                           Member(Frm, "MILocalRefresh").PerformClick()
+                           Invoke(LvL, "OnAfterLabelEdit", New LabelEditEventArgs(Row(LvL, "nd").Index, "ne"))
+                           Row(LvL, "nd").Text = "ne"
+                           SelectOnly(LvL, "ne")
+                           Answer("MELDEMEX", "OK")
+                           Invoke(Frm, "LvLocal_DoubleClick", LvL, EventArgs.Empty)
+                           Assert.Equal(Local & "/ne", CStr(LvL.Tag))
                        End Sub)
     End Sub
 End Class
