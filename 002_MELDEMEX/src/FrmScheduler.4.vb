@@ -42,6 +42,7 @@ Partial Public Class FrmScheduler
     End Sub
 
     Public Sub DownloadUsingSnapShot()
+        If LvLocal.Tag Is Nothing Then Exit Sub ' no local folder to download into
         LvRemote.DownloadUsingSnapShot(CStr(LvLocal.Tag))
     End Sub
 

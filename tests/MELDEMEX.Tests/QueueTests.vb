@@ -143,6 +143,13 @@ Public Class QueueTests
         File.WriteAllText(Path.Combine(D, "new.txt"), "brand new")
         File.WriteAllText(Path.Combine(D, "old.txt"), "old, changed")
         Connected("snap", Sub(Frm)
+                      ' With no local folder listed nothing is queued (its worker ended the program).
+                      Dim Pane As ListView = Lv(Frm, "LvLocal"), Folder As Object = Pane.Tag, Waited As Date = Now.AddSeconds(3)
+                      Pane.Tag = Nothing
+                      Member(Frm, "MIRemoteDownloadNew").PerformClick()
+                      WaitFor(Function() Now > Waited)
+                      Assert.Equal(0, Lv(Frm, "LVQueue").Items.Count)
+                      Pane.Tag = Folder
                       Member(Frm, "MIRemoteDownloadNew").PerformClick()
                       WaitRows(Frm, "LVDownloads", 2)
                   End Sub)
