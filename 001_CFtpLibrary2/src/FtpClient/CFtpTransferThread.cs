@@ -527,7 +527,7 @@ namespace CFtpLibrary2.FtpClient
             {
                 // Waits 30 seconds, reconnects and retries once, as Compare does. A folder that
                 // still cannot be entered throws, which ends the snapshot.
-                for (int attempt = 1; ; attempt++)
+                for (; ; )
                 {
                     m_Ftp_GettingListInSnapshot("1BuildSnapShot", "Ftp Disconnected please wait to connect again");
                     System.Threading.Thread.Sleep(30000);
@@ -537,8 +537,7 @@ namespace CFtpLibrary2.FtpClient
 
                     if (this.ChangeDirectory(FullRemotePath, false))
                         break ;
-                    if (attempt == 1)
-                        throw new CFtpException("Could not open directory [" + FullRemotePath + "]");
+                    throw new CFtpException("Could not open directory [" + FullRemotePath + "]");
                 }
             }
     
@@ -550,7 +549,7 @@ namespace CFtpLibrary2.FtpClient
             {
                 // Same single retry for the listing. The attempt re-enters the folder first,
                 // because reconnecting resets the working directory.
-                for (int attempt = 1; ; attempt++)
+                for (; ; )
                 {
                     m_Ftp_GettingListInSnapshot("1BuildSnapShot", "Ftp Disconnected please wait to connect again");
                     System.Threading.Thread.Sleep(30000);
@@ -565,8 +564,7 @@ namespace CFtpLibrary2.FtpClient
                             break;
                         }
                     }
-                    if (attempt == 1)
-                        throw new CFtpException("Could not list directory [" + FullRemotePath + "]");
+                    throw new CFtpException("Could not list directory [" + FullRemotePath + "]");
                 }
             }
 
