@@ -20,21 +20,20 @@ namespace CFtpLibrary2.Ftp
         {
 
             this.m_Thread = Thread;
-            IPAddress a;
+            IPAddress localAddress;
 
-            string str=LocalIp;
-            a = IPAddress.Parse(str);
+            localAddress = IPAddress.Parse(LocalIp);
 
-            int port = this.GetPort(a);
-            string str1 = string.Concat(new string[5]
+            int port = this.GetPort(localAddress);
+            string portArgument = string.Concat(new string[5]
 			{
-				a.ToString().Replace(".", ","),
+				localAddress.ToString().Replace(".", ","),
 				",",
 				Convert.ToString(port/256),
 				",",
 				Convert.ToString(port%256)}
 			);
-            this.m_Thread.SendCommand("PORT " + str1, false);
+            this.m_Thread.SendCommand("PORT " + portArgument, false);
             if (this.m_Thread.LastResponse.ResponseCode != 200)
             {
                this.m_TcpListener.Stop();
@@ -87,8 +86,7 @@ namespace CFtpLibrary2.Ftp
                     continue;
                 }
             }
-            int port1 = port;
-            return port1;
+            return port;
         }
 
         public override void Open()
@@ -120,8 +118,7 @@ namespace CFtpLibrary2.Ftp
 
         public override string ReadLine()
         {
-            string str = this.m_StreamReader.ReadLine();
-            return str;
+            return this.m_StreamReader.ReadLine();
         }
 
         public override void Close()

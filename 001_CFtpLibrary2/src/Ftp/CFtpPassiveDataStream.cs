@@ -35,8 +35,7 @@ namespace CFtpLibrary2.Ftp
 
         public override string ReadLine()
         {
-            string line = m_StreamReader.ReadLine();
-            return line;
+            return m_StreamReader.ReadLine();
         }
 
         public override void Close()
