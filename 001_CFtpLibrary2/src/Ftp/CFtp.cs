@@ -85,9 +85,7 @@ namespace CFtpLibrary2.Ftp
         {
             get
             {
-                bool result;
-                result = true;
-                return m_IsBusy == result;
+                return m_IsBusy;
             }
             set { m_IsBusy = value; }
         }
