@@ -1558,9 +1558,9 @@ namespace CFtpLibrary2.Ftp
 
         //'// Send command
         //'// -- Protocol support
-        private bool ProcessREST(long Num, bool RaiseError)
+        private bool ProcessREST(long Offset, bool RaiseError)
         {
-            SendCommand(("REST " + Convert.ToString(Num)), RaiseError);
+            SendCommand(("REST " + Convert.ToString(Offset)), RaiseError);
             if (m_LastResponse.ResponseCode == 350)
             {
                 return true;
@@ -2004,10 +2004,10 @@ namespace CFtpLibrary2.Ftp
                 //'// Remove directory
                 int LastSlash;
                 LastSlash = Fullpath.LastIndexOf(@"/");
-                string m_Filename;
-                m_Filename = Fullpath.Substring((LastSlash + 1));
+                string DirName;
+                DirName = Fullpath.Substring((LastSlash + 1));
 
-                if (!(ProcessRMD(m_Filename)))
+                if (!(ProcessRMD(DirName)))
                 {
                     throw new CFtpException(((string)(LastResponse.Responses.Peek())));
                 }
@@ -2301,18 +2301,18 @@ namespace CFtpLibrary2.Ftp
             {
                 foreach (FtpItemInfo SubDir in Directory.SubDirectories)
                 {
-                    string m_remotepath = SubDir.Fullpath;
-                    if (m_remotepath.EndsWith("/"))
+                    string subDirPath = SubDir.Fullpath;
+                    if (subDirPath.EndsWith("/"))
                     {
-                        m_remotepath = m_remotepath.TrimEnd(new char[] { '/' });
+                        subDirPath = subDirPath.TrimEnd(new char[] { '/' });
                     }
 
-                    if (!IsPlainFileName(m_remotepath.Substring(m_remotepath.LastIndexOf("/") + 1)))
+                    if (!IsPlainFileName(subDirPath.Substring(subDirPath.LastIndexOf("/") + 1)))
                     {
                         continue;
                     }
 
-                    if (!(ExploreRemote(m_remotepath, FullLocalPath + RemoveLevel, ref BytesExplored, UpdateSnapShot, ref temp, Comment)))
+                    if (!(ExploreRemote(subDirPath, FullLocalPath + RemoveLevel, ref BytesExplored, UpdateSnapShot, ref temp, Comment)))
                     {
                         throw new CFtpException(((string)(LastResponse.Responses.Peek())));
                     }
