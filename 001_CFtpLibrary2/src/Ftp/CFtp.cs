@@ -393,7 +393,7 @@ namespace CFtpLibrary2.Ftp
 
             long TotalStepSize;
             long StepSize;
-            int p = 0;
+            int BufferSize = 0;
 
             byte[] Arr = null;
             int BytesRead;
@@ -542,13 +542,13 @@ namespace CFtpLibrary2.Ftp
                 TotalBytesRead = LocalStartFile;
 
                 step = 18;
-                p = 8192;
-                Arr = new byte[p];
+                BufferSize = 8192;
+                Arr = new byte[BufferSize];
 
 
                 //'// Read from datastream
                 step = 20;
-                BytesRead = ds.Read(ref Arr, ref sOffset, ref p);
+                BytesRead = ds.Read(ref Arr, ref sOffset, ref BufferSize);
 
                 step = 21;
                 while (BytesRead != 0)
@@ -580,7 +580,7 @@ namespace CFtpLibrary2.Ftp
                     //'// Read from datastream
                     try
                     {
-                        BytesRead = ds.Read(ref Arr, ref sOffset, ref p);
+                        BytesRead = ds.Read(ref Arr, ref sOffset, ref BufferSize);
                     }
                     catch (Exception E)
                     {
@@ -720,7 +720,7 @@ namespace CFtpLibrary2.Ftp
 
             int BytesRead;
             byte[] Arr = null;
-            int p;
+            int BufferSize;
 
             int Percent;
 
@@ -840,9 +840,9 @@ namespace CFtpLibrary2.Ftp
 
                 ds.Open();
 
-                p = 8192;
-                Arr = new byte[p];
-                BytesRead = oFile.Read(Arr, sOffset, p);
+                BufferSize = 8192;
+                Arr = new byte[BufferSize];
+                BytesRead = oFile.Read(Arr, sOffset, BufferSize);
 
                 while (BytesRead != 0)
                 {
@@ -876,7 +876,7 @@ namespace CFtpLibrary2.Ftp
                     }
 
                     //'// Read next portion
-                    BytesRead = oFile.Read(Arr, sOffset, p);
+                    BytesRead = oFile.Read(Arr, sOffset, BufferSize);
                 }
 
                 ds.Close();
@@ -1627,17 +1627,17 @@ namespace CFtpLibrary2.Ftp
             }
 
             //'// Notify data recived
-            Queue ar = new Queue();
-            string str = "";
+            Queue lines = new Queue();
+            string line = "";
 
             if (ProcessTYPE('A') && ProcessLIST())
             {
                 m_FtpDataStream.Open();
-                str = m_FtpDataStream.ReadLine();
-                while (str != null)
+                line = m_FtpDataStream.ReadLine();
+                while (line != null)
                 {
-                    ar.Enqueue(str);
-                    str = m_FtpDataStream.ReadLine();
+                    lines.Enqueue(line);
+                    line = m_FtpDataStream.ReadLine();
 
                     if (m_FlagAbort)
                     {
@@ -1652,7 +1652,7 @@ namespace CFtpLibrary2.Ftp
                 m_FtpDataStream = null;
 
                 //'// Create dir listing
-                Directory = new CFtpDirectory(m_ConnectionStatus.CurrentDirectory, ar, Downloaded);
+                Directory = new CFtpDirectory(m_ConnectionStatus.CurrentDirectory, lines, Downloaded);
 
                 if (!(m_LastResponse.ResponseCode == 226))
                 {
@@ -1687,17 +1687,17 @@ namespace CFtpLibrary2.Ftp
             }
 
             //'// Notify data recived
-            Queue ar = new Queue();
-            string str = "";
+            Queue lines = new Queue();
+            string line = "";
 
             if (ProcessTYPE('A') && ProcessLIST(RemotePath))
             {
                 m_FtpDataStream.Open();
-                str = m_FtpDataStream.ReadLine();
-                while (str != null)
+                line = m_FtpDataStream.ReadLine();
+                while (line != null)
                 {
-                    ar.Enqueue(str);
-                    str = m_FtpDataStream.ReadLine();
+                    lines.Enqueue(line);
+                    line = m_FtpDataStream.ReadLine();
 
                     if (m_FlagAbort)
                     {
@@ -1711,7 +1711,7 @@ namespace CFtpLibrary2.Ftp
                 m_FtpDataStream.Close();
 
                 //'// Create dir listing
-                Directory = new CFtpDirectory(m_ConnectionStatus.CurrentDirectory, ar, Downloaded);
+                Directory = new CFtpDirectory(m_ConnectionStatus.CurrentDirectory, lines, Downloaded);
 
                 filetimestamp = Directory.Files[0].Timestamp;
 
