@@ -1243,7 +1243,7 @@ namespace CFtpLibrary2.Ftp
             try
             {
                 m_LastResponse = new CFtpResponse(m_SckConnection.GetStream());
-                if (m_LastResponse.ResponseCode != 220)
+                if (m_LastResponse.ResponseCode != (int)CFtpResponse.ResponseCodes.SERVICEREADY)
                 {
                     if (ErrorOccured != null)
                     {
@@ -1253,12 +1253,12 @@ namespace CFtpLibrary2.Ftp
                 }
 
                 SendCommand(("USER " + m_FtpDetails.Username), false);
-                if (m_LastResponse.ResponseCode == 331)
+                if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.USERACCEPTEDWAITINGPASS)
                 {
                     SendCommand(("PASS " + m_FtpDetails.Password), false);
                 }
 
-                if (m_LastResponse.ResponseCode == 230)
+                if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.USERLOGGEDIN)
                 {
                     //'// Get Server settings
                     GetServerInformation();
@@ -1271,7 +1271,7 @@ namespace CFtpLibrary2.Ftp
 
                     return true;
                 }
-                else if (m_LastResponse.ResponseCode == 530)
+                else if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.USERNOTLOGGEDIN)
                 {
                     if (ErrorOccured != null)
                     {
@@ -1368,7 +1368,7 @@ namespace CFtpLibrary2.Ftp
             try
             {
                 m_LastResponse = new CFtpResponse(m_SckConnection.GetStream());
-                if (m_LastResponse.ResponseCode != 220)
+                if (m_LastResponse.ResponseCode != (int)CFtpResponse.ResponseCodes.SERVICEREADY)
                 {
                     if (ErrorOccured != null)
                     {
@@ -1381,12 +1381,12 @@ namespace CFtpLibrary2.Ftp
 
                 m_ConnectionStatus.IsConnected = true;
 
-                if (m_LastResponse.ResponseCode == 331)
+                if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.USERACCEPTEDWAITINGPASS)
                 {
                     SendCommand(("PASS " + m_FtpDetails.Password), false);
                 }
 
-                if (m_LastResponse.ResponseCode == 230)
+                if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.USERLOGGEDIN)
                 {
                     //'// Get Server settings
                     GetServerInformation();
@@ -1476,7 +1476,7 @@ namespace CFtpLibrary2.Ftp
                 }
 
                 //'// Close ftp connection when required by server
-                if (m_LastResponse.ResponseCode == 421)
+                if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.SERVICEUNAVAILABLE)
                 {
                     Close();
                 }
@@ -1561,7 +1561,7 @@ namespace CFtpLibrary2.Ftp
         private bool ProcessREST(long Offset, bool RaiseError)
         {
             SendCommand(("REST " + Convert.ToString(Offset)), RaiseError);
-            if (m_LastResponse.ResponseCode == 350)
+            if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.REQUESTFILEACTIONPENDING)
             {
                 return true;
             }
@@ -1575,7 +1575,7 @@ namespace CFtpLibrary2.Ftp
             Regex re = new Regex(@"(\s)(.*)");
             SendCommand(("SYST"), RaiseError);
 
-            if ((m_LastResponse.ResponseCode == 215))
+            if ((m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.SYSTSUCCESS))
             {
                 Match re_Match = re.Match(Convert.ToString(m_LastResponse.Responses.Peek()));
                 m_ConnectionStatus.ServerInformation = re_Match.Groups[2].Value;
@@ -1594,7 +1594,7 @@ namespace CFtpLibrary2.Ftp
             Regex re = new Regex(("(\")(.*)(\")"));
 
             SendCommand(("PWD"), RaiseError);
-            if ((m_LastResponse.ResponseCode == 257))
+            if ((m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.PWDSUCCESS))
             {
                 Match re_Match = re.Match(((string)(m_LastResponse.Responses.Peek())));
                 m_ConnectionStatus.CurrentDirectory = re_Match.Groups[2].Value;
@@ -1654,12 +1654,12 @@ namespace CFtpLibrary2.Ftp
                 //'// Create dir listing
                 Directory = new CFtpDirectory(m_ConnectionStatus.CurrentDirectory, lines, Downloaded);
 
-                if (!(m_LastResponse.ResponseCode == 226))
+                if (!(m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.CLOSINGDATACHANNEL))
                 {
                     Stream s = m_SckConnection.GetStream();
                     GetServerResponse(true);
                 }
-                if (m_LastResponse.ResponseCode == 226)
+                if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.CLOSINGDATACHANNEL)
                 {
                     result = true;
                 }
@@ -1715,7 +1715,7 @@ namespace CFtpLibrary2.Ftp
 
                 filetimestamp = Directory.Files[0].Timestamp;
 
-                if (m_LastResponse.ResponseCode != 226)
+                if (m_LastResponse.ResponseCode != (int)CFtpResponse.ResponseCodes.CLOSINGDATACHANNEL)
                 {
                     System.IO.Stream s = m_SckConnection.GetStream();
                     GetServerResponse(true);
@@ -1815,7 +1815,7 @@ namespace CFtpLibrary2.Ftp
         private bool ProcessTYPE(char Type)
         {
             SendCommand(("TYPE " + Type), true);
-            if (m_LastResponse.ResponseCode == 200)
+            if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.COMMANDSUCCESS)
             {
                 return true;
             }
@@ -1836,7 +1836,7 @@ namespace CFtpLibrary2.Ftp
             }
 
 
-            if (m_LastResponse.ResponseCode == 150 || m_LastResponse.ResponseCode == 125 || m_LastResponse.ResponseCode == 226)
+            if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.FILEOKBEGINOPENDATACHANNEL || m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.DATACHANNELOPENEDTRANSFERSTART || m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.CLOSINGDATACHANNEL)
             {
                 return true;
             }
@@ -1847,7 +1847,7 @@ namespace CFtpLibrary2.Ftp
         private bool ProcessLIST(string remotepath)
         {
             SendCommand(("LIST " + remotepath), true);
-            if (m_LastResponse.ResponseCode == 150 || m_LastResponse.ResponseCode == 125 || m_LastResponse.ResponseCode == 226)
+            if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.FILEOKBEGINOPENDATACHANNEL || m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.DATACHANNELOPENEDTRANSFERSTART || m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.CLOSINGDATACHANNEL)
             {
                 return true;
             }
@@ -1886,7 +1886,7 @@ namespace CFtpLibrary2.Ftp
         private bool ProcessMKD(string Name)
         {
             SendCommand(("MKD " + Name), true);
-            if (m_LastResponse.ResponseCode == 257)
+            if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.PWDSUCCESS)
             {
                 return true;
             }
@@ -1897,7 +1897,7 @@ namespace CFtpLibrary2.Ftp
         private bool ProcessDELE(string name)
         {
             SendCommand(("DELE " + name), true);
-            if (m_LastResponse.ResponseCode == 250)
+            if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.REQUESTFILEACTIONCOMPLETE)
             {
                 return true;
             }
@@ -1929,7 +1929,7 @@ namespace CFtpLibrary2.Ftp
             string CurrDir = "";
 
             SendCommand(("CWD " + Name), true);
-            if (((m_LastResponse.ResponseCode == 250) || (m_LastResponse.ResponseCode == 257)))
+            if (((m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.REQUESTFILEACTIONCOMPLETE) || (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.PWDSUCCESS)))
             {
                 if (ProcessPWD(ref CurrDir, true))
                 {
@@ -2022,7 +2022,7 @@ namespace CFtpLibrary2.Ftp
         {
 
             SendCommand(("CDUP"), true);
-            if (m_LastResponse.ResponseCode == 250)
+            if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.REQUESTFILEACTIONCOMPLETE)
             {
                 string CurrDir = "";
                 return ProcessPWD(ref CurrDir, true);
@@ -2034,7 +2034,7 @@ namespace CFtpLibrary2.Ftp
         private bool ProcessRMD(string Name)
         {
             SendCommand(("RMD " + Name), true);
-            if (m_LastResponse.ResponseCode == 250)
+            if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.REQUESTFILEACTIONCOMPLETE)
             {
                 return true;
             }
@@ -2067,11 +2067,11 @@ namespace CFtpLibrary2.Ftp
         {
             //'// Send rename part 1
             SendCommand(("RNFR " + OldName), true);
-            if (m_LastResponse.ResponseCode == 350)
+            if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.REQUESTFILEACTIONPENDING)
             {
                 //'// Send rename part 2
                 SendCommand(("RNTO " + NewName), true);
-                if (m_LastResponse.ResponseCode == 250)
+                if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.REQUESTFILEACTIONCOMPLETE)
                 {
                     return true;
                 }
@@ -2083,7 +2083,7 @@ namespace CFtpLibrary2.Ftp
         private bool ProcessSTOR(string Name)
         {
             SendCommand(("STOR " + Name), true);
-            if (!(m_LastResponse.ResponseCode == 125 || m_LastResponse.ResponseCode == 150))
+            if (!(m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.DATACHANNELOPENEDTRANSFERSTART || m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.FILEOKBEGINOPENDATACHANNEL))
             {
                 return false;
             }
@@ -2468,11 +2468,11 @@ namespace CFtpLibrary2.Ftp
         private bool ProcessAttribute(string Permission, string Path)
         {
             SendCommand(("SITE CHMOD " + Permission + " " + Path), true);
-            if (m_LastResponse.ResponseCode == 200)
+            if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.COMMANDSUCCESS)
             {
                 return true;
             }
-            else if (m_LastResponse.ResponseCode == 500)
+            else if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.COMMANDNOTUNDERSTOOD)
             {
                 return false;
             }
@@ -2486,7 +2486,7 @@ namespace CFtpLibrary2.Ftp
             Regex re = new Regex(@"(" + Regex.Escape(Name) + @")(\()(.*)(\s.*\))");
 
             SendCommand(("RETR " + Name), true);
-            if (!(m_LastResponse.ResponseCode == 125 || m_LastResponse.ResponseCode == 150 || m_LastResponse.ResponseCode == 226))
+            if (!(m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.DATACHANNELOPENEDTRANSFERSTART || m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.FILEOKBEGINOPENDATACHANNEL || m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.CLOSINGDATACHANNEL))
             {
                 return false;
             }
@@ -2521,7 +2521,7 @@ namespace CFtpLibrary2.Ftp
         //'// Check that the server confirmed the finished transfer
         private void TestTransferResult()
         {
-            if (LastResponse.ResponseCode == 226 || LastResponse.ResponseCode == 250)
+            if (LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.CLOSINGDATACHANNEL || LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.REQUESTFILEACTIONCOMPLETE)
             {
                 return;
             }
@@ -2529,7 +2529,7 @@ namespace CFtpLibrary2.Ftp
             //'// Transfer ended with unknown data, get next response
             GetServerResponse(false);
 
-            if (LastResponse.ResponseCode == 226 || LastResponse.ResponseCode == 250)
+            if (LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.CLOSINGDATACHANNEL || LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.REQUESTFILEACTIONCOMPLETE)
             {
                 return;
             }

@@ -34,7 +34,7 @@ namespace CFtpLibrary2.Ftp
 				Convert.ToString(port%256)}
 			);
             this.m_Thread.SendCommand("PORT " + portArgument, false);
-            if (this.m_Thread.LastResponse.ResponseCode != 200)
+            if (this.m_Thread.LastResponse.ResponseCode != (int)CFtpResponse.ResponseCodes.COMMANDSUCCESS)
             {
                this.m_TcpListener.Stop();
                throw new CFtpException("Could not build data connection");

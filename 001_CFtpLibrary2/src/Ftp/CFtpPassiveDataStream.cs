@@ -67,7 +67,7 @@ namespace CFtpLibrary2.Ftp
         {
             m_Thread.SendCommand("PASV", false);
             int Response = m_Thread.LastResponse.ResponseCode;
-            if (Response == 227)
+            if (Response == (int)CFtpResponse.ResponseCodes.ENTERPASSIVEMODE)
             {
                 string commaSeperatedValues = m_regularExpression.Match((string)m_Thread.LastResponse.Responses.Peek()).Groups[2].Value;
                 string[] arrayofvalues;

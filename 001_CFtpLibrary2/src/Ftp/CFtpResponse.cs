@@ -66,7 +66,7 @@ namespace CFtpLibrary2.Ftp
                     // Inner lines of a multi-line reply may start with any text
                     if(line.Length < 3 || !int.TryParse(line.Substring(0,3), NumberStyles.None, CultureInfo.InvariantCulture, out m_Responsecode))
                     {
-                        m_Responsecode = -1;
+                        m_Responsecode = (int)ResponseCodes.INVALIDCODE;
                     }
                     if(first == -1)
                     {
@@ -91,7 +91,7 @@ namespace CFtpLibrary2.Ftp
                     }
                 }
                 // The reply ends at its code's last line; a reply sent after it is left for the next
-                if(m_Responsecode != -1 && m_Responsecode == first)
+                if(m_Responsecode != (int)ResponseCodes.INVALIDCODE && m_Responsecode == first)
                 {
                     break;
                 }
