@@ -116,12 +116,12 @@ namespace CFtpLibrary2.FtpClient
         }
         public bool Connect(bool Initiate)
         {
-            bool flag = this.m_Ftp.Connect();
-            if (flag && Initiate)
+            bool connected = this.m_Ftp.Connect();
+            if (connected && Initiate)
             {
                 this.InitDirectory();
             }
-            return flag;
+            return connected;
         }
         public void ChangeDirectory(string Name, bool ListDirectory)
         {
@@ -203,7 +203,7 @@ namespace CFtpLibrary2.FtpClient
         }
         private void CreateFtpInstance()
         {
-            if (this.m_FtpDetails.ServerType == 0)
+            if (this.m_FtpDetails.ServerType == CFtpLibrary2.Core.FtpServerType.FTP)
             {
                 this.m_Ftp = new CFtpLibrary2.Ftp.CFtp();
             }
