@@ -345,18 +345,18 @@ namespace CFtpLibrary2.FtpClient
                                 {
                                     if (m_QueueItems != null && m_QueueItems.Length > 0)
                                     {
-                                        foreach (CFtpAddFileToQueueEventArgs obj in m_QueueItems)
+                                        foreach (CFtpAddFileToQueueEventArgs item in m_QueueItems)
                                         {
                                             // Local folders are created only for download items,
                                             // and only when Comment is not numeric. A numeric
                                             // Comment leaves the local path as it is.
-                                            if ((obj.Action == CFtpAddFileToQueueEventArgs.ActionType.Download) &&
-                                                (!Directory.Exists(obj.LocalPath)) && (!Microsoft.VisualBasic.Information.IsNumeric(Comment)))
+                                            if ((item.Action == CFtpAddFileToQueueEventArgs.ActionType.Download) &&
+                                                (!Directory.Exists(item.LocalPath)) && (!Microsoft.VisualBasic.Information.IsNumeric(Comment)))
                                             {
-                                                Directory.CreateDirectory(obj.LocalPath);
+                                                Directory.CreateDirectory(item.LocalPath);
                                             }
 
-                                            this.m_Ftp_AddFileToQueue(this, obj);
+                                            this.m_Ftp_AddFileToQueue(this, item);
                                         }
                                     }
                                     
@@ -604,7 +604,7 @@ namespace CFtpLibrary2.FtpClient
             long Interval,
             string Comment)
         {
-            FtpItemInfo Fileitem, Diritem;
+            FtpItemInfo Fileitem, Snapshotitem;
             int i, j;
             bool newitem;
             CFtpSnapShot tmpsnapshot;
@@ -702,27 +702,27 @@ namespace CFtpLibrary2.FtpClient
                     else
                     {
                         //item exists
-                        Diritem = (FtpItemInfo)Snapshot.Directory.Files.GetValue(j);
+                        Snapshotitem = (FtpItemInfo)Snapshot.Directory.Files.GetValue(j);
                         CFtpLog.LogMessageSnap("-- " + i + " file(" + Fileitem.Fullpath + ") exists in local snapshot (" + this.Bookmark + ")", "Compare");
-                        CFtpLog.LogMessageSnap("-- Local :" + Diritem.Fullpath + "\t" + Diritem.Size + "\t" + Diritem.Timestamp + "\t" + Diritem.IsSnapShotDownloaded, "Compare");
+                        CFtpLog.LogMessageSnap("-- Local :" + Snapshotitem.Fullpath + "\t" + Snapshotitem.Size + "\t" + Snapshotitem.Timestamp + "\t" + Snapshotitem.IsSnapShotDownloaded, "Compare");
 
                         // Timestamps are compared without regard to case. Sizes must match
                         // exactly.
-                        if (Diritem.Timestamp.ToUpper() != Fileitem.Timestamp.ToUpper() || Diritem.Size != Fileitem.Size ||
-                             !Diritem.IsSnapShotDownloaded)
+                        if (Snapshotitem.Timestamp.ToUpper() != Fileitem.Timestamp.ToUpper() || Snapshotitem.Size != Fileitem.Size ||
+                             !Snapshotitem.IsSnapShotDownloaded)
                         {
                             newitem = true;
                             
                             // An entry with an empty timestamp and a size of zero counts as
                             // changed only while it is not marked downloaded. A timestamp or size
                             // mismatch alone does not queue it.
-                            if (Diritem.Timestamp == "" && Diritem.Size == 0)
-                                    newitem = !Diritem.IsSnapShotDownloaded;
+                            if (Snapshotitem.Timestamp == "" && Snapshotitem.Size == 0)
+                                    newitem = !Snapshotitem.IsSnapShotDownloaded;
 
                             // Keeps the existing downloaded flag but takes the remote timestamp,
                             // size and permission. The next comparison then sees no difference
                             // unless the server changes again.
-                            Snapshot.Directory.SetFileStatus(j, Diritem.IsSnapShotDownloaded, Fileitem.Timestamp, Fileitem.Size,
+                            Snapshot.Directory.SetFileStatus(j, Snapshotitem.IsSnapShotDownloaded, Fileitem.Timestamp, Fileitem.Size,
                                 Fileitem.Permission);
 
                         }
