@@ -827,7 +827,7 @@ namespace CFtpLibrary2.FtpClient
 
                     // This relies on the child snapshot at index i belonging to the directory
                     // entry at index i. The removals above use matching indexes to preserve that.
-                    tmpsnapshot = (CFtpSnapShot)Snapshot.SubDirectories[i];
+                    tmpsnapshot = Snapshot.SubDirectories[i];
 
                     this.Compare(ref tmpsnapshot, FullLocalPath, Interval, Comment);
                 }
