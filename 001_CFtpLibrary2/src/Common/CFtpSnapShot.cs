@@ -291,7 +291,7 @@ namespace CFtpLibrary2.Common
             String[] Contents = null;
             string filepath, path;
             string RemotePath, name;
-            bool Deleted, status = true;
+            bool Downloaded, status = true;
 
             args[0] = Bookmark;
             filepath = CFtpSnapShot.GetSnapshotFilePath(Bookmark);
@@ -328,17 +328,17 @@ namespace CFtpLibrary2.Common
                             Contents = path.Split('\t');
                             RemotePath = Contents[0];
                             name = Contents[1];
-                            Deleted = Convert.ToBoolean(Contents[2]);
+                            Downloaded = Convert.ToBoolean(Contents[2]);
                          
                             status = snapshop.BuildSnapshotHierarchy(RemotePath);
                             if (status)
                             {
-                                status = snapshop.UpdateSnapShot(RemotePath, name, Deleted);
+                                status = snapshop.UpdateSnapShot(RemotePath, name, Downloaded);
                                 if (status)
                                 {
                                     if (queueItems != null)
                                     {
-                                        if (Deleted)
+                                        if (Downloaded)
                                         {
                                             RemoveFromQueue(ref queueItems, RemotePath, name);
                                         }
@@ -374,7 +374,7 @@ namespace CFtpLibrary2.Common
         public static bool DoSnapShotOperation(string operation, object[] args)
         {
             string Bookmark, RemotePath, name;
-            bool Deleted;
+            bool Downloaded;
             bool Concurrent = false;
             string filepath;
             FileStream fs = null;
@@ -414,7 +414,7 @@ namespace CFtpLibrary2.Common
                         Bookmark = (string)args[0];
                         RemotePath = (string)args[1];
                         name = (string)args[2];
-                        Deleted = Convert.ToBoolean(args[3]);
+                        Downloaded = Convert.ToBoolean(args[3]);
                         filepath = CFtpSnapShot.GetSnapshotFilePath(Bookmark);
                         if (File.Exists(filepath))
                         {
@@ -422,7 +422,7 @@ namespace CFtpLibrary2.Common
                             try
                             {
                                 sw = File.AppendText(filepath + ".tmp");
-                                sw.WriteLine(RemotePath + "\t" + name + "\t" + Deleted);
+                                sw.WriteLine(RemotePath + "\t" + name + "\t" + Downloaded);
                                 sw.Close();
                                 sw = null;
 
