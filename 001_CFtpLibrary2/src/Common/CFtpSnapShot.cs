@@ -375,7 +375,7 @@ namespace CFtpLibrary2.Common
         {
             string Bookmark, RemotePath, name;
             bool Downloaded;
-            bool Concurrent = false;
+            bool status = false;
             string filepath;
             FileStream fs = null;
             StreamWriter sw;
@@ -405,7 +405,7 @@ namespace CFtpLibrary2.Common
                         {
                             CFtpLog.LogMessageSnap("-- No temp file exists to rename ", "dooperation");
                         }
-                        Concurrent = true;
+                        status = true;
 
                         break;
                     #endregion
@@ -436,14 +436,14 @@ namespace CFtpLibrary2.Common
                             }
 
                         }
-                        Concurrent = true;
+                        status = true;
                         break;
                     #endregion
                     #region ..does snaphot file exists for the current bookmark
                     case "Exists":
                         Bookmark = (string)args[0];
                         filepath = CFtpSnapShot.GetSnapshotFilePath(Bookmark);
-                        Concurrent = File.Exists(filepath);
+                        status = File.Exists(filepath);
                         break;
                     #endregion
                     #region ..serialize the snapshot current object to bin format
@@ -457,7 +457,7 @@ namespace CFtpLibrary2.Common
                             fs = new FileStream(filepath + ".bak", FileMode.OpenOrCreate, FileAccess.Write, FileShare.Read);
                             fs.SetLength(0);
                             bf.Serialize(fs, snapshot);
-                            Concurrent = true;
+                            status = true;
                         }
                         finally
                         {
@@ -466,7 +466,7 @@ namespace CFtpLibrary2.Common
                                 fs.Close();
                             }
                         }
-                        if (Concurrent)
+                        if (status)
                         {
                             File.Delete(filepath);
                             File.Move(filepath + ".bak", filepath);
@@ -475,7 +475,7 @@ namespace CFtpLibrary2.Common
                     #endregion
                 }
             }
-            return Concurrent;
+            return status;
         }
 
         private static void RemoveFromQueue(ref CFtpAddFileToQueueEventArgs[] Queueitems, string remotepath, string name)
