@@ -202,8 +202,7 @@ namespace CFtpLibrary2.Common
         public static string GetSnapshotFilePath(string Bookmark)
         {
             string path = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location);
-            string filepath = Path.Combine(path, Bookmark + ".sns");
-            return filepath;
+            return Path.Combine(path, Bookmark + ".sns");
         }
 
         public static bool SnapShotExists(string Bookmark)
