@@ -12,14 +12,14 @@ namespace CFtpLibrary2.Ftp
     {
         private TcpListener m_TcpListener;
         private TcpClient m_TcpClient;
-        private CFtp m_Thread;
+        private CFtp m_Ftp;
         private Stream m_Stream;
         private StreamReader m_StreamReader;
 
-        public CFtpActiveDataStream(CFtp Thread, string LocalIp)
+        public CFtpActiveDataStream(CFtp ftp, string LocalIp)
         {
 
-            this.m_Thread = Thread;
+            this.m_Ftp = ftp;
             IPAddress localAddress;
 
             localAddress = IPAddress.Parse(LocalIp);
@@ -33,8 +33,8 @@ namespace CFtpLibrary2.Ftp
 				",",
 				Convert.ToString(port%256)}
 			);
-            this.m_Thread.SendCommand("PORT " + portArgument, false);
-            if (this.m_Thread.LastResponse.ResponseCode != (int)CFtpResponse.ResponseCodes.COMMANDSUCCESS)
+            this.m_Ftp.SendCommand("PORT " + portArgument, false);
+            if (this.m_Ftp.LastResponse.ResponseCode != (int)CFtpResponse.ResponseCodes.COMMANDSUCCESS)
             {
                this.m_TcpListener.Stop();
                throw new CFtpException("Could not build data connection");
@@ -95,8 +95,8 @@ namespace CFtpLibrary2.Ftp
             this.m_TcpClient.NoDelay = false;
             this.m_TcpClient.ReceiveTimeout = 30000;
             this.m_TcpClient.SendTimeout = 30000;
-            this.m_TcpClient.ReceiveTimeout = m_Thread.ConnectionSettings.ConnectionTimeout * 1000;
-            this.m_TcpClient.SendTimeout = m_Thread.ConnectionSettings.ConnectionTimeout * 1000;
+            this.m_TcpClient.ReceiveTimeout = m_Ftp.ConnectionSettings.ConnectionTimeout * 1000;
+            this.m_TcpClient.SendTimeout = m_Ftp.ConnectionSettings.ConnectionTimeout * 1000;
             this.m_Stream = this.m_TcpClient.GetStream();
             this.m_StreamReader = new StreamReader(this.m_Stream);
             if (this.m_Stream == null)

@@ -8,7 +8,7 @@ namespace CFtpLibrary2.Ftp
 {
     internal class CFtpPassiveDataStream : CFtpDataStream
     {
-        private CFtp m_Thread;
+        private CFtp m_Ftp;
         private TcpClient m_TcpClient;
         private Stream m_Stream;
         private StreamReader m_StreamReader;
@@ -17,8 +17,8 @@ namespace CFtpLibrary2.Ftp
         public override void Open()
         {
                 m_TcpClient.NoDelay = false;
-                m_TcpClient.ReceiveTimeout = m_Thread.ConnectionSettings.ConnectionTimeout * 1000;
-                m_TcpClient.SendTimeout = m_Thread.ConnectionSettings.ConnectionTimeout * 1000;
+                m_TcpClient.ReceiveTimeout = m_Ftp.ConnectionSettings.ConnectionTimeout * 1000;
+                m_TcpClient.SendTimeout = m_Ftp.ConnectionSettings.ConnectionTimeout * 1000;
                 m_Stream = m_TcpClient.GetStream();
                 m_StreamReader = new StreamReader(m_Stream);
         }
@@ -43,15 +43,15 @@ namespace CFtpLibrary2.Ftp
             m_StreamReader.Close();
             m_Stream.Close();
         }
-        public CFtpPassiveDataStream(CFtp Thread)
+        public CFtpPassiveDataStream(CFtp ftp)
         {
-            m_Thread = Thread;
+            m_Ftp = ftp;
             int Port = 0;
             string Address = "";
             GetPassivePort(ref Address, ref Port);
             m_TcpClient = new TcpClient();
-            m_TcpClient.ReceiveTimeout = Thread.ConnectionSettings.ConnectionTimeout * 1000;
-            m_TcpClient.SendTimeout = Thread.ConnectionSettings.ConnectionTimeout * 1000;
+            m_TcpClient.ReceiveTimeout = ftp.ConnectionSettings.ConnectionTimeout * 1000;
+            m_TcpClient.SendTimeout = ftp.ConnectionSettings.ConnectionTimeout * 1000;
             m_TcpClient.Connect(Address, Port);            
         }
 
@@ -65,11 +65,11 @@ namespace CFtpLibrary2.Ftp
 
         private void GetPassivePort(ref string Ipaddress, ref int Port)
         {
-            m_Thread.SendCommand("PASV", false);
-            int Response = m_Thread.LastResponse.ResponseCode;
+            m_Ftp.SendCommand("PASV", false);
+            int Response = m_Ftp.LastResponse.ResponseCode;
             if (Response == (int)CFtpResponse.ResponseCodes.ENTERPASSIVEMODE)
             {
-                string commaSeperatedValues = m_regularExpression.Match((string)m_Thread.LastResponse.Responses.Peek()).Groups[2].Value;
+                string commaSeperatedValues = m_regularExpression.Match((string)m_Ftp.LastResponse.Responses.Peek()).Groups[2].Value;
                 string[] arrayofvalues;
                 arrayofvalues = commaSeperatedValues.Split(',');
                 Port = (int.Parse(arrayofvalues[4]) * 256) + int.Parse(arrayofvalues[5]);
