@@ -202,8 +202,7 @@ namespace CFtpLibrary2.Common
         public static string GetSnapshotFilePath(string Bookmark)
         {
             string path = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location);
-            string filepath = Path.Combine(path, Bookmark + ".sns");
-            return filepath;
+            return Path.Combine(path, Bookmark + ".sns");
         }
 
         public static bool SnapShotExists(string Bookmark)
@@ -291,7 +290,7 @@ namespace CFtpLibrary2.Common
             String[] Contents = null;
             string filepath, path;
             string RemotePath, name;
-            bool Deleted, status = true;
+            bool Downloaded, status = true;
 
             args[0] = Bookmark;
             filepath = CFtpSnapShot.GetSnapshotFilePath(Bookmark);
@@ -328,17 +327,17 @@ namespace CFtpLibrary2.Common
                             Contents = path.Split('\t');
                             RemotePath = Contents[0];
                             name = Contents[1];
-                            Deleted = Convert.ToBoolean(Contents[2]);
+                            Downloaded = Convert.ToBoolean(Contents[2]);
                          
                             status = snapshop.BuildSnapshotHierarchy(RemotePath);
                             if (status)
                             {
-                                status = snapshop.UpdateSnapShot(RemotePath, name, Deleted);
+                                status = snapshop.UpdateSnapShot(RemotePath, name, Downloaded);
                                 if (status)
                                 {
                                     if (queueItems != null)
                                     {
-                                        if (Deleted)
+                                        if (Downloaded)
                                         {
                                             RemoveFromQueue(ref queueItems, RemotePath, name);
                                         }
@@ -374,8 +373,8 @@ namespace CFtpLibrary2.Common
         public static bool DoSnapShotOperation(string operation, object[] args)
         {
             string Bookmark, RemotePath, name;
-            bool Deleted;
-            bool Concurrent = false;
+            bool Downloaded;
+            bool status = false;
             string filepath;
             FileStream fs = null;
             StreamWriter sw;
@@ -405,7 +404,7 @@ namespace CFtpLibrary2.Common
                         {
                             CFtpLog.LogMessageSnap("-- No temp file exists to rename ", "dooperation");
                         }
-                        Concurrent = true;
+                        status = true;
 
                         break;
                     #endregion
@@ -414,7 +413,7 @@ namespace CFtpLibrary2.Common
                         Bookmark = (string)args[0];
                         RemotePath = (string)args[1];
                         name = (string)args[2];
-                        Deleted = Convert.ToBoolean(args[3]);
+                        Downloaded = Convert.ToBoolean(args[3]);
                         filepath = CFtpSnapShot.GetSnapshotFilePath(Bookmark);
                         if (File.Exists(filepath))
                         {
@@ -422,7 +421,7 @@ namespace CFtpLibrary2.Common
                             try
                             {
                                 sw = File.AppendText(filepath + ".tmp");
-                                sw.WriteLine(RemotePath + "\t" + name + "\t" + Deleted);
+                                sw.WriteLine(RemotePath + "\t" + name + "\t" + Downloaded);
                                 sw.Close();
                                 sw = null;
 
@@ -436,14 +435,14 @@ namespace CFtpLibrary2.Common
                             }
 
                         }
-                        Concurrent = true;
+                        status = true;
                         break;
                     #endregion
                     #region ..does snaphot file exists for the current bookmark
                     case "Exists":
                         Bookmark = (string)args[0];
                         filepath = CFtpSnapShot.GetSnapshotFilePath(Bookmark);
-                        Concurrent = File.Exists(filepath);
+                        status = File.Exists(filepath);
                         break;
                     #endregion
                     #region ..serialize the snapshot current object to bin format
@@ -457,7 +456,7 @@ namespace CFtpLibrary2.Common
                             fs = new FileStream(filepath + ".bak", FileMode.OpenOrCreate, FileAccess.Write, FileShare.Read);
                             fs.SetLength(0);
                             bf.Serialize(fs, snapshot);
-                            Concurrent = true;
+                            status = true;
                         }
                         finally
                         {
@@ -466,7 +465,7 @@ namespace CFtpLibrary2.Common
                                 fs.Close();
                             }
                         }
-                        if (Concurrent)
+                        if (status)
                         {
                             File.Delete(filepath);
                             File.Move(filepath + ".bak", filepath);
@@ -475,7 +474,7 @@ namespace CFtpLibrary2.Common
                     #endregion
                 }
             }
-            return Concurrent;
+            return status;
         }
 
         private static void RemoveFromQueue(ref CFtpAddFileToQueueEventArgs[] Queueitems, string remotepath, string name)

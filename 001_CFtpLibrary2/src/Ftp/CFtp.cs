@@ -85,9 +85,7 @@ namespace CFtpLibrary2.Ftp
         {
             get
             {
-                bool result;
-                result = true;
-                return m_IsBusy == result;
+                return m_IsBusy;
             }
             set { m_IsBusy = value; }
         }
@@ -395,7 +393,7 @@ namespace CFtpLibrary2.Ftp
 
             long TotalStepSize;
             long StepSize;
-            int p = 0;
+            int BufferSize = 0;
 
             byte[] Arr = null;
             int BytesRead;
@@ -544,13 +542,13 @@ namespace CFtpLibrary2.Ftp
                 TotalBytesRead = LocalStartFile;
 
                 step = 18;
-                p = 8192;
-                Arr = new byte[p];
+                BufferSize = 8192;
+                Arr = new byte[BufferSize];
 
 
                 //'// Read from datastream
                 step = 20;
-                BytesRead = ds.Read(ref Arr, ref sOffset, ref p);
+                BytesRead = ds.Read(ref Arr, ref sOffset, ref BufferSize);
 
                 step = 21;
                 while (BytesRead != 0)
@@ -582,7 +580,7 @@ namespace CFtpLibrary2.Ftp
                     //'// Read from datastream
                     try
                     {
-                        BytesRead = ds.Read(ref Arr, ref sOffset, ref p);
+                        BytesRead = ds.Read(ref Arr, ref sOffset, ref BufferSize);
                     }
                     catch (Exception E)
                     {
@@ -722,7 +720,7 @@ namespace CFtpLibrary2.Ftp
 
             int BytesRead;
             byte[] Arr = null;
-            int p;
+            int BufferSize;
 
             int Percent;
 
@@ -842,9 +840,9 @@ namespace CFtpLibrary2.Ftp
 
                 ds.Open();
 
-                p = 8192;
-                Arr = new byte[p];
-                BytesRead = oFile.Read(Arr, sOffset, p);
+                BufferSize = 8192;
+                Arr = new byte[BufferSize];
+                BytesRead = oFile.Read(Arr, sOffset, BufferSize);
 
                 while (BytesRead != 0)
                 {
@@ -878,7 +876,7 @@ namespace CFtpLibrary2.Ftp
                     }
 
                     //'// Read next portion
-                    BytesRead = oFile.Read(Arr, sOffset, p);
+                    BytesRead = oFile.Read(Arr, sOffset, BufferSize);
                 }
 
                 ds.Close();
@@ -1245,7 +1243,7 @@ namespace CFtpLibrary2.Ftp
             try
             {
                 m_LastResponse = new CFtpResponse(m_SckConnection.GetStream());
-                if (m_LastResponse.ResponseCode != 220)
+                if (m_LastResponse.ResponseCode != (int)CFtpResponse.ResponseCodes.SERVICEREADY)
                 {
                     if (ErrorOccured != null)
                     {
@@ -1255,12 +1253,12 @@ namespace CFtpLibrary2.Ftp
                 }
 
                 SendCommand(("USER " + m_FtpDetails.Username), false);
-                if (m_LastResponse.ResponseCode == 331)
+                if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.USERACCEPTEDWAITINGPASS)
                 {
                     SendCommand(("PASS " + m_FtpDetails.Password), false);
                 }
 
-                if (m_LastResponse.ResponseCode == 230)
+                if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.USERLOGGEDIN)
                 {
                     //'// Get Server settings
                     GetServerInformation();
@@ -1273,7 +1271,7 @@ namespace CFtpLibrary2.Ftp
 
                     return true;
                 }
-                else if (m_LastResponse.ResponseCode == 530)
+                else if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.USERNOTLOGGEDIN)
                 {
                     if (ErrorOccured != null)
                     {
@@ -1370,7 +1368,7 @@ namespace CFtpLibrary2.Ftp
             try
             {
                 m_LastResponse = new CFtpResponse(m_SckConnection.GetStream());
-                if (m_LastResponse.ResponseCode != 220)
+                if (m_LastResponse.ResponseCode != (int)CFtpResponse.ResponseCodes.SERVICEREADY)
                 {
                     if (ErrorOccured != null)
                     {
@@ -1383,12 +1381,12 @@ namespace CFtpLibrary2.Ftp
 
                 m_ConnectionStatus.IsConnected = true;
 
-                if (m_LastResponse.ResponseCode == 331)
+                if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.USERACCEPTEDWAITINGPASS)
                 {
                     SendCommand(("PASS " + m_FtpDetails.Password), false);
                 }
 
-                if (m_LastResponse.ResponseCode == 230)
+                if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.USERLOGGEDIN)
                 {
                     //'// Get Server settings
                     GetServerInformation();
@@ -1478,7 +1476,7 @@ namespace CFtpLibrary2.Ftp
                 }
 
                 //'// Close ftp connection when required by server
-                if (m_LastResponse.ResponseCode == 421)
+                if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.SERVICEUNAVAILABLE)
                 {
                     Close();
                 }
@@ -1560,10 +1558,10 @@ namespace CFtpLibrary2.Ftp
 
         //'// Send command
         //'// -- Protocol support
-        private bool ProcessREST(long Num, bool RaiseError)
+        private bool ProcessREST(long Offset, bool RaiseError)
         {
-            SendCommand(("REST " + Convert.ToString(Num)), RaiseError);
-            if (m_LastResponse.ResponseCode == 350)
+            SendCommand(("REST " + Convert.ToString(Offset)), RaiseError);
+            if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.REQUESTFILEACTIONPENDING)
             {
                 return true;
             }
@@ -1577,7 +1575,7 @@ namespace CFtpLibrary2.Ftp
             Regex re = new Regex(@"(\s)(.*)");
             SendCommand(("SYST"), RaiseError);
 
-            if ((m_LastResponse.ResponseCode == 215))
+            if ((m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.SYSTSUCCESS))
             {
                 Match re_Match = re.Match(Convert.ToString(m_LastResponse.Responses.Peek()));
                 m_ConnectionStatus.ServerInformation = re_Match.Groups[2].Value;
@@ -1596,7 +1594,7 @@ namespace CFtpLibrary2.Ftp
             Regex re = new Regex(("(\")(.*)(\")"));
 
             SendCommand(("PWD"), RaiseError);
-            if ((m_LastResponse.ResponseCode == 257))
+            if ((m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.PWDSUCCESS))
             {
                 Match re_Match = re.Match(((string)(m_LastResponse.Responses.Peek())));
                 m_ConnectionStatus.CurrentDirectory = re_Match.Groups[2].Value;
@@ -1629,17 +1627,17 @@ namespace CFtpLibrary2.Ftp
             }
 
             //'// Notify data recived
-            Queue ar = new Queue();
-            string str = "";
+            Queue lines = new Queue();
+            string line = "";
 
             if (ProcessTYPE('A') && ProcessLIST())
             {
                 m_FtpDataStream.Open();
-                str = m_FtpDataStream.ReadLine();
-                while (str != null)
+                line = m_FtpDataStream.ReadLine();
+                while (line != null)
                 {
-                    ar.Enqueue(str);
-                    str = m_FtpDataStream.ReadLine();
+                    lines.Enqueue(line);
+                    line = m_FtpDataStream.ReadLine();
 
                     if (m_FlagAbort)
                     {
@@ -1654,14 +1652,14 @@ namespace CFtpLibrary2.Ftp
                 m_FtpDataStream = null;
 
                 //'// Create dir listing
-                Directory = new CFtpDirectory(m_ConnectionStatus.CurrentDirectory, ar, Downloaded);
+                Directory = new CFtpDirectory(m_ConnectionStatus.CurrentDirectory, lines, Downloaded);
 
-                if (!(m_LastResponse.ResponseCode == 226))
+                if (!(m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.CLOSINGDATACHANNEL))
                 {
                     Stream s = m_SckConnection.GetStream();
                     GetServerResponse(true);
                 }
-                if (m_LastResponse.ResponseCode == 226)
+                if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.CLOSINGDATACHANNEL)
                 {
                     result = true;
                 }
@@ -1689,17 +1687,17 @@ namespace CFtpLibrary2.Ftp
             }
 
             //'// Notify data recived
-            Queue ar = new Queue();
-            string str = "";
+            Queue lines = new Queue();
+            string line = "";
 
             if (ProcessTYPE('A') && ProcessLIST(RemotePath))
             {
                 m_FtpDataStream.Open();
-                str = m_FtpDataStream.ReadLine();
-                while (str != null)
+                line = m_FtpDataStream.ReadLine();
+                while (line != null)
                 {
-                    ar.Enqueue(str);
-                    str = m_FtpDataStream.ReadLine();
+                    lines.Enqueue(line);
+                    line = m_FtpDataStream.ReadLine();
 
                     if (m_FlagAbort)
                     {
@@ -1713,11 +1711,11 @@ namespace CFtpLibrary2.Ftp
                 m_FtpDataStream.Close();
 
                 //'// Create dir listing
-                Directory = new CFtpDirectory(m_ConnectionStatus.CurrentDirectory, ar, Downloaded);
+                Directory = new CFtpDirectory(m_ConnectionStatus.CurrentDirectory, lines, Downloaded);
 
                 filetimestamp = Directory.Files[0].Timestamp;
 
-                if (m_LastResponse.ResponseCode != 226)
+                if (m_LastResponse.ResponseCode != (int)CFtpResponse.ResponseCodes.CLOSINGDATACHANNEL)
                 {
                     System.IO.Stream s = m_SckConnection.GetStream();
                     GetServerResponse(true);
@@ -1817,7 +1815,7 @@ namespace CFtpLibrary2.Ftp
         private bool ProcessTYPE(char Type)
         {
             SendCommand(("TYPE " + Type), true);
-            if (m_LastResponse.ResponseCode == 200)
+            if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.COMMANDSUCCESS)
             {
                 return true;
             }
@@ -1838,7 +1836,7 @@ namespace CFtpLibrary2.Ftp
             }
 
 
-            if (m_LastResponse.ResponseCode == 150 || m_LastResponse.ResponseCode == 125 || m_LastResponse.ResponseCode == 226)
+            if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.FILEOKBEGINOPENDATACHANNEL || m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.DATACHANNELOPENEDTRANSFERSTART || m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.CLOSINGDATACHANNEL)
             {
                 return true;
             }
@@ -1849,7 +1847,7 @@ namespace CFtpLibrary2.Ftp
         private bool ProcessLIST(string remotepath)
         {
             SendCommand(("LIST " + remotepath), true);
-            if (m_LastResponse.ResponseCode == 150 || m_LastResponse.ResponseCode == 125 || m_LastResponse.ResponseCode == 226)
+            if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.FILEOKBEGINOPENDATACHANNEL || m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.DATACHANNELOPENEDTRANSFERSTART || m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.CLOSINGDATACHANNEL)
             {
                 return true;
             }
@@ -1888,7 +1886,7 @@ namespace CFtpLibrary2.Ftp
         private bool ProcessMKD(string Name)
         {
             SendCommand(("MKD " + Name), true);
-            if (m_LastResponse.ResponseCode == 257)
+            if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.PWDSUCCESS)
             {
                 return true;
             }
@@ -1899,7 +1897,7 @@ namespace CFtpLibrary2.Ftp
         private bool ProcessDELE(string name)
         {
             SendCommand(("DELE " + name), true);
-            if (m_LastResponse.ResponseCode == 250)
+            if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.REQUESTFILEACTIONCOMPLETE)
             {
                 return true;
             }
@@ -1931,7 +1929,7 @@ namespace CFtpLibrary2.Ftp
             string CurrDir = "";
 
             SendCommand(("CWD " + Name), true);
-            if (((m_LastResponse.ResponseCode == 250) || (m_LastResponse.ResponseCode == 257)))
+            if (((m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.REQUESTFILEACTIONCOMPLETE) || (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.PWDSUCCESS)))
             {
                 if (ProcessPWD(ref CurrDir, true))
                 {
@@ -2006,10 +2004,10 @@ namespace CFtpLibrary2.Ftp
                 //'// Remove directory
                 int LastSlash;
                 LastSlash = Fullpath.LastIndexOf(@"/");
-                string m_Filename;
-                m_Filename = Fullpath.Substring((LastSlash + 1));
+                string DirName;
+                DirName = Fullpath.Substring((LastSlash + 1));
 
-                if (!(ProcessRMD(m_Filename)))
+                if (!(ProcessRMD(DirName)))
                 {
                     throw new CFtpException(((string)(LastResponse.Responses.Peek())));
                 }
@@ -2024,7 +2022,7 @@ namespace CFtpLibrary2.Ftp
         {
 
             SendCommand(("CDUP"), true);
-            if (m_LastResponse.ResponseCode == 250)
+            if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.REQUESTFILEACTIONCOMPLETE)
             {
                 string CurrDir = "";
                 return ProcessPWD(ref CurrDir, true);
@@ -2036,7 +2034,7 @@ namespace CFtpLibrary2.Ftp
         private bool ProcessRMD(string Name)
         {
             SendCommand(("RMD " + Name), true);
-            if (m_LastResponse.ResponseCode == 250)
+            if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.REQUESTFILEACTIONCOMPLETE)
             {
                 return true;
             }
@@ -2069,11 +2067,11 @@ namespace CFtpLibrary2.Ftp
         {
             //'// Send rename part 1
             SendCommand(("RNFR " + OldName), true);
-            if (m_LastResponse.ResponseCode == 350)
+            if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.REQUESTFILEACTIONPENDING)
             {
                 //'// Send rename part 2
                 SendCommand(("RNTO " + NewName), true);
-                if (m_LastResponse.ResponseCode == 250)
+                if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.REQUESTFILEACTIONCOMPLETE)
                 {
                     return true;
                 }
@@ -2085,7 +2083,7 @@ namespace CFtpLibrary2.Ftp
         private bool ProcessSTOR(string Name)
         {
             SendCommand(("STOR " + Name), true);
-            if (!(m_LastResponse.ResponseCode == 125 || m_LastResponse.ResponseCode == 150))
+            if (!(m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.DATACHANNELOPENEDTRANSFERSTART || m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.FILEOKBEGINOPENDATACHANNEL))
             {
                 return false;
             }
@@ -2303,18 +2301,18 @@ namespace CFtpLibrary2.Ftp
             {
                 foreach (FtpItemInfo SubDir in Directory.SubDirectories)
                 {
-                    string m_remotepath = SubDir.Fullpath;
-                    if (m_remotepath.EndsWith("/"))
+                    string subDirPath = SubDir.Fullpath;
+                    if (subDirPath.EndsWith("/"))
                     {
-                        m_remotepath = m_remotepath.TrimEnd(new char[] { '/' });
+                        subDirPath = subDirPath.TrimEnd(new char[] { '/' });
                     }
 
-                    if (!IsPlainFileName(m_remotepath.Substring(m_remotepath.LastIndexOf("/") + 1)))
+                    if (!IsPlainFileName(subDirPath.Substring(subDirPath.LastIndexOf("/") + 1)))
                     {
                         continue;
                     }
 
-                    if (!(ExploreRemote(m_remotepath, FullLocalPath + RemoveLevel, ref BytesExplored, UpdateSnapShot, ref temp, Comment)))
+                    if (!(ExploreRemote(subDirPath, FullLocalPath + RemoveLevel, ref BytesExplored, UpdateSnapShot, ref temp, Comment)))
                     {
                         throw new CFtpException(((string)(LastResponse.Responses.Peek())));
                     }
@@ -2470,11 +2468,11 @@ namespace CFtpLibrary2.Ftp
         private bool ProcessAttribute(string Permission, string Path)
         {
             SendCommand(("SITE CHMOD " + Permission + " " + Path), true);
-            if (m_LastResponse.ResponseCode == 200)
+            if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.COMMANDSUCCESS)
             {
                 return true;
             }
-            else if (m_LastResponse.ResponseCode == 500)
+            else if (m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.COMMANDNOTUNDERSTOOD)
             {
                 return false;
             }
@@ -2488,7 +2486,7 @@ namespace CFtpLibrary2.Ftp
             Regex re = new Regex(@"(" + Regex.Escape(Name) + @")(\()(.*)(\s.*\))");
 
             SendCommand(("RETR " + Name), true);
-            if (!(m_LastResponse.ResponseCode == 125 || m_LastResponse.ResponseCode == 150 || m_LastResponse.ResponseCode == 226))
+            if (!(m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.DATACHANNELOPENEDTRANSFERSTART || m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.FILEOKBEGINOPENDATACHANNEL || m_LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.CLOSINGDATACHANNEL))
             {
                 return false;
             }
@@ -2523,7 +2521,7 @@ namespace CFtpLibrary2.Ftp
         //'// Check that the server confirmed the finished transfer
         private void TestTransferResult()
         {
-            if (LastResponse.ResponseCode == 226 || LastResponse.ResponseCode == 250)
+            if (LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.CLOSINGDATACHANNEL || LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.REQUESTFILEACTIONCOMPLETE)
             {
                 return;
             }
@@ -2531,7 +2529,7 @@ namespace CFtpLibrary2.Ftp
             //'// Transfer ended with unknown data, get next response
             GetServerResponse(false);
 
-            if (LastResponse.ResponseCode == 226 || LastResponse.ResponseCode == 250)
+            if (LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.CLOSINGDATACHANNEL || LastResponse.ResponseCode == (int)CFtpResponse.ResponseCodes.REQUESTFILEACTIONCOMPLETE)
             {
                 return;
             }

@@ -12,30 +12,29 @@ namespace CFtpLibrary2.Ftp
     {
         private TcpListener m_TcpListener;
         private TcpClient m_TcpClient;
-        private CFtp m_Thread;
+        private CFtp m_Ftp;
         private Stream m_Stream;
         private StreamReader m_StreamReader;
 
-        public CFtpActiveDataStream(CFtp Thread, string LocalIp)
+        public CFtpActiveDataStream(CFtp ftp, string LocalIp)
         {
 
-            this.m_Thread = Thread;
-            IPAddress a;
+            this.m_Ftp = ftp;
+            IPAddress localAddress;
 
-            string str=LocalIp;
-            a = IPAddress.Parse(str);
+            localAddress = IPAddress.Parse(LocalIp);
 
-            int port = this.GetPort(a);
-            string str1 = string.Concat(new string[5]
+            int port = this.GetPort(localAddress);
+            string portArgument = string.Concat(new string[5]
 			{
-				a.ToString().Replace(".", ","),
+				localAddress.ToString().Replace(".", ","),
 				",",
 				Convert.ToString(port/256),
 				",",
 				Convert.ToString(port%256)}
 			);
-            this.m_Thread.SendCommand("PORT " + str1, false);
-            if (this.m_Thread.LastResponse.ResponseCode != 200)
+            this.m_Ftp.SendCommand("PORT " + portArgument, false);
+            if (this.m_Ftp.LastResponse.ResponseCode != (int)CFtpResponse.ResponseCodes.COMMANDSUCCESS)
             {
                this.m_TcpListener.Stop();
                throw new CFtpException("Could not build data connection");
@@ -87,8 +86,7 @@ namespace CFtpLibrary2.Ftp
                     continue;
                 }
             }
-            int port1 = port;
-            return port1;
+            return port;
         }
 
         public override void Open()
@@ -97,8 +95,8 @@ namespace CFtpLibrary2.Ftp
             this.m_TcpClient.NoDelay = false;
             this.m_TcpClient.ReceiveTimeout = 30000;
             this.m_TcpClient.SendTimeout = 30000;
-            this.m_TcpClient.ReceiveTimeout = m_Thread.ConnectionSettings.ConnectionTimeout * 1000;
-            this.m_TcpClient.SendTimeout = m_Thread.ConnectionSettings.ConnectionTimeout * 1000;
+            this.m_TcpClient.ReceiveTimeout = m_Ftp.ConnectionSettings.ConnectionTimeout * 1000;
+            this.m_TcpClient.SendTimeout = m_Ftp.ConnectionSettings.ConnectionTimeout * 1000;
             this.m_Stream = this.m_TcpClient.GetStream();
             this.m_StreamReader = new StreamReader(this.m_Stream);
             if (this.m_Stream == null)
@@ -120,8 +118,7 @@ namespace CFtpLibrary2.Ftp
 
         public override string ReadLine()
         {
-            string str = this.m_StreamReader.ReadLine();
-            return str;
+            return this.m_StreamReader.ReadLine();
         }
 
         public override void Close()
