@@ -170,7 +170,7 @@ Public MustInherit Class CBookmarks
     Public Shared Function IsBookmarkDirectory(ByVal name As String) As Boolean
         Dim type As Integer
         type = CType(GetSetting("CFTP", name, "Type", "-1"), Integer)
-        If (type = CType("0", Double)) Then
+        If (type = 0) Then
             Return True
         Else
             Return False
@@ -179,7 +179,7 @@ Public MustInherit Class CBookmarks
     Public Shared Function IsBookmarkSite(ByVal name As String) As Boolean
         Dim type As Integer
         type = CType(GetSetting("CFTP", name, "Type", "-1"), Integer)
-        If (type = CType("1", Double)) Then
+        If (type = 1) Then
             Return True
         Else
             Return False
