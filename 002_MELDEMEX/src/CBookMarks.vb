@@ -14,11 +14,11 @@ Public MustInherit Class CBookmarks
     ''' created, and any other name is left unlinked.
     ''' </summary>
     Private Shared Sub Addbookmark(ByVal parent As String, ByVal name As String)
-        Dim s1 As String
+        Dim lstr_value As String
         If parent <> "" Then
-            s1 = GetSetting("CFTP", parent, "Value", "")
-            s1 = s1 & name & vbCrLf
-            SaveSetting("CFTP", parent, "Value", s1)
+            lstr_value = GetSetting("CFTP", parent, "Value", "")
+            lstr_value = lstr_value & name & vbCrLf
+            SaveSetting("CFTP", parent, "Value", lstr_value)
         Else
             If name.ToLower = BOOKMARK_ROOT_NAME.ToLower Then
                 SaveSetting("CFTP", name, "Type", "0")
