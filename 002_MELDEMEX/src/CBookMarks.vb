@@ -36,8 +36,6 @@ Public MustInherit Class CBookmarks
     Public Shared Function GetBookmarks(ByVal name As String) As CBookmarkDirectory
         If name = "" Then
             name = BOOKMARK_ROOT_NAME
-        Else
-            name = name
         End If
         Dim lstr_type As String
         Dim Dir As CBookmarkDirectory
@@ -133,9 +131,7 @@ Public MustInherit Class CBookmarks
             Try
                 Dim cryptoStream As System.Security.Cryptography.CryptoStream
                 cryptoStream = Common.CCryptography.GetDecryptedInStream(stream)
-                Dim Bookmarks As CBookmarkDirectory
-                Bookmarks = CType(formatter.Deserialize(cryptoStream), CBookmarkDirectory)
-                Return Bookmarks
+                Return CType(formatter.Deserialize(cryptoStream), CBookmarkDirectory)
             Catch ex As Exception
                 Common.CFtpLog.LogMessage(ex.Message, "ImportBookmarks")
             Finally
