@@ -153,46 +153,31 @@ Public Class CFileTransferType
 End Class
 Public Class CLogSettings
     Public Shared Function GetLog_TMUpload() As String
-        Dim returnValue As String
-        Dim StrValue As String = GetSetting("CFTP", "LogPaths", "TMUpload", "")
-        returnValue = StrValue
-        Return returnValue
+        Return GetSetting("CFTP", "LogPaths", "TMUpload", "")
     End Function
     Public Shared Function GetLog_Download() As String
-        Dim returnValue As String
-        Dim StrValue As String = GetSetting("CFTP", "LogPaths", "Download", "")
-        returnValue = StrValue
-        Return returnValue
+        Return GetSetting("CFTP", "LogPaths", "Download", "")
     End Function
     Public Shared Function GetLog_Upload() As String
-        Dim returnValue As String
-        Dim StrValue As String = GetSetting("CFTP", "LogPaths", "Upload", "")
-        returnValue = StrValue
-        Return returnValue
+        Return GetSetting("CFTP", "LogPaths", "Upload", "")
     End Function
     ''' <summary>
     ''' The stored text must be "True", "False" or a number, or CBool throws.
     ''' </summary>
     Public Shared Function GetNoLog4Downlaod() As Boolean
-        Dim returnValue As Boolean
         Dim StrValue As String = GetSetting("CFTP", "LogPaths", "NoLog4Download", "FALSE")
-        returnValue = CBool(StrValue)
-        Return returnValue
+        Return CBool(StrValue)
     End Function
     Public Shared Function GetNoLog4Upload() As Boolean
-        Dim returnValue As Boolean
         Dim StrValue As String = GetSetting("CFTP", "LogPaths", "NoLog4Upload", "FALSE")
-        returnValue = CBool(StrValue)
-        Return returnValue
+        Return CBool(StrValue)
     End Function
     ''' <summary>
     ''' Defaults to TRUE, so TM upload logging is on until it is turned off.
     ''' </summary>
     Public Shared Function GetUseTMUpload() As Boolean
-        Dim returnValue As Boolean
         Dim StrValue As String = GetSetting("CFTP", "LogPaths", "UseTMUpload", "TRUE")
-        returnValue = CBool(StrValue)
-        Return returnValue
+        Return CBool(StrValue)
     End Function
     ''' <summary>
     ''' Returns the stored number and saves that number plus one. On a fresh store, calls return 1,
@@ -200,11 +185,9 @@ Public Class CLogSettings
     ''' throws.
     ''' </summary>
     Public Shared Function GetNextRecNumber() As Integer
-        Dim returnValue As Integer
         Dim StrValue As String = GetSetting("CFTP", "LogPaths", "RecNumber", "1")
         SaveSetting("CFTP", "LogPaths", "RecNumber", (CInt(StrValue) + 1).ToString)
-        returnValue = CInt(StrValue)
-        Return returnValue
+        Return CInt(StrValue)
     End Function
     ''' <summary>
     ''' The number saved here is what the next GetNextRecNumber call returns.
