@@ -488,14 +488,14 @@ Public Class CFtpThreadConnectionCheck
     Private m_Thread As System.Threading.Thread
     Private m_BookMark As String
     Private m_Label As Windows.Forms.Label
-    Private m_Take As Boolean
+    Private m_FailureShown As Boolean
     Public CheckComplete As Boolean = False
     Private m_TransferStarted As Boolean
     Private m_PrevTime As Date
     Sub New(ByVal ShowLabel As Label)
         m_Label = ShowLabel
         m_Label.ForeColor = System.Drawing.Color.Red
-        m_Take = False
+        m_FailureShown = False
     End Sub
 
     Public Sub Connect(ByVal Bookmark As String)
@@ -506,7 +506,7 @@ Public Class CFtpThreadConnectionCheck
             (m_Thread.ThreadState And System.Threading.ThreadState.Running) = System.Threading.ThreadState.Running) Then
             m_Thread.Abort()
         End If
-        m_Take = False
+        m_FailureShown = False
         m_BookMark = Bookmark
         m_Thread = New System.Threading.Thread(AddressOf Connect)
         ' Background thread, so a pending check does not keep the application open on exit.
@@ -530,9 +530,9 @@ Public Class CFtpThreadConnectionCheck
 
             End Try
         Else
-            ' m_Take is set by the login-failure and error handlers, so this generic message does
+            ' m_FailureShown is set by the login-failure and error handlers, so this generic message does
             ' not overwrite their more specific one.
-            If Not m_Take Then
+            If Not m_FailureShown Then
                 Dim obj() As Object = {"Unable to connect"}
                 Try
                     ' Invoke runs SetText on the label's UI thread. Any failure here is ignored so
@@ -568,9 +568,9 @@ Public Class CFtpThreadConnectionCheck
                 End Try
             Case CFtpLibrary2.Core.CFtpStateChangedEventArgs.StateConstants.LoggingIn
                 Try
-                    ' LoggingIn is treated as a rejected login. m_Take is set before the message
+                    ' LoggingIn is treated as a rejected login. m_FailureShown is set before the message
                     ' so the generic failure text does not replace it.
-                    m_Take = True
+                    m_FailureShown = True
                     obj(0) = "Username/Password incorrect"
                     CheckComplete = True
                 Catch ex As Exception
@@ -605,7 +605,7 @@ Public Class CFtpThreadConnectionCheck
     ''' </summary>
     Private Sub m_FtpSession_ErrorOccured(ByVal sender As Object, ByVal e As CFtpLibrary2.Core.CFtpErrorOccuredEventArgs) Handles m_FtpSession.ErrorOccured
         Try
-            m_Take = True
+            m_FailureShown = True
             Dim obj() As Object = _
             {"Host information incorrect"}
             Try
