@@ -533,11 +533,11 @@ Public Class CFtpThreadConnectionCheck
             ' m_FailureShown is set by the login-failure and error handlers, so this generic message does
             ' not overwrite their more specific one.
             If Not m_FailureShown Then
-                Dim obj() As Object = {"Unable to connect"}
+                Dim Args() As Object = {"Unable to connect"}
                 Try
                     ' Invoke runs SetText on the label's UI thread. Any failure here is ignored so
                     ' the check thread ends quietly.
-                    m_Label.Invoke(New SetLabelText(AddressOf SetText), obj)
+                    m_Label.Invoke(New SetLabelText(AddressOf SetText), Args)
                 Catch ex As Exception
 
                 End Try
@@ -550,19 +550,19 @@ Public Class CFtpThreadConnectionCheck
     ''' it is. Server responses are shown with a "~" prefix.
     ''' </summary>
     Private Sub m_FtpSession_StateChanged(ByVal sender As Object, ByVal e As CFtpLibrary2.Core.CFtpStateChangedEventArgs) Handles m_FtpSession.StateChanged
-        Dim obj() As Object = {Nothing}
+        Dim Args() As Object = {Nothing}
         Select Case e.State
             Case CFtpLibrary2.Core.CFtpStateChangedEventArgs.StateConstants.Connecting
                 Try
-                    obj(0) = "Connecting please wait..."
+                    Args(0) = "Connecting please wait..."
                 Catch ex As Exception
 
                 End Try
             Case CFtpLibrary2.Core.CFtpStateChangedEventArgs.StateConstants.Disconnected
-                obj(0) = Nothing
+                Args(0) = Nothing
             Case CFtpLibrary2.Core.CFtpStateChangedEventArgs.StateConstants.Logging
                 Try
-                    obj(0) = "Validating User..."
+                    Args(0) = "Validating User..."
                 Catch ex As Exception
 
                 End Try
@@ -571,14 +571,14 @@ Public Class CFtpThreadConnectionCheck
                     ' LoggingIn is treated as a rejected login. m_FailureShown is set before the message
                     ' so the generic failure text does not replace it.
                     m_FailureShown = True
-                    obj(0) = "Username/Password incorrect"
+                    Args(0) = "Username/Password incorrect"
                     CheckComplete = True
                 Catch ex As Exception
 
                 End Try
             Case CFtpLibrary2.Core.CFtpStateChangedEventArgs.StateConstants.LoggedIn
                 Try
-                    obj(0) = "Connection successful"
+                    Args(0) = "Connection successful"
                     CheckComplete = True
                 Catch ex As Exception
 
@@ -586,15 +586,15 @@ Public Class CFtpThreadConnectionCheck
             Case CFtpLibrary2.Core.CFtpStateChangedEventArgs.StateConstants.Response
                 If e.Messsage <> "" Then
                     Try
-                        obj(0) = "~" & e.Messsage
+                        Args(0) = "~" & e.Messsage
                     Catch ex As Exception
 
                     End Try
                 End If
         End Select
-        If Not obj(0) Is Nothing Then
+        If Not Args(0) Is Nothing Then
             Try
-                m_Label.Invoke(New SetLabelText(AddressOf SetText), obj)
+                m_Label.Invoke(New SetLabelText(AddressOf SetText), Args)
             Catch ex As Exception
 
             End Try
@@ -606,10 +606,10 @@ Public Class CFtpThreadConnectionCheck
     Private Sub m_FtpSession_ErrorOccured(ByVal sender As Object, ByVal e As CFtpLibrary2.Core.CFtpErrorOccuredEventArgs) Handles m_FtpSession.ErrorOccured
         Try
             m_FailureShown = True
-            Dim obj() As Object = _
+            Dim Args() As Object = _
             {"Host information incorrect"}
             Try
-                m_Label.Invoke(New SetLabelText(AddressOf SetText), obj)
+                m_Label.Invoke(New SetLabelText(AddressOf SetText), Args)
             Catch ex As Exception
 
             End Try
