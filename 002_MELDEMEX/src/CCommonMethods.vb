@@ -49,8 +49,6 @@ Module CCommonMethods
     Public Sub ComboDrives(ByVal CmbDrives As System.Windows.Forms.ComboBox, ByVal FormParent As System.Windows.Forms.Form, ByRef DriveCount As Integer)
         Dim StrDrvName As String
 
-        Dim StrDrvFName As String
-        Dim StrDrvName_temp As String
         'get the list of available drives
 
         Dim ByteArray() As Byte
@@ -60,9 +58,7 @@ Module CCommonMethods
 
         CmbDrives.Items.Clear()
         For Each StrDrvName In System.IO.Directory.GetLogicalDrives
-            StrDrvFName = StrDrvName
-            StrDrvName_temp = IIf(StrDrvFName.EndsWith("\"), StrDrvFName, StrDrvFName + "\")
-            CmbDrives.Items.Add(StrDrvFName)
+            CmbDrives.Items.Add(StrDrvName)
         Next
         DriveCount = CmbDrives.Items.Count - 1
 
