@@ -198,7 +198,7 @@ Module CCommonMethods
 
         strMsg = "Are you sure you want to permanently delete the selected items?"
 
-        If MsgBox(strMsg, 36, "Delete") = MsgBoxResult.No Then Exit Function
+        If MsgBox(strMsg, vbQuestion + vbYesNo, "Delete") = MsgBoxResult.No Then Exit Function
 
         For Each lstView In SelectedItems
 
