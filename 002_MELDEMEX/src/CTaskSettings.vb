@@ -108,7 +108,6 @@ Public Class CRemotePath
         RemoteProperties.LocalTime = Now
         RemoteProperties.ServerTime = Now
         RemoteProperties.Time = 5
-        RemoteProperties.Time = 5
         RemoteProperties.Timeunit = 0
         RemoteProperties.choose = 0
         RemoteProperties.levelofrootfolder = 0

@@ -93,7 +93,6 @@ Public Class FrmTaskSettings
         ' Also depends on the schedule, because CMBSchedule_SelectedIndexChanged sets the same
         ' button.
         BtnAdvanced.Enabled = (CMBAction.SelectedIndex <> 3) And (CMBSchedule.SelectedIndex > 0)
-        gbDaily.Enabled = (CMBAction.SelectedIndex <> 3)
         gbDaily.Enabled = CMBAction.SelectedIndex <> 3
         GBWeekly.Enabled = CMBAction.SelectedIndex <> 3
         GBMonthly.Enabled = CMBAction.SelectedIndex <> 3
