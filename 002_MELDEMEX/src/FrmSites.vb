@@ -484,7 +484,7 @@ Public Class FrmSites
         Dim StrDecrypt As String
         Dim StrEncrypt As String
         Dim StrHost As String
-        Dim StrName As String
+        Dim StrType As String
         Dim StrPassword As String
         Dim StrPort As String
         Dim StrStartupDir As String
@@ -518,8 +518,8 @@ Public Class FrmSites
 
         EncOrDecPass = ""
 
-        StrName = GetSetting("CFTP", e.Node.Text, "Type", "")
-        If StrName = "0" Then
+        StrType = GetSetting("CFTP", e.Node.Text, "Type", "")
+        If StrType = "0" Then
             StrValue = GetSetting("CFTP", e.Node.Text, "Value", "")
         Else
             StrHost = GetSetting("CFTP", e.Node.Text, "HOST", "")
@@ -543,7 +543,7 @@ Public Class FrmSites
         ' to the new name. The renamed item is appended to the end of the parent's list, so it
         ' loads last next time.
         DeleteRegEnties(e.Node.Text, e.Node.Parent.Text, False)
-        AddRegEntries(e.Label, StrName, StrValue, e.Node.Parent.Text)
+        AddRegEntries(e.Label, StrType, StrValue, e.Node.Parent.Text)
     End Sub
 
     Private Sub TvSites_BeforeLabelEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.NodeLabelEditEventArgs) Handles TvSites.BeforeLabelEdit
