@@ -47,7 +47,6 @@ Public Class FrmSites
     End Sub
 
     Private Sub AddItem(ByVal Name As String, ByVal Type As String, Optional ByVal ParentNode As TreeNode = Nothing, Optional ByVal strValue As String = "")
-        Dim i As Integer
         Dim TvNode As TreeNode
         Dim Parent As String
 
@@ -88,8 +87,6 @@ Public Class FrmSites
         ' The parent is a folder, the root too: CBookmarks finds a folder by its Type.
         SaveSetting("CFTP", ParentReg, "Type", "0")
         SaveSetting("CFTP", Name, "Type", Type)
-
-        Dim EncOrDecPass As String
 
         If CDbl(Type) > 0 Then
             If StrValue <> "" Then
@@ -492,7 +489,6 @@ Public Class FrmSites
         Dim StrServerType As String
         Dim StrUserName As String
         Dim EncOrDecPass As String
-        Dim StrEncNDecPass As String = ""
 
         ' e.Label is Nothing when editing is cancelled or the text is unchanged.
         If e.Label Is Nothing Or e.Node Is Nothing Then
@@ -692,7 +688,6 @@ Public Class FrmSites
     End Sub
 
     Private Sub BtnOk_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnCancel.Click, BtnOk.Click
-        Dim StrPassword As String
         Dim Stype As String
         Dim StrResult As String
 
@@ -903,7 +898,6 @@ Public Class FrmSites
     Private Sub BtnApply_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnApply.Click
         Dim dlgKey As Key
         Dim EncOrDecPass As String
-        Dim DecEncOrDecPass As String
         ' Check box states are saved first, even if the key dialog is then cancelled.
         SaveSetting("CFTP", TvSites.SelectedNode.Text, "ENCRYPT", CHKEncrypt.Checked.ToString)
         SaveSetting("CFTP", TvSites.SelectedNode.Text, "DECRYPT", CHKDecrypt.Checked.ToString)
