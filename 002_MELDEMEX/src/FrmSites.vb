@@ -259,7 +259,7 @@ Public Class FrmSites
                 Exit Sub
             End If
         ElseIf TvSites.SelectedNode.ImageIndex = 0 Then
-            If isChkPtdNode(TvSites.SelectedNode) Then
+            If HasProtectedSites(TvSites.SelectedNode) Then
                 Exit Sub
             End If
         End If
@@ -269,7 +269,7 @@ Public Class FrmSites
         TvSites.SelectedNode.Remove()
     End Sub
     'Returns true if there are any sites/folders protected in passed node and sub folders recursivly 
-    Private Function isChkPtdNode(ByVal ParentNode As TreeNode) As Boolean
+    Private Function HasProtectedSites(ByVal ParentNode As TreeNode) As Boolean
         Dim TmpNode As TreeNode
         ' Shows its own message on the first hit. Returns False when no protected site is found.
         For Each TmpNode In ParentNode.Nodes
@@ -277,7 +277,7 @@ Public Class FrmSites
                 MsgBox("This folder contains some protected sites.Unprotect them and try again", vbOKOnly + vbInformation)
                 Return True
             ElseIf TmpNode.ImageIndex = 0 Then
-                If isChkPtdNode(TmpNode) Then
+                If HasProtectedSites(TmpNode) Then
                     Return True
                 End If
             End If
@@ -838,7 +838,7 @@ Public Class FrmSites
 
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClone.Click
+    Private Sub btnClone_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClone.Click
         MIClone.PerformClick()
     End Sub
 
