@@ -79,7 +79,7 @@ Public Class FrmSites
     ''' tree.
     ''' </summary>
     Private Sub AddRegEntries(ByVal Name As String, ByVal Type As String, ByVal StrValue As String, ByVal ParentReg As String)
-        Dim QdaArr() As String
+        Dim Fields() As String
         Dim StrCStruct As String
         StrCStruct = GetSetting("CFTP", ParentReg, "Value", "")
         StrCStruct = StrCStruct & Name & vbCrLf
@@ -94,24 +94,24 @@ Public Class FrmSites
                 ' port, username, password as already stored, startup, server type, encrypt,
                 ' decrypt, plain key, anonymous flag, comments. Fewer fields make the indexing
                 ' below throw. An empty StrValue saves only Type.
-                QdaArr = Split(StrValue, vbCrLf)
-                SaveSetting("CFTP", Name, "HOST", QdaArr(0))
-                SaveSetting("CFTP", Name, "PORT", QdaArr(1))
-                SaveSetting("CFTP", Name, "USERNAME", QdaArr(2))
-                SaveSetting("CFTP", Name, "PASSWORD", QdaArr(3))
-                SaveSetting("CFTP", Name, "STARTUP", QdaArr(4))
-                SaveSetting("CFTP", Name, "SERVERTYPE", QdaArr(5))
-                SaveSetting("CFTP", Name, "ENCRYPT", QdaArr(6))
-                SaveSetting("CFTP", Name, "DECRYPT", QdaArr(7))
+                Fields = Split(StrValue, vbCrLf)
+                SaveSetting("CFTP", Name, "HOST", Fields(0))
+                SaveSetting("CFTP", Name, "PORT", Fields(1))
+                SaveSetting("CFTP", Name, "USERNAME", Fields(2))
+                SaveSetting("CFTP", Name, "PASSWORD", Fields(3))
+                SaveSetting("CFTP", Name, "STARTUP", Fields(4))
+                SaveSetting("CFTP", Name, "SERVERTYPE", Fields(5))
+                SaveSetting("CFTP", Name, "ENCRYPT", Fields(6))
+                SaveSetting("CFTP", Name, "DECRYPT", Fields(7))
                 ' Field 8 arrives in plain text and is encrypted here. A blank or whitespace-only
                 ' key is stored as "".
-                If QdaArr(8).Trim <> "" Then
-                    SaveSetting("CFTP", Name, "ENCORDECPASS", CBookmarkSite.EncOrDecObj.EncryptString(QdaArr(8), "<encryption-key>"))
+                If Fields(8).Trim <> "" Then
+                    SaveSetting("CFTP", Name, "ENCORDECPASS", CBookmarkSite.EncOrDecObj.EncryptString(Fields(8), "<encryption-key>"))
                 Else
                     SaveSetting("CFTP", Name, "ENCORDECPASS", "")
                 End If
-                SaveSetting("CFTP", Name, "ISANONYMOUS", QdaArr(9))
-                SaveSetting("CFTP", Name, "COMMENTS", QdaArr(10))
+                SaveSetting("CFTP", Name, "ISANONYMOUS", Fields(9))
+                SaveSetting("CFTP", Name, "COMMENTS", Fields(10))
             End If
         Else
             SaveSetting("CFTP", Name, "Value", StrValue)
@@ -169,8 +169,8 @@ Public Class FrmSites
 
     Private Sub GetBookmarks(Optional ByVal NodeText As String = "", Optional ByVal ParentNode As TreeNode = Nothing)
         Dim NodeStruct As TreeNode
-        Dim i As String
-        Dim Qsort() As String
+        Dim ChildName As String
+        Dim ChildNames() As String
         Dim StrCStruct As String
         Dim SearchStr As String
         Dim ImgIndex As String
@@ -205,11 +205,11 @@ Public Class FrmSites
 
         ' Only folders recurse. Site sections hold no "Value" list.
         If CDbl(ImgIndex) = 0 Then
-            Qsort = Split(StrCStruct, vbCrLf)
-            For Each i In Qsort
+            ChildNames = Split(StrCStruct, vbCrLf)
+            For Each ChildName In ChildNames
                 ' Skips the empty entry left after the last vbCrLf.
-                If i.Trim <> "" Then
-                    GetBookmarks(i, NodeStruct)
+                If ChildName.Trim <> "" Then
+                    GetBookmarks(ChildName, NodeStruct)
                 End If
             Next
         End If
@@ -291,9 +291,9 @@ Public Class FrmSites
     ''' </summary>
     Private Sub DeleteRegEnties(ByVal StrReg As String, ByVal ParentReg As String, Optional ByVal DeleteChildren As Boolean = True)
         Dim StrCStruct As String
-        Dim QdaArr() As String
+        Dim ChildNames() As String
         Dim StrCType As String
-        Dim i As String
+        Dim ChildName As String
 
         If StrReg = "Bookmarks" Then
             Exit Sub
@@ -304,11 +304,10 @@ Public Class FrmSites
 
         'If folder loop for each item and call the same again
         If DeleteChildren AndAlso CDbl(StrCType) = 0 Then
-            QdaArr = Split(StrCStruct, vbCrLf)
-            For Each i In QdaArr
-                StrCStruct = i
-                If StrCStruct <> "" Then
-                    DeleteRegEnties(StrCStruct, StrReg)
+            ChildNames = Split(StrCStruct, vbCrLf)
+            For Each ChildName In ChildNames
+                If ChildName <> "" Then
+                    DeleteRegEnties(ChildName, StrReg)
                 End If
             Next
         End If
