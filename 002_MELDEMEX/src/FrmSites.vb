@@ -80,10 +80,10 @@ Public Class FrmSites
     ''' </summary>
     Private Sub AddRegEntries(ByVal Name As String, ByVal Type As String, ByVal StrValue As String, ByVal ParentReg As String)
         Dim Fields() As String
-        Dim StrCStruct As String
-        StrCStruct = GetSetting("CFTP", ParentReg, "Value", "")
-        StrCStruct = StrCStruct & Name & vbCrLf
-        SaveSetting("CFTP", ParentReg, "Value", StrCStruct & "")
+        Dim StrChildList As String
+        StrChildList = GetSetting("CFTP", ParentReg, "Value", "")
+        StrChildList = StrChildList & Name & vbCrLf
+        SaveSetting("CFTP", ParentReg, "Value", StrChildList & "")
         ' The parent is a folder, the root too: CBookmarks finds a folder by its Type.
         SaveSetting("CFTP", ParentReg, "Type", "0")
         SaveSetting("CFTP", Name, "Type", Type)
@@ -168,10 +168,10 @@ Public Class FrmSites
     End Function
 
     Private Sub GetBookmarks(Optional ByVal NodeText As String = "", Optional ByVal ParentNode As TreeNode = Nothing)
-        Dim NodeStruct As TreeNode
+        Dim TvNode As TreeNode
         Dim ChildName As String
         Dim ChildNames() As String
-        Dim StrCStruct As String
+        Dim StrChildList As String
         Dim SearchStr As String
         Dim ImgIndex As String
 
@@ -180,7 +180,7 @@ Public Class FrmSites
         Else
             SearchStr = NodeText
         End If
-        StrCStruct = GetSetting("CFTP", SearchStr, "Value", "")
+        StrChildList = GetSetting("CFTP", SearchStr, "Value", "")
         ImgIndex = GetSetting("CFTP", SearchStr, "Type", "")
         ' The root is always treated as a folder, whatever its stored Type.
         If SearchStr = "Bookmarks" Then
@@ -194,22 +194,22 @@ Public Class FrmSites
         End If
 
         If ParentNode Is Nothing Then
-            NodeStruct = TvSites.Nodes.Add(SearchStr)
+            TvNode = TvSites.Nodes.Add(SearchStr)
         Else
-            NodeStruct = ParentNode.Nodes.Add(SearchStr)
+            TvNode = ParentNode.Nodes.Add(SearchStr)
         End If
 
-        NodeStruct.ImageIndex = ImgIndex
-        NodeStruct.SelectedImageIndex = NodeStruct.ImageIndex
-        NodeStruct.ExpandAll()
+        TvNode.ImageIndex = ImgIndex
+        TvNode.SelectedImageIndex = TvNode.ImageIndex
+        TvNode.ExpandAll()
 
         ' Only folders recurse. Site sections hold no "Value" list.
         If CDbl(ImgIndex) = 0 Then
-            ChildNames = Split(StrCStruct, vbCrLf)
+            ChildNames = Split(StrChildList, vbCrLf)
             For Each ChildName In ChildNames
                 ' Skips the empty entry left after the last vbCrLf.
                 If ChildName.Trim <> "" Then
-                    GetBookmarks(ChildName, NodeStruct)
+                    GetBookmarks(ChildName, TvNode)
                 End If
             Next
         End If
@@ -290,7 +290,7 @@ Public Class FrmSites
     ''' folder contents are removed depth-first. The root is never removed.
     ''' </summary>
     Private Sub DeleteRegEnties(ByVal StrReg As String, ByVal ParentReg As String, Optional ByVal DeleteChildren As Boolean = True)
-        Dim StrCStruct As String
+        Dim StrChildList As String
         Dim ChildNames() As String
         Dim StrCType As String
         Dim ChildName As String
@@ -299,12 +299,12 @@ Public Class FrmSites
             Exit Sub
         End If
         'Get the value of the key ti be deleted
-        StrCStruct = GetSetting("CFTP", StrReg, "Value", "")
+        StrChildList = GetSetting("CFTP", StrReg, "Value", "")
         StrCType = GetSetting("CFTP", StrReg, "Type", "")
 
         'If folder loop for each item and call the same again
         If DeleteChildren AndAlso CDbl(StrCType) = 0 Then
-            ChildNames = Split(StrCStruct, vbCrLf)
+            ChildNames = Split(StrChildList, vbCrLf)
             For Each ChildName In ChildNames
                 If ChildName <> "" Then
                     DeleteRegEnties(ChildName, StrReg)
@@ -314,11 +314,11 @@ Public Class FrmSites
         DeleteSetting("CFTP", StrReg)
 
         'Remove the child node text from the parent node in registry
-        StrCStruct = GetSetting("CFTP", ParentReg, "Value", "")
+        StrChildList = GetSetting("CFTP", ParentReg, "Value", "")
         ' Each entry ends with vbCrLf, so removing StrReg & vbCrLf drops both the name and its
         ' separator. A leading vbCrLf makes only a whole entry match, not the end of a longer name.
-        StrCStruct = Mid(Replace(vbCrLf & StrCStruct, vbCrLf & StrReg & vbCrLf, vbCrLf), 3)
-        SaveSetting("CFTP", ParentReg, "Value", StrCStruct)
+        StrChildList = Mid(Replace(vbCrLf & StrChildList, vbCrLf & StrReg & vbCrLf, vbCrLf), 3)
+        SaveSetting("CFTP", ParentReg, "Value", StrChildList)
 
     End Sub
 
