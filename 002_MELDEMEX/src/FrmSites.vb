@@ -946,19 +946,19 @@ Public Class FrmSites
     End Sub
 
     Private Sub RbAnonymous_Click(ByVal sender As Object, ByVal e As EventArgs) Handles RbAnonymous.Click, RbNormal.Click
-        Dim bIsAnonymous As Boolean
+        Dim bLogonTypeClicked As Boolean
         Dim StrPwd As String
 
         Select Case sender.name
             Case RbAnonymous.Name
                 SaveSetting("CFTP", TvSites.SelectedNode.Text, "ISANONYMOUS", "TRUE")
-                bIsAnonymous = True
+                bLogonTypeClicked = True
             Case RbNormal.Name
                 SaveSetting("CFTP", TvSites.SelectedNode.Text, "ISANONYMOUS", "FALSE")
-                bIsAnonymous = True
+                bLogonTypeClicked = True
         End Select
 
-        If bIsAnonymous Then
+        If bLogonTypeClicked Then
             If RbAnonymous.Checked = True Then
                 TxtUsername.Text = "Anonymous"
                 TxtUsername.Enabled = False
