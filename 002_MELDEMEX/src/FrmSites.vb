@@ -904,7 +904,7 @@ Public Class FrmSites
             If TxtPwd.Text <> "" Then
                 dlgKey = New Key
                 dlgKey.TxtResult.Focus()
-                dlgKey.key1 = TxtPwd.Text
+                dlgKey.KeyToConfirm = TxtPwd.Text
                 ' Cancel restores the stored key and leaves the registry unchanged.
                 If dlgKey.ShowDialog = Windows.Forms.DialogResult.Cancel Then
                     EncOrDecPass = ""
