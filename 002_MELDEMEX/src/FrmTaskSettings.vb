@@ -302,19 +302,19 @@ Public Class FrmTaskSettings
     ''' </summary>
     Private Function CheckForDuplicates(ByVal obj As CRemotePath, Optional ByVal dd As Integer = -1) As Boolean
         Dim loopvar As Integer = 0
-        Dim Structvar As String
+        Dim StrUnit As String
         For loopvar = 0 To Lstremotes.Items.Count - 1
             If dd <> loopvar Then
                 If obj.RemoteProperties.Remotepath = Lstremotes.Items(loopvar).SubItems(0).Text Then
                     If obj.RemoteProperties.Filecreatedtime Then
                         If obj.RemoteProperties.Timeunit = 0 Then
-                            Structvar = " Minutes"
+                            StrUnit = " Minutes"
                         ElseIf obj.RemoteProperties.Timeunit = 1 Then
-                            Structvar = " Hours"
+                            StrUnit = " Hours"
                         End If
                         ' The delay is compared as display text, for example Time 5 with Timeunit
                         ' 1 gives "5 Hours".
-                        If (obj.RemoteProperties.Time.ToString & Structvar).Equals(Lstremotes.Items(loopvar).SubItems(1).Text) Then
+                        If (obj.RemoteProperties.Time.ToString & StrUnit).Equals(Lstremotes.Items(loopvar).SubItems(1).Text) Then
                             If obj.RemoteProperties.choose = 0 Then
                                 If Trim(Lstremotes.Items(loopvar).SubItems(2).Text) = "" Then
                                     Return False
@@ -376,14 +376,14 @@ Public Class FrmTaskSettings
     ''' </summary>
     Public Sub AddItemToListview(ByRef Obj As CRemotePath)
         Dim lst As New ListViewItem(Obj.RemoteProperties.Remotepath)
-        Dim Structvar As String
+        Dim StrUnit As String
         If Obj.RemoteProperties.Filecreatedtime Then
             If Obj.RemoteProperties.Timeunit = 0 Then
-                Structvar = " Minutes"
+                StrUnit = " Minutes"
             ElseIf Obj.RemoteProperties.Timeunit = 1 Then
-                Structvar = " Hours"
+                StrUnit = " Hours"
             End If
-            lst.SubItems.Add(Obj.RemoteProperties.Time.ToString & Structvar)
+            lst.SubItems.Add(Obj.RemoteProperties.Time.ToString & StrUnit)
 
         Else
             lst.SubItems.Add("")
@@ -564,16 +564,16 @@ Public Class FrmTaskSettings
     End Sub
 
     Public Sub UpdateListItem(ByVal dd As Integer, ByVal obj As CRemotePath)
-        Dim Structvar As String
+        Dim StrUnit As String
         If CheckForDuplicates(obj, dd) Then
             Lstremotes.Items(dd).SubItems(0).Text = obj.RemoteProperties.Remotepath
             If obj.RemoteProperties.Filecreatedtime Then
                 If obj.RemoteProperties.Timeunit = 0 Then
-                    Structvar = " Minutes"
+                    StrUnit = " Minutes"
                 ElseIf obj.RemoteProperties.Timeunit = 1 Then
-                    Structvar = " Hours"
+                    StrUnit = " Hours"
                 End If
-                Lstremotes.Items(dd).SubItems(1).Text = obj.RemoteProperties.Time.ToString & Structvar
+                Lstremotes.Items(dd).SubItems(1).Text = obj.RemoteProperties.Time.ToString & StrUnit
             Else
                 Lstremotes.Items(dd).SubItems(1).Text = ""
             End If
