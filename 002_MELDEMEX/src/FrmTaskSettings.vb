@@ -297,14 +297,14 @@ Public Class FrmTaskSettings
     ''' <summary>
     ''' Returns False when obj duplicates a row, True otherwise. Rows are compared only through
     ''' their visible text, so the formatting here must stay in step with AddItemToListview and
-    ''' UpdateListItem. dd is the row being edited, which is skipped so a row is never compared with
+    ''' UpdateListItem. RowIndex is the row being edited, which is skipped so a row is never compared with
     ''' itself. The remote path match is case-sensitive.
     ''' </summary>
-    Private Function CheckForDuplicates(ByVal obj As CRemotePath, Optional ByVal dd As Integer = -1) As Boolean
+    Private Function CheckForDuplicates(ByVal obj As CRemotePath, Optional ByVal RowIndex As Integer = -1) As Boolean
         Dim loopvar As Integer = 0
         Dim StrUnit As String
         For loopvar = 0 To Lstremotes.Items.Count - 1
-            If dd <> loopvar Then
+            If RowIndex <> loopvar Then
                 If obj.RemoteProperties.Remotepath = Lstremotes.Items(loopvar).SubItems(0).Text Then
                     If obj.RemoteProperties.Filecreatedtime Then
                         If obj.RemoteProperties.Timeunit = 0 Then
@@ -501,9 +501,9 @@ Public Class FrmTaskSettings
     ''' Rebuilds the entry by parsing the row's text rather than from a stored object. Any change to
     ''' the display formats must be mirrored here.
     ''' </summary>
-    Private Sub EditTask(ByVal DD As Integer)
+    Private Sub EditTask(ByVal RowIndex As Integer)
         Dim Remotepath As New CRemotePath
-        Dim listviewitem As ListViewItem = Lstremotes.Items(DD)
+        Dim listviewitem As ListViewItem = Lstremotes.Items(RowIndex)
         With Remotepath
             .RemoteProperties.Remotepath = listviewitem.SubItems(0).Text
             If Not listviewitem.SubItems(0).Text.EndsWith("/") Then  '--- Because it is file ---
@@ -560,33 +560,33 @@ Public Class FrmTaskSettings
         GetValueFromDialog(Remotepath, Dlg)
         ' Throws when the edited values collide with another row. The row is left unchanged in
         ' that case.
-        UpdateListItem(DD, Remotepath)
+        UpdateListItem(RowIndex, Remotepath)
     End Sub
 
-    Public Sub UpdateListItem(ByVal dd As Integer, ByVal obj As CRemotePath)
+    Public Sub UpdateListItem(ByVal RowIndex As Integer, ByVal obj As CRemotePath)
         Dim StrUnit As String
-        If CheckForDuplicates(obj, dd) Then
-            Lstremotes.Items(dd).SubItems(0).Text = obj.RemoteProperties.Remotepath
+        If CheckForDuplicates(obj, RowIndex) Then
+            Lstremotes.Items(RowIndex).SubItems(0).Text = obj.RemoteProperties.Remotepath
             If obj.RemoteProperties.Filecreatedtime Then
                 If obj.RemoteProperties.Timeunit = 0 Then
                     StrUnit = " Minutes"
                 ElseIf obj.RemoteProperties.Timeunit = 1 Then
                     StrUnit = " Hours"
                 End If
-                Lstremotes.Items(dd).SubItems(1).Text = obj.RemoteProperties.Time.ToString & StrUnit
+                Lstremotes.Items(RowIndex).SubItems(1).Text = obj.RemoteProperties.Time.ToString & StrUnit
             Else
-                Lstremotes.Items(dd).SubItems(1).Text = ""
+                Lstremotes.Items(RowIndex).SubItems(1).Text = ""
             End If
             If obj.RemoteProperties.choose = 0 Then
-                Lstremotes.Items(dd).SubItems(2).Text = ""
+                Lstremotes.Items(RowIndex).SubItems(2).Text = ""
             ElseIf obj.RemoteProperties.choose = 1 Then
-                Lstremotes.Items(dd).SubItems(2).Text = obj.RemoteProperties.levelofrootfolder.ToString
+                Lstremotes.Items(RowIndex).SubItems(2).Text = obj.RemoteProperties.levelofrootfolder.ToString
             ElseIf obj.RemoteProperties.choose = 2 Then
-                Lstremotes.Items(dd).SubItems(2).Text = obj.RemoteProperties.foldername
+                Lstremotes.Items(RowIndex).SubItems(2).Text = obj.RemoteProperties.foldername
             End If
-            Lstremotes.Items(dd).SubItems(3).Text = obj.RemoteProperties.LocalTime.ToString
-            Lstremotes.Items(dd).SubItems(4).Text = obj.RemoteProperties.ServerTime.ToString
-            Lstremotes.Items(dd).SubItems(5).Text = obj.RemoteProperties.Interval
+            Lstremotes.Items(RowIndex).SubItems(3).Text = obj.RemoteProperties.LocalTime.ToString
+            Lstremotes.Items(RowIndex).SubItems(4).Text = obj.RemoteProperties.ServerTime.ToString
+            Lstremotes.Items(RowIndex).SubItems(5).Text = obj.RemoteProperties.Interval
         Else
             Throw New Exception("No Duplicate Items is Allowed")
         End If
