@@ -25,7 +25,6 @@ Public Class FrmTaskSettings
 
 #End Region
     Private m_MouseDown As Boolean
-    Dim objremotepath As FrmRemotePath
     Public lst As ListViewItem
 
     ''' <summary>
