@@ -75,8 +75,7 @@ Public Class FrmRemotePath
 
         If (TxtRemote.Text.Length = 0) Then
             TxtRemote.Focus()
-            Dim StrError As String = "Path is not assigned"
-            Throw New Exception(StrError)
+            Throw New Exception("Path is not assigned")
         End If
         ' ActionType is a hidden label whose text the caller sets. Text that is not a number makes
         ' CInt throw, and BtnOk_Click shows that as a message. Type 2 always forces a folder path.
@@ -144,12 +143,12 @@ Public Class FrmRemotePath
     End Sub
 
     Private Sub BtnRemoteSelect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnRemoteSelect.Click
-        Dim FrmScheduler As New FormScheduler
-        FrmScheduler.m_Site = M_Site
-        If FrmScheduler.ShowDialog = Windows.Forms.DialogResult.OK Then
-            TxtRemote.Text = FrmScheduler.LblSelectedPath.Text
+        Dim FrmBrowse As New FormScheduler
+        FrmBrowse.m_Site = M_Site
+        If FrmBrowse.ShowDialog = Windows.Forms.DialogResult.OK Then
+            TxtRemote.Text = FrmBrowse.LblSelectedPath.Text
         End If
-        FrmScheduler.Dispose()
+        FrmBrowse.Dispose()
 
     End Sub
 
