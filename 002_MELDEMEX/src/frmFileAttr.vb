@@ -78,14 +78,14 @@ Public Class FrmFileAttr
         End Select
     End Sub
 
-    Private Sub setAttribute(ByVal i As Integer, ByVal index As Integer)
+    Private Sub setAttribute(ByVal FirstBox As Integer, ByVal LastBox As Integer)
         ' A value shorter than three digits is filled with "0" on the right.
         Dim temp() As Char = TxtAttr.Text.PadRight(3, "0"c).ToCharArray()
         ' Index 0, 3 or 6 picks digit 0, 1 or 2. A four-digit value shifts this right by one.
-        Dim pos As Integer = Math.Floor(i / 3)
+        Dim pos As Integer = Math.Floor(FirstBox / 3)
         If temp.Length = 4 Then pos += 1
         temp(pos) = "0"
-        For j As Integer = i To index
+        For j As Integer = FirstBox To LastBox
             ' Once any box in the class is Indeterminate, the digit stays "x". Otherwise Read and
             ' Execute checked give 4+1 = "5".
             If Not temp(pos) = "x" Then
