@@ -168,11 +168,11 @@ Public Class options
 	Private Sub BtnEmailBookmarks_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnEmailBookmarks.Click
 		Dim lSPath As String = System.IO.Path.Combine(System.IO.Path.GetTempPath, "Bookmarks.dat")
 		If CBookmarks.ExportBookmarks(lSPath) Then
-			Dim aTemp As CMail = New CMail()
+			Dim mailSender As CMail = New CMail()
 			Dim lSMessage As String
 			lSMessage = "Please find bookmarks as an attachment to this mail"
 			lblStatus.Visible = True
-			If aTemp.SendMail(CAdministratorSettings.EmailId(), CAdministratorSettings.EmailId(), "CoreFTP Bookmarks", lSMessage, New String() {lSPath}, CAdministratorSettings.SmtpServer()) = True Then
+			If mailSender.SendMail(CAdministratorSettings.EmailId(), CAdministratorSettings.EmailId(), "CoreFTP Bookmarks", lSMessage, New String() {lSPath}, CAdministratorSettings.SmtpServer()) = True Then
 				lblStatus.Visible = False
 				MessageBox.Show("email sent successfully", "Mail", MessageBoxButtons.OK, MessageBoxIcon.Information)
 			Else
@@ -191,9 +191,9 @@ Public Class options
 			PnlEmail.Visible = True
 			LnkAdmin.Visible = False
 		ElseIf iPassword = -1 Then
-			Dim aTemp As CMail
+			Dim mailSender As CMail
 
-			aTemp = New CMail() 'For sending mail
+			mailSender = New CMail() 'For sending mail
 			lsMessage = ""
 			lsMessage = lsMessage + "Here is the password request from CoreFTP:" + CAdministratorSettings.Password
 			lsTo = CAdministratorSettings.EmailId
@@ -201,7 +201,7 @@ Public Class options
 
 			lblStatus.Visible = True
 
-			If aTemp.SendMail(lsTo, lsTo, "CoreFTP Password", lsMessage, CAdministratorSettings.SmtpServer()) = True Then
+			If mailSender.SendMail(lsTo, lsTo, "CoreFTP Password", lsMessage, CAdministratorSettings.SmtpServer()) = True Then
 				lblStatus.Visible = False
 				MessageBox.Show("email sent successfully", "Mail", MessageBoxButtons.OK, MessageBoxIcon.Information)
 			Else
