@@ -39,9 +39,9 @@ Public Class options
 		UDLoginAttempts.Value = CConnectionSettings.LoginAttempts
 
 		Select Case CConnectionSettings.TrasferAction
-			Case 1
+			Case CFtpLibrary2.Core.FtpTransferAction.Rename
 				RBRename.Checked = True
-			Case 2
+			Case CFtpLibrary2.Core.FtpTransferAction.Overwrite
 				RBOverwrite.Checked = True
 			Case Else
 				RBResume.Checked = True
@@ -80,11 +80,11 @@ Public Class options
 		CConnectionSettings.LoginAttempts = CInt(UDLoginAttempts.Value)
 
 		If RBOverwrite.Checked = True Then
-			CConnectionSettings.TrasferAction = 2
+			CConnectionSettings.TrasferAction = CFtpLibrary2.Core.FtpTransferAction.Overwrite
 		ElseIf RBRename.Checked = True Then
-			CConnectionSettings.TrasferAction = 1
+			CConnectionSettings.TrasferAction = CFtpLibrary2.Core.FtpTransferAction.Rename
 		Else
-			CConnectionSettings.TrasferAction = 0
+			CConnectionSettings.TrasferAction = CFtpLibrary2.Core.FtpTransferAction.Resume
 		End If
 
 		CLogSettings.SetLogs(txtDownloadLog.Text, txtUploadLog.Text, chkDownload.Checked.ToString(), chkUpload.Checked.ToString())
