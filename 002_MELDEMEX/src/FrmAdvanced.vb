@@ -35,21 +35,21 @@ Public Class FrmAdvanced
 	Public varlblnextday As String
 
 	Private Sub NUDEvery_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles NUDEvery.ValueChanged
-		Dim n As DateInterval
+		Dim IntervalUnit As DateInterval
 		If Not m_StartDate Is Nothing Then
 			' Index order must match the Seconds, Minutes, Hours items added in the designer.
 			If CMBIntervals.SelectedIndex = 0 Then
-				n = DateInterval.Second
+				IntervalUnit = DateInterval.Second
 			ElseIf CMBIntervals.SelectedIndex = 1 Then
-				n = DateInterval.Minute
+				IntervalUnit = DateInterval.Minute
 			ElseIf CMBIntervals.SelectedIndex = 2 Then
-				n = DateInterval.Hour
+				IntervalUnit = DateInterval.Hour
 			End If
 			' Keeps the until time at least one interval after the start. A start of 10:00 with 10
 			' minutes raises an earlier until time to 10:10.
-			Dim m_DateAdd As Date = DateAdd(n, CType(NUDEvery.Value, Double), m_StartDate)
-			If DTPUntilTime.Value < m_DateAdd Then
-				DTPUntilTime.Value = m_DateAdd
+			Dim MinUntilTime As Date = DateAdd(IntervalUnit, CType(NUDEvery.Value, Double), m_StartDate)
+			If DTPUntilTime.Value < MinUntilTime Then
+				DTPUntilTime.Value = MinUntilTime
 			End If
 		End If
 	End Sub
