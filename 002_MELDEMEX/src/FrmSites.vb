@@ -149,18 +149,18 @@ Public Class FrmSites
     ''' set only on a match.
     ''' </summary>
     Private Function SearchNode(ByVal SearchText As String, ByVal Node As TreeNode, Optional ByRef ResultNode As TreeNode = Nothing) As Integer
-        Dim Itr As TreeNode
-        Dim tmp As Integer
+        Dim ChildNode As TreeNode
+        Dim FoundIndex As Integer
 
         If Node.Text.ToLower = SearchText.ToLower Then
             ResultNode = Node
             Return Node.Index
         End If
 
-        For Each Itr In Node.Nodes
-            tmp = SearchNode(SearchText, Itr, ResultNode)
-            If tmp > -1 Then
-                Return tmp
+        For Each ChildNode In Node.Nodes
+            FoundIndex = SearchNode(SearchText, ChildNode, ResultNode)
+            If FoundIndex > -1 Then
+                Return FoundIndex
             End If
         Next
 
