@@ -266,7 +266,7 @@ Module CCommonMethods
     End Function
     Public Function GetIcon(ByVal fileextension As String, ByVal imageList1 As ImageList, ByVal Icon_Collection As Collection) As Integer
 
-        Dim StrSName As String
+        Dim StrTempFile As String
         Dim ShInfo As SHFILEINFO = New SHFILEINFO
         Dim flag As IntPtr
         Dim index As Integer = -1
@@ -287,12 +287,12 @@ Module CCommonMethods
 
             If index = -1 Then
 
-                StrSName = Path.Combine(Path.GetTempPath, "Tmp" + fileextension)
-                If File.Exists(StrSName) = False Then
-                    File.Create(StrSName).Close()
+                StrTempFile = Path.Combine(Path.GetTempPath, "Tmp" + fileextension)
+                If File.Exists(StrTempFile) = False Then
+                    File.Create(StrTempFile).Close()
                 End If
 
-                flag = SHGetFileInfo(StrSName, 0, ShInfo, Runtime.InteropServices.Marshal.SizeOf(ShInfo), SHGFI_ICON Or SHGFI_SMALLICON)
+                flag = SHGetFileInfo(StrTempFile, 0, ShInfo, Runtime.InteropServices.Marshal.SizeOf(ShInfo), SHGFI_ICON Or SHGFI_SMALLICON)
 
                 Dim myicon As Icon
                 myicon = Icon.FromHandle(ShInfo.hIcon)
@@ -316,7 +316,7 @@ Module CCommonMethods
 
     Public Function GetIcon(ByVal fileextension As String, ByVal imageList1 As ImageList) As Integer
 
-        Dim StrSName As String
+        Dim StrTempFile As String
         Dim ShInfo As SHFILEINFO = New SHFILEINFO
         Dim flag As IntPtr
         Dim index As Integer = -1
@@ -337,12 +337,12 @@ Module CCommonMethods
 
             If index = -1 Then
 
-                StrSName = Path.Combine(Path.GetTempPath, "Tmp" + fileextension)
-                If File.Exists(StrSName) = False Then
-                    File.Create(StrSName).Close()
+                StrTempFile = Path.Combine(Path.GetTempPath, "Tmp" + fileextension)
+                If File.Exists(StrTempFile) = False Then
+                    File.Create(StrTempFile).Close()
                 End If
 
-                flag = SHGetFileInfo(StrSName, 0, ShInfo, Runtime.InteropServices.Marshal.SizeOf(ShInfo), SHGFI_ICON Or SHGFI_SMALLICON)
+                flag = SHGetFileInfo(StrTempFile, 0, ShInfo, Runtime.InteropServices.Marshal.SizeOf(ShInfo), SHGFI_ICON Or SHGFI_SMALLICON)
 
                 Dim myicon As Icon
                 myicon = Icon.FromHandle(ShInfo.hIcon)
