@@ -160,8 +160,7 @@ Public Class options
 
 	Private Sub BtnExportBookmarks_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnExportBookmarks.Click
 		If SaveFileDialog2.ShowDialog() = DialogResult.OK Then
-			Dim sPath As String = SaveFileDialog2.FileName
-			CBookmarks.ExportBookmarks(sPath)
+			CBookmarks.ExportBookmarks(SaveFileDialog2.FileName)
 		End If
 	End Sub
 
