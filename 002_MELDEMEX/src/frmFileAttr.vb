@@ -14,42 +14,42 @@ Public Class FrmFileAttr
         If IsProgram Then Exit Sub
         If TxtAttr.Text.Length < 3 Then Exit Sub
         IsProgram = True
-        Dim temp() As Char = TxtAttr.Text.ToCharArray()
+        Dim Digits() As Char = TxtAttr.Text.ToCharArray()
         Dim j As Integer
         Dim start As Integer
         ' In a four-digit value the first digit is kept as typed. Only the last three drive the
         ' boxes.
-        If temp.Length = 4 Then
+        If Digits.Length = 4 Then
             start = 1
         End If
-        For i As Integer = start To temp.Length - 1
-            If IsNumeric(temp(i)) Then
-                If Val(temp(i)) > 7 Then
-                    temp(i) = (Val(temp(i)) Mod 8).ToString()(0)
+        For i As Integer = start To Digits.Length - 1
+            If IsNumeric(Digits(i)) Then
+                If Val(Digits(i)) > 7 Then
+                    Digits(i) = (Val(Digits(i)) Mod 8).ToString()(0)
                 End If
-            ElseIf Not Char.ToLower(temp(i)) = "x" Then
+            ElseIf Not Char.ToLower(Digits(i)) = "x" Then
                 ' Letters wrap into 0-7 by alphabet position: "c" gives 3, and "k" (11) also gives
                 ' 3.
-                temp(i) = ((Asc(Char.ToLower(temp(i))) - 96) Mod 8).ToString()(0)
-            ElseIf Char.ToLower(temp(i)) = "x" And selectedcount = 1 Then
+                Digits(i) = ((Asc(Char.ToLower(Digits(i))) - 96) Mod 8).ToString()(0)
+            ElseIf Char.ToLower(Digits(i)) = "x" And selectedcount = 1 Then
                 ' With one file nothing can differ, so "x" becomes 7 (read, write and execute).
-                temp(i) = "7"
+                Digits(i) = "7"
             End If
-            If Not Char.ToLower(temp(i)) = "x" Then
+            If Not Char.ToLower(Digits(i)) = "x" Then
                 ' The bits 4, 2 and 1 go to Read, Write and Execute at ChArray j*3+0, +1 and +2.
-                If Val(temp(i)) >= 4 Then
+                If Val(Digits(i)) >= 4 Then
                     ChArray(j * 3 + 0).CheckState = CheckState.Checked
-                    temp(i) = (Val(temp(i)) - 4).ToString()(0)
+                    Digits(i) = (Val(Digits(i)) - 4).ToString()(0)
                 Else
                     ChArray(j * 3 + 0).CheckState = CheckState.Unchecked
                 End If
-                If Val(temp(i)) >= 2 Then
+                If Val(Digits(i)) >= 2 Then
                     ChArray(j * 3 + 1).CheckState = CheckState.Checked
-                    temp(i) = (Val(temp(i)) - 2).ToString()(0)
+                    Digits(i) = (Val(Digits(i)) - 2).ToString()(0)
                 Else
                     ChArray(j * 3 + 1).CheckState = CheckState.Unchecked
                 End If
-                If Val(temp(i)) = 1 Then
+                If Val(Digits(i)) = 1 Then
                     ChArray(j * 3 + 2).CheckState = CheckState.Checked
                 Else
                     ChArray(j * 3 + 2).CheckState = CheckState.Unchecked
@@ -80,34 +80,34 @@ Public Class FrmFileAttr
 
     Private Sub setAttribute(ByVal FirstBox As Integer, ByVal LastBox As Integer)
         ' A value shorter than three digits is filled with "0" on the right.
-        Dim temp() As Char = TxtAttr.Text.PadRight(3, "0"c).ToCharArray()
+        Dim Digits() As Char = TxtAttr.Text.PadRight(3, "0"c).ToCharArray()
         ' Index 0, 3 or 6 picks digit 0, 1 or 2. A four-digit value shifts this right by one.
         Dim pos As Integer = Math.Floor(FirstBox / 3)
-        If temp.Length = 4 Then pos += 1
-        temp(pos) = "0"
+        If Digits.Length = 4 Then pos += 1
+        Digits(pos) = "0"
         For j As Integer = FirstBox To LastBox
             ' Once any box in the class is Indeterminate, the digit stays "x". Otherwise Read and
             ' Execute checked give 4+1 = "5".
-            If Not temp(pos) = "x" Then
+            If Not Digits(pos) = "x" Then
                 Select Case ChArray(j).CheckState
                     Case CheckState.Checked
                         Select Case j Mod 3
                             Case 0
-                                temp(pos) = (Val(temp(pos)) + 4).ToString()(0)
+                                Digits(pos) = (Val(Digits(pos)) + 4).ToString()(0)
                             Case 1
-                                temp(pos) = (Val(temp(pos)) + 2).ToString()(0)
+                                Digits(pos) = (Val(Digits(pos)) + 2).ToString()(0)
                             Case 2
-                                temp(pos) = (Val(temp(pos)) + 1).ToString()(0)
+                                Digits(pos) = (Val(Digits(pos)) + 1).ToString()(0)
                         End Select
                     Case CheckState.Indeterminate
-                        temp(pos) = "x"
+                        Digits(pos) = "x"
                 End Select
             End If
         Next
         IsProgram = True
         TxtAttr.Text = ""
-        For j As Integer = 0 To temp.Length - 1
-            TxtAttr.Text += CStr(temp(j))
+        For j As Integer = 0 To Digits.Length - 1
+            TxtAttr.Text += CStr(Digits(j))
         Next
         IsProgram = False
     End Sub
