@@ -190,7 +190,7 @@ Module CCommonMethods
     End Function
     Public Function DeleteFiles(ByVal SelectedItems As ListView.SelectedListViewItemCollection, ByVal Parent As FrmScheduler)
 
-        Dim lstView As ListViewItem
+        Dim LvItem As ListViewItem
         Dim dirInfo As IO.DirectoryInfo
         Dim fileInfo As FileInfo
         Dim strFileName As String
@@ -200,15 +200,15 @@ Module CCommonMethods
 
         If MsgBox(strMsg, vbQuestion + vbYesNo, "Delete") = MsgBoxResult.No Then Exit Function
 
-        For Each lstView In SelectedItems
+        For Each LvItem In SelectedItems
 
-            strFileName = lstView.Tag
-            If lstView.ImageIndex > 1 Then
+            strFileName = LvItem.Tag
+            If LvItem.ImageIndex > 1 Then
 
                 fileInfo = New FileInfo(strFileName)
                 fileInfo.Delete()
 
-            ElseIf lstView.ImageIndex = 1 Then
+            ElseIf LvItem.ImageIndex = 1 Then
 
                 dirInfo = New IO.DirectoryInfo(strFileName)
                 dirInfo.Delete(True)
