@@ -14,11 +14,11 @@ Public MustInherit Class CBookmarks
     ''' created, and any other name is left unlinked.
     ''' </summary>
     Private Shared Sub Addbookmark(ByVal parent As String, ByVal name As String)
-        Dim s1 As String
+        Dim lstr_value As String
         If parent <> "" Then
-            s1 = GetSetting("CFTP", parent, "Value", "")
-            s1 = s1 & name & vbCrLf
-            SaveSetting("CFTP", parent, "Value", s1)
+            lstr_value = GetSetting("CFTP", parent, "Value", "")
+            lstr_value = lstr_value & name & vbCrLf
+            SaveSetting("CFTP", parent, "Value", lstr_value)
         Else
             If name.ToLower = BOOKMARK_ROOT_NAME.ToLower Then
                 SaveSetting("CFTP", name, "Type", "0")
@@ -36,8 +36,6 @@ Public MustInherit Class CBookmarks
     Public Shared Function GetBookmarks(ByVal name As String) As CBookmarkDirectory
         If name = "" Then
             name = BOOKMARK_ROOT_NAME
-        Else
-            name = name
         End If
         Dim lstr_type As String
         Dim Dir As CBookmarkDirectory
@@ -133,9 +131,7 @@ Public MustInherit Class CBookmarks
             Try
                 Dim cryptoStream As System.Security.Cryptography.CryptoStream
                 cryptoStream = Common.CCryptography.GetDecryptedInStream(stream)
-                Dim Bookmarks As CBookmarkDirectory
-                Bookmarks = CType(formatter.Deserialize(cryptoStream), CBookmarkDirectory)
-                Return Bookmarks
+                Return CType(formatter.Deserialize(cryptoStream), CBookmarkDirectory)
             Catch ex As Exception
                 Common.CFtpLog.LogMessage(ex.Message, "ImportBookmarks")
             Finally
@@ -170,7 +166,7 @@ Public MustInherit Class CBookmarks
     Public Shared Function IsBookmarkDirectory(ByVal name As String) As Boolean
         Dim type As Integer
         type = CType(GetSetting("CFTP", name, "Type", "-1"), Integer)
-        If (type = CType("0", Double)) Then
+        If (type = 0) Then
             Return True
         Else
             Return False
@@ -179,7 +175,7 @@ Public MustInherit Class CBookmarks
     Public Shared Function IsBookmarkSite(ByVal name As String) As Boolean
         Dim type As Integer
         type = CType(GetSetting("CFTP", name, "Type", "-1"), Integer)
-        If (type = CType("1", Double)) Then
+        If (type = 1) Then
             Return True
         Else
             Return False

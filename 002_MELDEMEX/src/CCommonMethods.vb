@@ -49,8 +49,6 @@ Module CCommonMethods
     Public Sub ComboDrives(ByVal CmbDrives As System.Windows.Forms.ComboBox, ByVal FormParent As System.Windows.Forms.Form, ByRef DriveCount As Integer)
         Dim StrDrvName As String
 
-        Dim StrDrvFName As String
-        Dim StrDrvName_temp As String
         'get the list of available drives
 
         Dim ByteArray() As Byte
@@ -60,9 +58,7 @@ Module CCommonMethods
 
         CmbDrives.Items.Clear()
         For Each StrDrvName In System.IO.Directory.GetLogicalDrives
-            StrDrvFName = StrDrvName
-            StrDrvName_temp = IIf(StrDrvFName.EndsWith("\"), StrDrvFName, StrDrvFName + "\")
-            CmbDrives.Items.Add(StrDrvFName)
+            CmbDrives.Items.Add(StrDrvName)
         Next
         DriveCount = CmbDrives.Items.Count - 1
 
@@ -194,7 +190,7 @@ Module CCommonMethods
     End Function
     Public Function DeleteFiles(ByVal SelectedItems As ListView.SelectedListViewItemCollection, ByVal Parent As FrmScheduler)
 
-        Dim lstView As ListViewItem
+        Dim LvItem As ListViewItem
         Dim dirInfo As IO.DirectoryInfo
         Dim fileInfo As FileInfo
         Dim strFileName As String
@@ -202,17 +198,17 @@ Module CCommonMethods
 
         strMsg = "Are you sure you want to permanently delete the selected items?"
 
-        If MsgBox(strMsg, 36, "Delete") = MsgBoxResult.No Then Exit Function
+        If MsgBox(strMsg, vbQuestion + vbYesNo, "Delete") = MsgBoxResult.No Then Exit Function
 
-        For Each lstView In SelectedItems
+        For Each LvItem In SelectedItems
 
-            strFileName = lstView.Tag
-            If lstView.ImageIndex > 1 Then
+            strFileName = LvItem.Tag
+            If LvItem.ImageIndex > 1 Then
 
                 fileInfo = New FileInfo(strFileName)
                 fileInfo.Delete()
 
-            ElseIf lstView.ImageIndex = 1 Then
+            ElseIf LvItem.ImageIndex = 1 Then
 
                 dirInfo = New IO.DirectoryInfo(strFileName)
                 dirInfo.Delete(True)
@@ -270,7 +266,7 @@ Module CCommonMethods
     End Function
     Public Function GetIcon(ByVal fileextension As String, ByVal imageList1 As ImageList, ByVal Icon_Collection As Collection) As Integer
 
-        Dim StrSName As String
+        Dim StrTempFile As String
         Dim ShInfo As SHFILEINFO = New SHFILEINFO
         Dim flag As IntPtr
         Dim index As Integer = -1
@@ -291,12 +287,12 @@ Module CCommonMethods
 
             If index = -1 Then
 
-                StrSName = Path.Combine(Path.GetTempPath, "Tmp" + fileextension)
-                If File.Exists(StrSName) = False Then
-                    File.Create(StrSName).Close()
+                StrTempFile = Path.Combine(Path.GetTempPath, "Tmp" + fileextension)
+                If File.Exists(StrTempFile) = False Then
+                    File.Create(StrTempFile).Close()
                 End If
 
-                flag = SHGetFileInfo(StrSName, 0, ShInfo, Runtime.InteropServices.Marshal.SizeOf(ShInfo), SHGFI_ICON Or SHGFI_SMALLICON)
+                flag = SHGetFileInfo(StrTempFile, 0, ShInfo, Runtime.InteropServices.Marshal.SizeOf(ShInfo), SHGFI_ICON Or SHGFI_SMALLICON)
 
                 Dim myicon As Icon
                 myicon = Icon.FromHandle(ShInfo.hIcon)
@@ -320,7 +316,7 @@ Module CCommonMethods
 
     Public Function GetIcon(ByVal fileextension As String, ByVal imageList1 As ImageList) As Integer
 
-        Dim StrSName As String
+        Dim StrTempFile As String
         Dim ShInfo As SHFILEINFO = New SHFILEINFO
         Dim flag As IntPtr
         Dim index As Integer = -1
@@ -341,12 +337,12 @@ Module CCommonMethods
 
             If index = -1 Then
 
-                StrSName = Path.Combine(Path.GetTempPath, "Tmp" + fileextension)
-                If File.Exists(StrSName) = False Then
-                    File.Create(StrSName).Close()
+                StrTempFile = Path.Combine(Path.GetTempPath, "Tmp" + fileextension)
+                If File.Exists(StrTempFile) = False Then
+                    File.Create(StrTempFile).Close()
                 End If
 
-                flag = SHGetFileInfo(StrSName, 0, ShInfo, Runtime.InteropServices.Marshal.SizeOf(ShInfo), SHGFI_ICON Or SHGFI_SMALLICON)
+                flag = SHGetFileInfo(StrTempFile, 0, ShInfo, Runtime.InteropServices.Marshal.SizeOf(ShInfo), SHGFI_ICON Or SHGFI_SMALLICON)
 
                 Dim myicon As Icon
                 myicon = Icon.FromHandle(ShInfo.hIcon)

@@ -153,46 +153,31 @@ Public Class CFileTransferType
 End Class
 Public Class CLogSettings
     Public Shared Function GetLog_TMUpload() As String
-        Dim returnValue As String
-        Dim StrValue As String = GetSetting("CFTP", "LogPaths", "TMUpload", "")
-        returnValue = StrValue
-        Return returnValue
+        Return GetSetting("CFTP", "LogPaths", "TMUpload", "")
     End Function
     Public Shared Function GetLog_Download() As String
-        Dim returnValue As String
-        Dim StrValue As String = GetSetting("CFTP", "LogPaths", "Download", "")
-        returnValue = StrValue
-        Return returnValue
+        Return GetSetting("CFTP", "LogPaths", "Download", "")
     End Function
     Public Shared Function GetLog_Upload() As String
-        Dim returnValue As String
-        Dim StrValue As String = GetSetting("CFTP", "LogPaths", "Upload", "")
-        returnValue = StrValue
-        Return returnValue
+        Return GetSetting("CFTP", "LogPaths", "Upload", "")
     End Function
     ''' <summary>
     ''' The stored text must be "True", "False" or a number, or CBool throws.
     ''' </summary>
     Public Shared Function GetNoLog4Downlaod() As Boolean
-        Dim returnValue As Boolean
         Dim StrValue As String = GetSetting("CFTP", "LogPaths", "NoLog4Download", "FALSE")
-        returnValue = CBool(StrValue)
-        Return returnValue
+        Return CBool(StrValue)
     End Function
     Public Shared Function GetNoLog4Upload() As Boolean
-        Dim returnValue As Boolean
         Dim StrValue As String = GetSetting("CFTP", "LogPaths", "NoLog4Upload", "FALSE")
-        returnValue = CBool(StrValue)
-        Return returnValue
+        Return CBool(StrValue)
     End Function
     ''' <summary>
     ''' Defaults to TRUE, so TM upload logging is on until it is turned off.
     ''' </summary>
     Public Shared Function GetUseTMUpload() As Boolean
-        Dim returnValue As Boolean
         Dim StrValue As String = GetSetting("CFTP", "LogPaths", "UseTMUpload", "TRUE")
-        returnValue = CBool(StrValue)
-        Return returnValue
+        Return CBool(StrValue)
     End Function
     ''' <summary>
     ''' Returns the stored number and saves that number plus one. On a fresh store, calls return 1,
@@ -200,11 +185,9 @@ Public Class CLogSettings
     ''' throws.
     ''' </summary>
     Public Shared Function GetNextRecNumber() As Integer
-        Dim returnValue As Integer
         Dim StrValue As String = GetSetting("CFTP", "LogPaths", "RecNumber", "1")
         SaveSetting("CFTP", "LogPaths", "RecNumber", (CInt(StrValue) + 1).ToString)
-        returnValue = CInt(StrValue)
-        Return returnValue
+        Return CInt(StrValue)
     End Function
     ''' <summary>
     ''' The number saved here is what the next GetNextRecNumber call returns.
@@ -505,14 +488,14 @@ Public Class CFtpThreadConnectionCheck
     Private m_Thread As System.Threading.Thread
     Private m_BookMark As String
     Private m_Label As Windows.Forms.Label
-    Private m_Take As Boolean
+    Private m_FailureShown As Boolean
     Public CheckComplete As Boolean = False
     Private m_TransferStarted As Boolean
     Private m_PrevTime As Date
     Sub New(ByVal ShowLabel As Label)
         m_Label = ShowLabel
         m_Label.ForeColor = System.Drawing.Color.Red
-        m_Take = False
+        m_FailureShown = False
     End Sub
 
     Public Sub Connect(ByVal Bookmark As String)
@@ -523,7 +506,7 @@ Public Class CFtpThreadConnectionCheck
             (m_Thread.ThreadState And System.Threading.ThreadState.Running) = System.Threading.ThreadState.Running) Then
             m_Thread.Abort()
         End If
-        m_Take = False
+        m_FailureShown = False
         m_BookMark = Bookmark
         m_Thread = New System.Threading.Thread(AddressOf Connect)
         ' Background thread, so a pending check does not keep the application open on exit.
@@ -547,14 +530,14 @@ Public Class CFtpThreadConnectionCheck
 
             End Try
         Else
-            ' m_Take is set by the login-failure and error handlers, so this generic message does
+            ' m_FailureShown is set by the login-failure and error handlers, so this generic message does
             ' not overwrite their more specific one.
-            If Not m_Take Then
-                Dim obj() As Object = {"Unable to connect"}
+            If Not m_FailureShown Then
+                Dim Args() As Object = {"Unable to connect"}
                 Try
                     ' Invoke runs SetText on the label's UI thread. Any failure here is ignored so
                     ' the check thread ends quietly.
-                    m_Label.Invoke(New SetLabelText(AddressOf SetText), obj)
+                    m_Label.Invoke(New SetLabelText(AddressOf SetText), Args)
                 Catch ex As Exception
 
                 End Try
@@ -567,35 +550,35 @@ Public Class CFtpThreadConnectionCheck
     ''' it is. Server responses are shown with a "~" prefix.
     ''' </summary>
     Private Sub m_FtpSession_StateChanged(ByVal sender As Object, ByVal e As CFtpLibrary2.Core.CFtpStateChangedEventArgs) Handles m_FtpSession.StateChanged
-        Dim obj() As Object = {Nothing}
+        Dim Args() As Object = {Nothing}
         Select Case e.State
             Case CFtpLibrary2.Core.CFtpStateChangedEventArgs.StateConstants.Connecting
                 Try
-                    obj(0) = "Connecting please wait..."
+                    Args(0) = "Connecting please wait..."
                 Catch ex As Exception
 
                 End Try
             Case CFtpLibrary2.Core.CFtpStateChangedEventArgs.StateConstants.Disconnected
-                obj(0) = Nothing
+                Args(0) = Nothing
             Case CFtpLibrary2.Core.CFtpStateChangedEventArgs.StateConstants.Logging
                 Try
-                    obj(0) = "Validating User..."
+                    Args(0) = "Validating User..."
                 Catch ex As Exception
 
                 End Try
             Case CFtpLibrary2.Core.CFtpStateChangedEventArgs.StateConstants.LoggingIn
                 Try
-                    ' LoggingIn is treated as a rejected login. m_Take is set before the message
+                    ' LoggingIn is treated as a rejected login. m_FailureShown is set before the message
                     ' so the generic failure text does not replace it.
-                    m_Take = True
-                    obj(0) = "Username/Password incorrect"
+                    m_FailureShown = True
+                    Args(0) = "Username/Password incorrect"
                     CheckComplete = True
                 Catch ex As Exception
 
                 End Try
             Case CFtpLibrary2.Core.CFtpStateChangedEventArgs.StateConstants.LoggedIn
                 Try
-                    obj(0) = "Connection successful"
+                    Args(0) = "Connection successful"
                     CheckComplete = True
                 Catch ex As Exception
 
@@ -603,15 +586,15 @@ Public Class CFtpThreadConnectionCheck
             Case CFtpLibrary2.Core.CFtpStateChangedEventArgs.StateConstants.Response
                 If e.Messsage <> "" Then
                     Try
-                        obj(0) = "~" & e.Messsage
+                        Args(0) = "~" & e.Messsage
                     Catch ex As Exception
 
                     End Try
                 End If
         End Select
-        If Not obj(0) Is Nothing Then
+        If Not Args(0) Is Nothing Then
             Try
-                m_Label.Invoke(New SetLabelText(AddressOf SetText), obj)
+                m_Label.Invoke(New SetLabelText(AddressOf SetText), Args)
             Catch ex As Exception
 
             End Try
@@ -622,11 +605,11 @@ Public Class CFtpThreadConnectionCheck
     ''' </summary>
     Private Sub m_FtpSession_ErrorOccured(ByVal sender As Object, ByVal e As CFtpLibrary2.Core.CFtpErrorOccuredEventArgs) Handles m_FtpSession.ErrorOccured
         Try
-            m_Take = True
-            Dim obj() As Object = _
+            m_FailureShown = True
+            Dim Args() As Object = _
             {"Host information incorrect"}
             Try
-                m_Label.Invoke(New SetLabelText(AddressOf SetText), obj)
+                m_Label.Invoke(New SetLabelText(AddressOf SetText), Args)
             Catch ex As Exception
 
             End Try

@@ -47,7 +47,6 @@ Public Class FrmSites
     End Sub
 
     Private Sub AddItem(ByVal Name As String, ByVal Type As String, Optional ByVal ParentNode As TreeNode = Nothing, Optional ByVal strValue As String = "")
-        Dim i As Integer
         Dim TvNode As TreeNode
         Dim Parent As String
 
@@ -80,16 +79,14 @@ Public Class FrmSites
     ''' tree.
     ''' </summary>
     Private Sub AddRegEntries(ByVal Name As String, ByVal Type As String, ByVal StrValue As String, ByVal ParentReg As String)
-        Dim QdaArr() As String
-        Dim StrCStruct As String
-        StrCStruct = GetSetting("CFTP", ParentReg, "Value", "")
-        StrCStruct = StrCStruct & Name & vbCrLf
-        SaveSetting("CFTP", ParentReg, "Value", StrCStruct & "")
+        Dim Fields() As String
+        Dim StrChildList As String
+        StrChildList = GetSetting("CFTP", ParentReg, "Value", "")
+        StrChildList = StrChildList & Name & vbCrLf
+        SaveSetting("CFTP", ParentReg, "Value", StrChildList & "")
         ' The parent is a folder, the root too: CBookmarks finds a folder by its Type.
         SaveSetting("CFTP", ParentReg, "Type", "0")
         SaveSetting("CFTP", Name, "Type", Type)
-
-        Dim EncOrDecPass As String
 
         If CDbl(Type) > 0 Then
             If StrValue <> "" Then
@@ -97,24 +94,24 @@ Public Class FrmSites
                 ' port, username, password as already stored, startup, server type, encrypt,
                 ' decrypt, plain key, anonymous flag, comments. Fewer fields make the indexing
                 ' below throw. An empty StrValue saves only Type.
-                QdaArr = Split(StrValue, vbCrLf)
-                SaveSetting("CFTP", Name, "HOST", QdaArr(0))
-                SaveSetting("CFTP", Name, "PORT", QdaArr(1))
-                SaveSetting("CFTP", Name, "USERNAME", QdaArr(2))
-                SaveSetting("CFTP", Name, "PASSWORD", QdaArr(3))
-                SaveSetting("CFTP", Name, "STARTUP", QdaArr(4))
-                SaveSetting("CFTP", Name, "SERVERTYPE", QdaArr(5))
-                SaveSetting("CFTP", Name, "ENCRYPT", QdaArr(6))
-                SaveSetting("CFTP", Name, "DECRYPT", QdaArr(7))
+                Fields = Split(StrValue, vbCrLf)
+                SaveSetting("CFTP", Name, "HOST", Fields(0))
+                SaveSetting("CFTP", Name, "PORT", Fields(1))
+                SaveSetting("CFTP", Name, "USERNAME", Fields(2))
+                SaveSetting("CFTP", Name, "PASSWORD", Fields(3))
+                SaveSetting("CFTP", Name, "STARTUP", Fields(4))
+                SaveSetting("CFTP", Name, "SERVERTYPE", Fields(5))
+                SaveSetting("CFTP", Name, "ENCRYPT", Fields(6))
+                SaveSetting("CFTP", Name, "DECRYPT", Fields(7))
                 ' Field 8 arrives in plain text and is encrypted here. A blank or whitespace-only
                 ' key is stored as "".
-                If QdaArr(8).Trim <> "" Then
-                    SaveSetting("CFTP", Name, "ENCORDECPASS", CBookmarkSite.EncOrDecObj.EncryptString(QdaArr(8), "<encryption-key>"))
+                If Fields(8).Trim <> "" Then
+                    SaveSetting("CFTP", Name, "ENCORDECPASS", CBookmarkSite.EncOrDecObj.EncryptString(Fields(8), "<encryption-key>"))
                 Else
                     SaveSetting("CFTP", Name, "ENCORDECPASS", "")
                 End If
-                SaveSetting("CFTP", Name, "ISANONYMOUS", QdaArr(9))
-                SaveSetting("CFTP", Name, "COMMENTS", QdaArr(10))
+                SaveSetting("CFTP", Name, "ISANONYMOUS", Fields(9))
+                SaveSetting("CFTP", Name, "COMMENTS", Fields(10))
             End If
         Else
             SaveSetting("CFTP", Name, "Value", StrValue)
@@ -152,18 +149,18 @@ Public Class FrmSites
     ''' set only on a match.
     ''' </summary>
     Private Function SearchNode(ByVal SearchText As String, ByVal Node As TreeNode, Optional ByRef ResultNode As TreeNode = Nothing) As Integer
-        Dim Itr As TreeNode
-        Dim tmp As Integer
+        Dim ChildNode As TreeNode
+        Dim FoundIndex As Integer
 
         If Node.Text.ToLower = SearchText.ToLower Then
             ResultNode = Node
             Return Node.Index
         End If
 
-        For Each Itr In Node.Nodes
-            tmp = SearchNode(SearchText, Itr, ResultNode)
-            If tmp > -1 Then
-                Return tmp
+        For Each ChildNode In Node.Nodes
+            FoundIndex = SearchNode(SearchText, ChildNode, ResultNode)
+            If FoundIndex > -1 Then
+                Return FoundIndex
             End If
         Next
 
@@ -171,10 +168,10 @@ Public Class FrmSites
     End Function
 
     Private Sub GetBookmarks(Optional ByVal NodeText As String = "", Optional ByVal ParentNode As TreeNode = Nothing)
-        Dim NodeStruct As TreeNode
-        Dim i As String
-        Dim Qsort() As String
-        Dim StrCStruct As String
+        Dim TvNode As TreeNode
+        Dim ChildName As String
+        Dim ChildNames() As String
+        Dim StrChildList As String
         Dim SearchStr As String
         Dim ImgIndex As String
 
@@ -183,7 +180,7 @@ Public Class FrmSites
         Else
             SearchStr = NodeText
         End If
-        StrCStruct = GetSetting("CFTP", SearchStr, "Value", "")
+        StrChildList = GetSetting("CFTP", SearchStr, "Value", "")
         ImgIndex = GetSetting("CFTP", SearchStr, "Type", "")
         ' The root is always treated as a folder, whatever its stored Type.
         If SearchStr = "Bookmarks" Then
@@ -197,22 +194,22 @@ Public Class FrmSites
         End If
 
         If ParentNode Is Nothing Then
-            NodeStruct = TvSites.Nodes.Add(SearchStr)
+            TvNode = TvSites.Nodes.Add(SearchStr)
         Else
-            NodeStruct = ParentNode.Nodes.Add(SearchStr)
+            TvNode = ParentNode.Nodes.Add(SearchStr)
         End If
 
-        NodeStruct.ImageIndex = ImgIndex
-        NodeStruct.SelectedImageIndex = NodeStruct.ImageIndex
-        NodeStruct.ExpandAll()
+        TvNode.ImageIndex = ImgIndex
+        TvNode.SelectedImageIndex = TvNode.ImageIndex
+        TvNode.ExpandAll()
 
         ' Only folders recurse. Site sections hold no "Value" list.
         If CDbl(ImgIndex) = 0 Then
-            Qsort = Split(StrCStruct, vbCrLf)
-            For Each i In Qsort
+            ChildNames = Split(StrChildList, vbCrLf)
+            For Each ChildName In ChildNames
                 ' Skips the empty entry left after the last vbCrLf.
-                If i.Trim <> "" Then
-                    GetBookmarks(i, NodeStruct)
+                If ChildName.Trim <> "" Then
+                    GetBookmarks(ChildName, TvNode)
                 End If
             Next
         End If
@@ -262,7 +259,7 @@ Public Class FrmSites
                 Exit Sub
             End If
         ElseIf TvSites.SelectedNode.ImageIndex = 0 Then
-            If isChkPtdNode(TvSites.SelectedNode) Then
+            If HasProtectedSites(TvSites.SelectedNode) Then
                 Exit Sub
             End If
         End If
@@ -272,7 +269,7 @@ Public Class FrmSites
         TvSites.SelectedNode.Remove()
     End Sub
     'Returns true if there are any sites/folders protected in passed node and sub folders recursivly 
-    Private Function isChkPtdNode(ByVal ParentNode As TreeNode) As Boolean
+    Private Function HasProtectedSites(ByVal ParentNode As TreeNode) As Boolean
         Dim TmpNode As TreeNode
         ' Shows its own message on the first hit. Returns False when no protected site is found.
         For Each TmpNode In ParentNode.Nodes
@@ -280,7 +277,7 @@ Public Class FrmSites
                 MsgBox("This folder contains some protected sites.Unprotect them and try again", vbOKOnly + vbInformation)
                 Return True
             ElseIf TmpNode.ImageIndex = 0 Then
-                If isChkPtdNode(TmpNode) Then
+                If HasProtectedSites(TmpNode) Then
                     Return True
                 End If
             End If
@@ -293,36 +290,35 @@ Public Class FrmSites
     ''' folder contents are removed depth-first. The root is never removed.
     ''' </summary>
     Private Sub DeleteRegEnties(ByVal StrReg As String, ByVal ParentReg As String, Optional ByVal DeleteChildren As Boolean = True)
-        Dim StrCStruct As String
-        Dim QdaArr() As String
+        Dim StrChildList As String
+        Dim ChildNames() As String
         Dim StrCType As String
-        Dim i As String
+        Dim ChildName As String
 
         If StrReg = "Bookmarks" Then
             Exit Sub
         End If
         'Get the value of the key ti be deleted
-        StrCStruct = GetSetting("CFTP", StrReg, "Value", "")
+        StrChildList = GetSetting("CFTP", StrReg, "Value", "")
         StrCType = GetSetting("CFTP", StrReg, "Type", "")
 
         'If folder loop for each item and call the same again
         If DeleteChildren AndAlso CDbl(StrCType) = 0 Then
-            QdaArr = Split(StrCStruct, vbCrLf)
-            For Each i In QdaArr
-                StrCStruct = i
-                If StrCStruct <> "" Then
-                    DeleteRegEnties(StrCStruct, StrReg)
+            ChildNames = Split(StrChildList, vbCrLf)
+            For Each ChildName In ChildNames
+                If ChildName <> "" Then
+                    DeleteRegEnties(ChildName, StrReg)
                 End If
             Next
         End If
         DeleteSetting("CFTP", StrReg)
 
         'Remove the child node text from the parent node in registry
-        StrCStruct = GetSetting("CFTP", ParentReg, "Value", "")
+        StrChildList = GetSetting("CFTP", ParentReg, "Value", "")
         ' Each entry ends with vbCrLf, so removing StrReg & vbCrLf drops both the name and its
         ' separator. A leading vbCrLf makes only a whole entry match, not the end of a longer name.
-        StrCStruct = Mid(Replace(vbCrLf & StrCStruct, vbCrLf & StrReg & vbCrLf, vbCrLf), 3)
-        SaveSetting("CFTP", ParentReg, "Value", StrCStruct)
+        StrChildList = Mid(Replace(vbCrLf & StrChildList, vbCrLf & StrReg & vbCrLf, vbCrLf), 3)
+        SaveSetting("CFTP", ParentReg, "Value", StrChildList)
 
     End Sub
 
@@ -484,7 +480,7 @@ Public Class FrmSites
         Dim StrDecrypt As String
         Dim StrEncrypt As String
         Dim StrHost As String
-        Dim StrName As String
+        Dim StrType As String
         Dim StrPassword As String
         Dim StrPort As String
         Dim StrStartupDir As String
@@ -492,7 +488,6 @@ Public Class FrmSites
         Dim StrServerType As String
         Dim StrUserName As String
         Dim EncOrDecPass As String
-        Dim StrEncNDecPass As String = ""
 
         ' e.Label is Nothing when editing is cancelled or the text is unchanged.
         If e.Label Is Nothing Or e.Node Is Nothing Then
@@ -518,8 +513,8 @@ Public Class FrmSites
 
         EncOrDecPass = ""
 
-        StrName = GetSetting("CFTP", e.Node.Text, "Type", "")
-        If StrName = "0" Then
+        StrType = GetSetting("CFTP", e.Node.Text, "Type", "")
+        If StrType = "0" Then
             StrValue = GetSetting("CFTP", e.Node.Text, "Value", "")
         Else
             StrHost = GetSetting("CFTP", e.Node.Text, "HOST", "")
@@ -543,7 +538,7 @@ Public Class FrmSites
         ' to the new name. The renamed item is appended to the end of the parent's list, so it
         ' loads last next time.
         DeleteRegEnties(e.Node.Text, e.Node.Parent.Text, False)
-        AddRegEntries(e.Label, StrName, StrValue, e.Node.Parent.Text)
+        AddRegEntries(e.Label, StrType, StrValue, e.Node.Parent.Text)
     End Sub
 
     Private Sub TvSites_BeforeLabelEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.NodeLabelEditEventArgs) Handles TvSites.BeforeLabelEdit
@@ -692,7 +687,6 @@ Public Class FrmSites
     End Sub
 
     Private Sub BtnOk_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnCancel.Click, BtnOk.Click
-        Dim StrPassword As String
         Dim Stype As String
         Dim StrResult As String
 
@@ -843,7 +837,7 @@ Public Class FrmSites
 
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClone.Click
+    Private Sub btnClone_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClone.Click
         MIClone.PerformClick()
     End Sub
 
@@ -903,7 +897,6 @@ Public Class FrmSites
     Private Sub BtnApply_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnApply.Click
         Dim dlgKey As Key
         Dim EncOrDecPass As String
-        Dim DecEncOrDecPass As String
         ' Check box states are saved first, even if the key dialog is then cancelled.
         SaveSetting("CFTP", TvSites.SelectedNode.Text, "ENCRYPT", CHKEncrypt.Checked.ToString)
         SaveSetting("CFTP", TvSites.SelectedNode.Text, "DECRYPT", CHKDecrypt.Checked.ToString)
@@ -911,7 +904,7 @@ Public Class FrmSites
             If TxtPwd.Text <> "" Then
                 dlgKey = New Key
                 dlgKey.TxtResult.Focus()
-                dlgKey.key1 = TxtPwd.Text
+                dlgKey.KeyToConfirm = TxtPwd.Text
                 ' Cancel restores the stored key and leaves the registry unchanged.
                 If dlgKey.ShowDialog = Windows.Forms.DialogResult.Cancel Then
                     EncOrDecPass = ""
@@ -953,19 +946,19 @@ Public Class FrmSites
     End Sub
 
     Private Sub RbAnonymous_Click(ByVal sender As Object, ByVal e As EventArgs) Handles RbAnonymous.Click, RbNormal.Click
-        Dim bIsAnonymous As Boolean
+        Dim bLogonTypeClicked As Boolean
         Dim StrPwd As String
 
         Select Case sender.name
             Case RbAnonymous.Name
                 SaveSetting("CFTP", TvSites.SelectedNode.Text, "ISANONYMOUS", "TRUE")
-                bIsAnonymous = True
+                bLogonTypeClicked = True
             Case RbNormal.Name
                 SaveSetting("CFTP", TvSites.SelectedNode.Text, "ISANONYMOUS", "FALSE")
-                bIsAnonymous = True
+                bLogonTypeClicked = True
         End Select
 
-        If bIsAnonymous Then
+        If bLogonTypeClicked Then
             If RbAnonymous.Checked = True Then
                 TxtUsername.Text = "Anonymous"
                 TxtUsername.Enabled = False

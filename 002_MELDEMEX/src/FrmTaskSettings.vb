@@ -25,7 +25,6 @@ Public Class FrmTaskSettings
 
 #End Region
     Private m_MouseDown As Boolean
-    Dim objremotepath As FrmRemotePath
     Public lst As ListViewItem
 
     ''' <summary>
@@ -93,7 +92,6 @@ Public Class FrmTaskSettings
         ' Also depends on the schedule, because CMBSchedule_SelectedIndexChanged sets the same
         ' button.
         BtnAdvanced.Enabled = (CMBAction.SelectedIndex <> 3) And (CMBSchedule.SelectedIndex > 0)
-        gbDaily.Enabled = (CMBAction.SelectedIndex <> 3)
         gbDaily.Enabled = CMBAction.SelectedIndex <> 3
         GBWeekly.Enabled = CMBAction.SelectedIndex <> 3
         GBMonthly.Enabled = CMBAction.SelectedIndex <> 3
@@ -298,24 +296,24 @@ Public Class FrmTaskSettings
     ''' <summary>
     ''' Returns False when obj duplicates a row, True otherwise. Rows are compared only through
     ''' their visible text, so the formatting here must stay in step with AddItemToListview and
-    ''' UpdateListItem. dd is the row being edited, which is skipped so a row is never compared with
+    ''' UpdateListItem. RowIndex is the row being edited, which is skipped so a row is never compared with
     ''' itself. The remote path match is case-sensitive.
     ''' </summary>
-    Private Function CheckForDuplicates(ByVal obj As CRemotePath, Optional ByVal dd As Integer = -1) As Boolean
+    Private Function CheckForDuplicates(ByVal obj As CRemotePath, Optional ByVal RowIndex As Integer = -1) As Boolean
         Dim loopvar As Integer = 0
-        Dim Structvar As String
+        Dim StrUnit As String
         For loopvar = 0 To Lstremotes.Items.Count - 1
-            If dd <> loopvar Then
+            If RowIndex <> loopvar Then
                 If obj.RemoteProperties.Remotepath = Lstremotes.Items(loopvar).SubItems(0).Text Then
                     If obj.RemoteProperties.Filecreatedtime Then
                         If obj.RemoteProperties.Timeunit = 0 Then
-                            Structvar = " Minutes"
+                            StrUnit = " Minutes"
                         ElseIf obj.RemoteProperties.Timeunit = 1 Then
-                            Structvar = " Hours"
+                            StrUnit = " Hours"
                         End If
                         ' The delay is compared as display text, for example Time 5 with Timeunit
                         ' 1 gives "5 Hours".
-                        If (obj.RemoteProperties.Time.ToString & Structvar).Equals(Lstremotes.Items(loopvar).SubItems(1).Text) Then
+                        If (obj.RemoteProperties.Time.ToString & StrUnit).Equals(Lstremotes.Items(loopvar).SubItems(1).Text) Then
                             If obj.RemoteProperties.choose = 0 Then
                                 If Trim(Lstremotes.Items(loopvar).SubItems(2).Text) = "" Then
                                     Return False
@@ -377,14 +375,14 @@ Public Class FrmTaskSettings
     ''' </summary>
     Public Sub AddItemToListview(ByRef Obj As CRemotePath)
         Dim lst As New ListViewItem(Obj.RemoteProperties.Remotepath)
-        Dim Structvar As String
+        Dim StrUnit As String
         If Obj.RemoteProperties.Filecreatedtime Then
             If Obj.RemoteProperties.Timeunit = 0 Then
-                Structvar = " Minutes"
+                StrUnit = " Minutes"
             ElseIf Obj.RemoteProperties.Timeunit = 1 Then
-                Structvar = " Hours"
+                StrUnit = " Hours"
             End If
-            lst.SubItems.Add(Obj.RemoteProperties.Time.ToString & Structvar)
+            lst.SubItems.Add(Obj.RemoteProperties.Time.ToString & StrUnit)
 
         Else
             lst.SubItems.Add("")
@@ -502,9 +500,9 @@ Public Class FrmTaskSettings
     ''' Rebuilds the entry by parsing the row's text rather than from a stored object. Any change to
     ''' the display formats must be mirrored here.
     ''' </summary>
-    Private Sub EditTask(ByVal DD As Integer)
+    Private Sub EditTask(ByVal RowIndex As Integer)
         Dim Remotepath As New CRemotePath
-        Dim listviewitem As ListViewItem = Lstremotes.Items(DD)
+        Dim listviewitem As ListViewItem = Lstremotes.Items(RowIndex)
         With Remotepath
             .RemoteProperties.Remotepath = listviewitem.SubItems(0).Text
             If Not listviewitem.SubItems(0).Text.EndsWith("/") Then  '--- Because it is file ---
@@ -561,33 +559,33 @@ Public Class FrmTaskSettings
         GetValueFromDialog(Remotepath, Dlg)
         ' Throws when the edited values collide with another row. The row is left unchanged in
         ' that case.
-        UpdateListItem(DD, Remotepath)
+        UpdateListItem(RowIndex, Remotepath)
     End Sub
 
-    Public Sub UpdateListItem(ByVal dd As Integer, ByVal obj As CRemotePath)
-        Dim Structvar As String
-        If CheckForDuplicates(obj, dd) Then
-            Lstremotes.Items(dd).SubItems(0).Text = obj.RemoteProperties.Remotepath
+    Public Sub UpdateListItem(ByVal RowIndex As Integer, ByVal obj As CRemotePath)
+        Dim StrUnit As String
+        If CheckForDuplicates(obj, RowIndex) Then
+            Lstremotes.Items(RowIndex).SubItems(0).Text = obj.RemoteProperties.Remotepath
             If obj.RemoteProperties.Filecreatedtime Then
                 If obj.RemoteProperties.Timeunit = 0 Then
-                    Structvar = " Minutes"
+                    StrUnit = " Minutes"
                 ElseIf obj.RemoteProperties.Timeunit = 1 Then
-                    Structvar = " Hours"
+                    StrUnit = " Hours"
                 End If
-                Lstremotes.Items(dd).SubItems(1).Text = obj.RemoteProperties.Time.ToString & Structvar
+                Lstremotes.Items(RowIndex).SubItems(1).Text = obj.RemoteProperties.Time.ToString & StrUnit
             Else
-                Lstremotes.Items(dd).SubItems(1).Text = ""
+                Lstremotes.Items(RowIndex).SubItems(1).Text = ""
             End If
             If obj.RemoteProperties.choose = 0 Then
-                Lstremotes.Items(dd).SubItems(2).Text = ""
+                Lstremotes.Items(RowIndex).SubItems(2).Text = ""
             ElseIf obj.RemoteProperties.choose = 1 Then
-                Lstremotes.Items(dd).SubItems(2).Text = obj.RemoteProperties.levelofrootfolder.ToString
+                Lstremotes.Items(RowIndex).SubItems(2).Text = obj.RemoteProperties.levelofrootfolder.ToString
             ElseIf obj.RemoteProperties.choose = 2 Then
-                Lstremotes.Items(dd).SubItems(2).Text = obj.RemoteProperties.foldername
+                Lstremotes.Items(RowIndex).SubItems(2).Text = obj.RemoteProperties.foldername
             End If
-            Lstremotes.Items(dd).SubItems(3).Text = obj.RemoteProperties.LocalTime.ToString
-            Lstremotes.Items(dd).SubItems(4).Text = obj.RemoteProperties.ServerTime.ToString
-            Lstremotes.Items(dd).SubItems(5).Text = obj.RemoteProperties.Interval
+            Lstremotes.Items(RowIndex).SubItems(3).Text = obj.RemoteProperties.LocalTime.ToString
+            Lstremotes.Items(RowIndex).SubItems(4).Text = obj.RemoteProperties.ServerTime.ToString
+            Lstremotes.Items(RowIndex).SubItems(5).Text = obj.RemoteProperties.Interval
         Else
             Throw New Exception("No Duplicate Items is Allowed")
         End If

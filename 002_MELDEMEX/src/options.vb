@@ -39,9 +39,9 @@ Public Class options
 		UDLoginAttempts.Value = CConnectionSettings.LoginAttempts
 
 		Select Case CConnectionSettings.TrasferAction
-			Case 1
+			Case CFtpLibrary2.Core.FtpTransferAction.Rename
 				RBRename.Checked = True
-			Case 2
+			Case CFtpLibrary2.Core.FtpTransferAction.Overwrite
 				RBOverwrite.Checked = True
 			Case Else
 				RBResume.Checked = True
@@ -80,11 +80,11 @@ Public Class options
 		CConnectionSettings.LoginAttempts = CInt(UDLoginAttempts.Value)
 
 		If RBOverwrite.Checked = True Then
-			CConnectionSettings.TrasferAction = 2
+			CConnectionSettings.TrasferAction = CFtpLibrary2.Core.FtpTransferAction.Overwrite
 		ElseIf RBRename.Checked = True Then
-			CConnectionSettings.TrasferAction = 1
+			CConnectionSettings.TrasferAction = CFtpLibrary2.Core.FtpTransferAction.Rename
 		Else
-			CConnectionSettings.TrasferAction = 0
+			CConnectionSettings.TrasferAction = CFtpLibrary2.Core.FtpTransferAction.Resume
 		End If
 
 		CLogSettings.SetLogs(txtDownloadLog.Text, txtUploadLog.Text, chkDownload.Checked.ToString(), chkUpload.Checked.ToString())
@@ -160,19 +160,18 @@ Public Class options
 
 	Private Sub BtnExportBookmarks_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnExportBookmarks.Click
 		If SaveFileDialog2.ShowDialog() = DialogResult.OK Then
-			Dim sPath As String = SaveFileDialog2.FileName
-			CBookmarks.ExportBookmarks(sPath)
+			CBookmarks.ExportBookmarks(SaveFileDialog2.FileName)
 		End If
 	End Sub
 
 	Private Sub BtnEmailBookmarks_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnEmailBookmarks.Click
 		Dim lSPath As String = System.IO.Path.Combine(System.IO.Path.GetTempPath, "Bookmarks.dat")
 		If CBookmarks.ExportBookmarks(lSPath) Then
-			Dim aTemp As CMail = New CMail()
+			Dim mailSender As CMail = New CMail()
 			Dim lSMessage As String
 			lSMessage = "Please find bookmarks as an attachment to this mail"
 			lblStatus.Visible = True
-			If aTemp.SendMail(CAdministratorSettings.EmailId(), CAdministratorSettings.EmailId(), "CoreFTP Bookmarks", lSMessage, New String() {lSPath}, CAdministratorSettings.SmtpServer()) = True Then
+			If mailSender.SendMail(CAdministratorSettings.EmailId(), CAdministratorSettings.EmailId(), "CoreFTP Bookmarks", lSMessage, New String() {lSPath}, CAdministratorSettings.SmtpServer()) = True Then
 				lblStatus.Visible = False
 				MessageBox.Show("email sent successfully", "Mail", MessageBoxButtons.OK, MessageBoxIcon.Information)
 			Else
@@ -191,9 +190,9 @@ Public Class options
 			PnlEmail.Visible = True
 			LnkAdmin.Visible = False
 		ElseIf iPassword = -1 Then
-			Dim aTemp As CMail
+			Dim mailSender As CMail
 
-			aTemp = New CMail() 'For sending mail
+			mailSender = New CMail() 'For sending mail
 			lsMessage = ""
 			lsMessage = lsMessage + "Here is the password request from CoreFTP:" + CAdministratorSettings.Password
 			lsTo = CAdministratorSettings.EmailId
@@ -201,7 +200,7 @@ Public Class options
 
 			lblStatus.Visible = True
 
-			If aTemp.SendMail(lsTo, lsTo, "CoreFTP Password", lsMessage, CAdministratorSettings.SmtpServer()) = True Then
+			If mailSender.SendMail(lsTo, lsTo, "CoreFTP Password", lsMessage, CAdministratorSettings.SmtpServer()) = True Then
 				lblStatus.Visible = False
 				MessageBox.Show("email sent successfully", "Mail", MessageBoxButtons.OK, MessageBoxIcon.Information)
 			Else
