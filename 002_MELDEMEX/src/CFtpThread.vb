@@ -823,32 +823,32 @@ Partial Public Class CFtpThread
         Dim msg(1) As Object
         Dim vrt(0) As Object
         Select Case e.State
-            Case 1
+            Case CFtpLibrary2.Core.CFtpStateChangedEventArgs.StateConstants.Connecting
                 Try
                     vrt(0) = m_ILScheduler.Images(4)
                     m_Panel.Invoke(New PanelDelegate(AddressOf setPanelImage), vrt)
                 Catch ex As Exception
                 End Try
-            Case 0
-            Case 2
+            Case CFtpLibrary2.Core.CFtpStateChangedEventArgs.StateConstants.Disconnected
+            Case CFtpLibrary2.Core.CFtpStateChangedEventArgs.StateConstants.Connected
                 Try
                     vrt(0) = m_ILScheduler.Images(4)
                     m_Panel.Invoke(New PanelDelegate(AddressOf setPanelImage), vrt)
                 Catch ex As Exception
                 End Try
-            Case 3 ' Connected
+            Case CFtpLibrary2.Core.CFtpStateChangedEventArgs.StateConstants.LoggingIn ' Connected
                 Try
                     vrt(0) = m_ILScheduler.Images(5)
                     m_Panel.Invoke(New PanelDelegate(AddressOf setPanelImage), vrt)
                 Catch ex As Exception
                 End Try
-            Case 4
+            Case CFtpLibrary2.Core.CFtpStateChangedEventArgs.StateConstants.LoggedIn
                 Try
                     vrt(0) = m_ILScheduler.Images(4)
                     m_Panel.Invoke(New PanelDelegate(AddressOf setPanelImage), vrt)
                 Catch ex As Exception
                 End Try
-            Case 5 'set the down/upload
+            Case CFtpLibrary2.Core.CFtpStateChangedEventArgs.StateConstants.IDLE 'set the down/upload
                 ' The speed and the start flag are reset here so a finished transfer no longer
                 ' updates the speed.
                 m_TransferSpeed = 0
