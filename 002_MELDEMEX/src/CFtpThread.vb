@@ -885,15 +885,15 @@ Partial Public Class CFtpThread
 
     Private Sub m_FtpSession_FileTransferProgressEvent(ByVal sender As Object, ByVal e As CFtpLibrary2.Core.CFtpFileTransferProgressEventArgs) Handles m_FtpSession.FileTransferProgressEvent
         Dim pbVal(0) As Object
-        Dim al1 As Double
+        Dim ElapsedSeconds As Double
         If m_TransferStarted Then
             ' DateDiff counts whole seconds, so the first second gives 0 and the division is
             ' skipped.
-            al1 = DateDiff(DateInterval.Second, m_PrevTime, Now)
-            If al1 > 0 Then
+            ElapsedSeconds = DateDiff(DateInterval.Second, m_PrevTime, Now)
+            If ElapsedSeconds > 0 Then
                 ' The speed is in KB/s averaged from the start of the transfer. 2,048,000 bytes
                 ' after 10 seconds gives 200.
-                m_TransferSpeed = e.TotalBytesTransfered / 1024 / al1
+                m_TransferSpeed = e.TotalBytesTransfered / 1024 / ElapsedSeconds
             End If
         End If
         pbVal(0) = e.TransferedPercentage
