@@ -333,8 +333,8 @@ Partial Public Class CFtpThread
                             m_Panel.Invoke(New PanelDelegate(AddressOf setPanelText), pbVal)
                         Catch ex As Exception
                         End Try
-                        Dim str As String
-                        str = m_ListItem.SubItems(1).Text
+                        Dim strLocalPath As String
+                        strLocalPath = m_ListItem.SubItems(1).Text
                         Try
                             m_IsManualDownload = CBool(m_ListItem.SubItems(5).Text)
                         Catch ex As Exception
@@ -342,7 +342,7 @@ Partial Public Class CFtpThread
                         End Try
                         ' Both outcomes set prsuccess, so a folder download makes one pass per
                         ' queue item and a failure only raises the counter.
-                        If m_FtpSession.DownloadFolder(m_ListItem.SubItems(2).Text, str, strTemp, m_IsManualDownload) Then
+                        If m_FtpSession.DownloadFolder(m_ListItem.SubItems(2).Text, strLocalPath, strTemp, m_IsManualDownload) Then
                             prsuccess = True
                             '// Set it to idle whatever happens, is it correct cant find a way to cancel files once you press cancel
                         Else
@@ -382,28 +382,28 @@ Partial Public Class CFtpThread
                         End Try
                         m_TransferStarted = True
                         m_PrevTime = Now
-                        Dim str As String
-                        str = m_ListItem.SubItems(1).Text
+                        Dim strLocalPath As String
+                        strLocalPath = m_ListItem.SubItems(1).Text
                         If is_Numeric Then '// For selected dir so we get it from the root for the file
-                            m_FtpSession.ExplorePath("", str, strTemp)
+                            m_FtpSession.ExplorePath("", strLocalPath, strTemp)
                             If strTemp <> "" Then
-                                str = Path.Combine(str, strTemp)
+                                strLocalPath = Path.Combine(strLocalPath, strTemp)
                                 strTemp = ""
                             End If
                         Else
                             ' A Tag ending in "-" means the local folder is used as is, without
                             ' exploring the remote path.
                             If strTemp.EndsWith("-") = False Then
-                                m_FtpSession.ExplorePath(m_ListItem.SubItems(2).Text, str, strTemp)
+                                m_FtpSession.ExplorePath(m_ListItem.SubItems(2).Text, strLocalPath, strTemp)
                                 If strTemp <> "" Then
-                                    str = Path.Combine(str, strTemp)
+                                    strLocalPath = Path.Combine(strLocalPath, strTemp)
                                     strTemp = ""
                                 End If
-                                str = str.Substring(0, str.Length)
+                                strLocalPath = strLocalPath.Substring(0, strLocalPath.Length)
                             End If
                         End If
                         Dim outputfilename As String
-                        If m_FtpSession.DownloadFile(m_ListItem.SubItems(2).Text, str, CLng(m_ListItem.SubItems(3).Text), outputfilename) Then
+                        If m_FtpSession.DownloadFile(m_ListItem.SubItems(2).Text, strLocalPath, CLng(m_ListItem.SubItems(3).Text), outputfilename) Then
                             ' The remote file is deleted only after DownloadFile reports success.
                             If m_ListItem.ImageIndex = 14 Then
                                 Me.m_FtpSession.DeleteFile(m_ListItem.SubItems(2).Text)
