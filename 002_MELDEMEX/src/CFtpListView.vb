@@ -1236,8 +1236,7 @@ Partial Public Class CFtpListView
             ' Details are rebuilt, and a login retry counted, only when the target site changed or
             ' the session is down. Reconnecting the same live site does not use up retries.
             If m_FtpSession.FtpDetails.Bookmark <> m_BookMark Or Not m_FtpSession.IsConnected Then
-                Dim FD As New CFtpLibrary2.Common.CFtpDetails(m_BookMark)
-                m_FtpSession.FtpDetails = FD
+                m_FtpSession.FtpDetails = New CFtpLibrary2.Common.CFtpDetails(m_BookMark)
                 m_ConnectionRetry += 1
             End If
             ' Connect is always made from a closed session.

@@ -300,8 +300,7 @@ Partial Public Class CFtpThread
             ' keeps the session connected during its countdown, so the next item for that bookmark
             ' skips the reconnect.
             If m_FtpSession.FtpDetails.Bookmark <> m_ListItem.Text Or Not m_FtpSession.IsConnected Then
-                Dim ftpdtl As New CFtpLibrary2.Common.CFtpDetails(m_ListItem.Text)
-                m_FtpSession.FtpDetails = ftpdtl
+                m_FtpSession.FtpDetails = New CFtpLibrary2.Common.CFtpDetails(m_ListItem.Text)
                 m_ConnectionRetry += 1
                 If m_FtpSession.IsConnected Then
                     m_FtpSession.Disconnect()

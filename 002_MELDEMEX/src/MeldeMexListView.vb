@@ -300,8 +300,7 @@ Partial Public Class MeldeMexListView
             ' The details are rebuilt from the bookmark whenever the bookmark changed or the
             ' session is down. Only then does an attempt count as a login retry.
             If m_FtpSession.FtpDetails.Bookmark <> m_BookMark Or Not (m_FtpSession.IsConnected) Then
-                Dim r As New CFtpDetails(m_BookMark)
-                m_FtpSession.FtpDetails = r
+                m_FtpSession.FtpDetails = New CFtpDetails(m_BookMark)
                 m_ConnectionRetry = m_ConnectionRetry + 1
             End If
             ' Any live session is closed first, so each pass starts from a fresh login.
