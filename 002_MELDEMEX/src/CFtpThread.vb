@@ -88,7 +88,7 @@ Partial Public Class CFtpThread
         End Set
     End Property
 
-    Private m_cancellingTranfer As Boolean
+    Private m_CancellingTransfer As Boolean
     Dim is_Numeric As Boolean = False
 
     ''' <summary>
@@ -998,7 +998,7 @@ Partial Public Class CFtpThread
         Dim Errmsg(1) As Object
         Dim vrt(0) As Object
 
-        m_cancellingTranfer = False
+        m_CancellingTransfer = False
         ' While connected, each error counts as one failed attempt. When disconnected with the
         ' login retries used up, the count jumps to m_MaxAttempts so ProcessItem stops.
         If m_FtpSession.IsConnected Then
@@ -1264,7 +1264,7 @@ Partial Public Class CFtpThread
     ''' </summary>
     Public Sub CancelTransfer(ByVal Requeue As Boolean)
         Dim Item As ListViewItem = m_ListItem
-        m_cancellingTranfer = True
+        m_CancellingTransfer = True
         ' Abort waits on the session, whose events Invoke the panel: it runs off the UI thread. The worker
         ' is ended first, as its unwinding still reads replies on the session that Abort's ABOR would race.
         Dim Worker As Thread = m_Thread

@@ -380,7 +380,7 @@ Public Class TransferTests
                                Assert.True(Panel.Visible)
                                Dim At As Drawing.Point = Panel.PointToScreen(New Drawing.Point(Panel.Width \ 2, Panel.Height \ 2))
                                Process.Start("xdotool", String.Format("mousemove {0} {1} click 3 sleep 0.5 mousemove {2} {3} click 1", At.X, At.Y, At.X + 40, At.Y + 10))
-                               WaitFor(Function() Member(Worker, "m_cancellingTranfer"))
+                               WaitFor(Function() Member(Worker, "m_CancellingTransfer"))
                            Finally
                                Process.Start("pkill", "-CONT -f -- ""-p 2121 -w""").WaitForExit()
                            End Try
