@@ -381,7 +381,7 @@ Partial Public Class CFtpListView
     Public Sub RefreshList()
         If Not m_isConnected Then
             CallIdle = False
-            m_directory = CStr(m_Parent.CmbRemote.Text)
+            m_directory = m_Parent.CmbRemote.Text
             ProcessCD()
             m_directory = ""
         End If
@@ -399,7 +399,7 @@ Partial Public Class CFtpListView
     Public Sub CreateDirectory(ByVal name As String)
         If Not m_isConnected Then
             CallIdle = False
-            m_directory = CStr(m_Parent.CmbRemote.Text)
+            m_directory = m_Parent.CmbRemote.Text
             ProcessCD()
             m_directory = ""
         End If
@@ -503,7 +503,7 @@ Partial Public Class CFtpListView
 
                 If Not m_isConnected Then
                     CallIdle = False
-                    m_directory = CStr(m_Parent.CmbRemote.Text)
+                    m_directory = m_Parent.CmbRemote.Text
                     ProcessCD()
                     m_directory = ""
                 End If
@@ -530,7 +530,7 @@ Partial Public Class CFtpListView
         End If
         If Not m_isConnected Then
             CallIdle = False
-            m_directory = CStr(m_Parent.CmbRemote.Text)
+            m_directory = m_Parent.CmbRemote.Text
             ProcessCD()
             m_directory = ""
         End If
@@ -552,7 +552,7 @@ Partial Public Class CFtpListView
     Public Sub Download(ByVal localpath As String)
         If Not m_isConnected Then
             CallIdle = False
-            m_directory = CStr(m_Parent.CmbRemote.Text)
+            m_directory = m_Parent.CmbRemote.Text
             ProcessCD()
             m_directory = ""
         End If
@@ -616,7 +616,7 @@ Partial Public Class CFtpListView
     Public Sub Rename()
         If Not m_isConnected Then
             CallIdle = False
-            m_directory = CStr(m_Parent.CmbRemote.Text)
+            m_directory = m_Parent.CmbRemote.Text
             ProcessCD()
             m_directory = ""
         End If
@@ -636,7 +636,7 @@ Partial Public Class CFtpListView
         m_NewDirectory = ""
         If Not m_isConnected Then
             CallIdle = True
-            m_NewDirectory = CStr(m_Parent.CmbRemote.Text)
+            m_NewDirectory = m_Parent.CmbRemote.Text
             m_BookMark = Previous_Bookmark
             Connect()
             m_directory = ""
@@ -725,7 +725,7 @@ Partial Public Class CFtpListView
         End If
         If Not m_isConnected Then
             CallIdle = False
-            m_directory = CStr(m_Parent.CmbRemote.Text)
+            m_directory = m_Parent.CmbRemote.Text
             ProcessCD()
             m_directory = ""
         End If
@@ -747,7 +747,7 @@ Partial Public Class CFtpListView
         Else
             If Not m_isConnected Then
                 CallIdle = False
-                m_directory = CStr(m_Parent.CmbRemote.Text)
+                m_directory = m_Parent.CmbRemote.Text
                 ProcessCD()
                 m_directory = ""
             End If
@@ -773,7 +773,7 @@ Partial Public Class CFtpListView
     Public Sub MoveSelected(ByVal path As String)
         If Not m_isConnected Then
             CallIdle = False
-            m_directory = CStr(m_Parent.CmbRemote.Text)
+            m_directory = m_Parent.CmbRemote.Text
             ProcessCD()
             m_directory = ""
         End If
@@ -1765,7 +1765,7 @@ Partial Public Class CFtpListView
             If Not e.Label = Items(e.Item).Text And Not e.Label = "" Then
                 If Not m_isConnected Then
                     CallIdle = False
-                    m_directory = CStr(m_Parent.CmbRemote.Text)
+                    m_directory = m_Parent.CmbRemote.Text
                     ProcessCD()
                     m_directory = ""
                 End If
