@@ -897,8 +897,7 @@ Partial Public Class CFtpListView
             If m_ConnectionRetry >= m_TotalLoginRetries Then m_FailureRetry = m_MaxAttempts
         End If
 
-        Dim IMod As Integer = CInt(m_FailureRetry Mod 3)
-        Select Case IMod
+        Select Case m_FailureRetry Mod 3
 
             Case 0
                 Args(0) = Brushes.Blue
@@ -954,9 +953,8 @@ Partial Public Class CFtpListView
     End Sub
 
     Private Sub m_FtpSession_CommandSent(ByVal sender As Object, ByVal e As CFtpLibrary2.Core.CFtpCommandEventargs) Handles m_FtpSession.CommandSent
-        Dim Cmd As Object, Args(1) As Object
-        Cmd = "> " + e.Command
-        Args(0) = Cmd
+        Dim Args(1) As Object
+        Args(0) = "> " + e.Command
         Args(1) = Color.Blue
         Try
             m_Parent.RFTSvrMsg.Invoke(New RtfDelegate(AddressOf SetRtfText), Args)
@@ -1209,8 +1207,7 @@ Partial Public Class CFtpListView
         Try
             m_Panel.Invoke(New PanelDelegate(AddressOf ShowPanel), Args)
         Catch ex As Exception
-            Dim exx = ex
-            MsgBox(exx.Message + "|" + exx.StackTrace)
+            MsgBox(ex.Message + "|" + ex.StackTrace)
         End Try
         Args(0) = m_ILScheduler.Images(4)
         Try
