@@ -561,7 +561,7 @@ Partial Public Class CFtpListView
             If Not m_Thread Is Nothing AndAlso ((m_Thread.ThreadState And ThreadState.WaitSleepJoin) = ThreadState.WaitSleepJoin Or (m_Thread.ThreadState And ThreadState.Running) = ThreadState.Running) Then m_Thread.Abort()
             m_LocalPath = localpath
             m_State = StateConstants.BUSY
-            m_Thread = New Thread(AddressOf processTime)
+            m_Thread = New Thread(AddressOf ProcessDownloadSelected)
             m_Thread.IsBackground = True
             m_Thread.Start()
         End If
@@ -571,7 +571,7 @@ Partial Public Class CFtpListView
     ''' Queue columns: bookmark, local path, remote path, size, "0", "True". Folders (remote image 1
     ''' or 2) get queue image 0, files image 2.
     ''' </summary>
-    Public Sub processTime()
+    Public Sub ProcessDownloadSelected()
         Dim Srcpath As String, LstItem As ListViewItem, ndx As Integer
         Dim Destpath As String, SearchItem As ListViewItem, arg(0) As Object, Filesize As String
         Try
@@ -1584,7 +1584,7 @@ Partial Public Class CFtpListView
     End Sub
 
     ''' <summary>
-    ''' Same queue entry as processTime but without the last two columns and with Tag "-".
+    ''' Same queue entry as ProcessDownloadSelected but without the last two columns and with Tag "-".
     ''' </summary>
     Private Sub ProcessDOWNLOAD()
         Dim Srcpath As String, LstItem As ListViewItem, ndx As Integer
