@@ -572,8 +572,8 @@ Partial Public Class CFtpListView
     ''' or 2) get queue image 0, files image 2.
     ''' </summary>
     Public Sub ProcessDownloadSelected()
-        Dim Srcpath As String, LstItem As ListViewItem, ndx As Integer
-        Dim Destpath As String, SearchItem As ListViewItem, arg(0) As Object, Filesize As String
+        Dim LstItem As ListViewItem, ndx As Integer
+        Dim RemotePath As String, SearchItem As ListViewItem, arg(0) As Object, Filesize As String
         Try
 
 
@@ -581,12 +581,11 @@ Partial Public Class CFtpListView
                 SearchItem = SelectedItems(ndx)
                 LstItem = New ListViewItem(m_BookMark)
                 Filesize = SearchItem.SubItems(1).Text
-                Destpath = m_FtpSession.CurrentDirectory
-                If Not Destpath.EndsWith("/") Then Destpath = Destpath + "/"
-                Destpath = Destpath + SearchItem.Text
-                Srcpath = m_LocalPath
-                LstItem.SubItems.Add(Srcpath)
-                LstItem.SubItems.Add(Destpath)
+                RemotePath = m_FtpSession.CurrentDirectory
+                If Not RemotePath.EndsWith("/") Then RemotePath = RemotePath + "/"
+                RemotePath = RemotePath + SearchItem.Text
+                LstItem.SubItems.Add(m_LocalPath)
+                LstItem.SubItems.Add(RemotePath)
                 LstItem.SubItems.Add(Filesize)
                 LstItem.SubItems.Add("0")
                 LstItem.SubItems.Add("True")
@@ -1587,20 +1586,19 @@ Partial Public Class CFtpListView
     ''' Same queue entry as ProcessDownloadSelected but without the last two columns and with Tag "-".
     ''' </summary>
     Private Sub ProcessDOWNLOAD()
-        Dim Srcpath As String, LstItem As ListViewItem, ndx As Integer
-        Dim Destpath As String, SearchItem As ListViewItem, arg(0) As Object, Filesize As String
+        Dim LstItem As ListViewItem, ndx As Integer
+        Dim RemotePath As String, SearchItem As ListViewItem, arg(0) As Object, Filesize As String
         Try
 
             For ndx = 0 To SelectedItems.Count - 1
                 SearchItem = SelectedItems(ndx)
                 LstItem = New ListViewItem(m_BookMark)
                 Filesize = SearchItem.SubItems(1).Text
-                Destpath = m_FtpSession.CurrentDirectory
-                If Not Destpath.EndsWith("/") Then Destpath = Destpath + "/"
-                Destpath = Destpath + SearchItem.Text
-                Srcpath = m_LocalPath
-                LstItem.SubItems.Add(Srcpath)
-                LstItem.SubItems.Add(Destpath)
+                RemotePath = m_FtpSession.CurrentDirectory
+                If Not RemotePath.EndsWith("/") Then RemotePath = RemotePath + "/"
+                RemotePath = RemotePath + SearchItem.Text
+                LstItem.SubItems.Add(m_LocalPath)
+                LstItem.SubItems.Add(RemotePath)
                 LstItem.SubItems.Add(Filesize)
 
 
