@@ -1440,7 +1440,7 @@ Partial Public Class CFtpListView
     ''' is removed from the combo. Files are deleted by name in the current folder.
     ''' </summary>
     Private Sub ProcessDELE()
-        Dim lstitem As ListViewItem, ndx As Integer, Args(0) As Object, Str As String
+        Dim lstitem As ListViewItem, ndx As Integer, Args(0) As Object, FolderPath As String
         Args(0) = m_ILScheduler.Images(8)
         Try
             m_Panel.Invoke(New PanelDelegate(AddressOf setPanelImage), Args)
@@ -1460,10 +1460,10 @@ Partial Public Class CFtpListView
                 lstitem = SelectedItems(ndx)
                 If lstitem.ImageIndex = 1 Or lstitem.ImageIndex = 2 Then
                     ProcessRECURDELE(lstitem)
-                    Str = m_FtpSession.CurrentDirectory
-                    If Not Str.EndsWith("/") Then Str += "/"
-                    Str = Str + lstitem.Text + "/"
-                    m_Parent.CmbRemote.Invoke(New DlgDeleteItemFromRemoteCmb(AddressOf DeleteItemFromRemoteCmb), New Object() {Str})
+                    FolderPath = m_FtpSession.CurrentDirectory
+                    If Not FolderPath.EndsWith("/") Then FolderPath += "/"
+                    FolderPath = FolderPath + lstitem.Text + "/"
+                    m_Parent.CmbRemote.Invoke(New DlgDeleteItemFromRemoteCmb(AddressOf DeleteItemFromRemoteCmb), New Object() {FolderPath})
                 Else
                     m_FtpSession.DeleteFile(lstitem.Text)
                 End If
@@ -1476,7 +1476,7 @@ Partial Public Class CFtpListView
     End Sub
 
     Private Sub ProcessCHMOD()
-        Dim ch As Integer, Args(0) As Object, Str As Object
+        Dim Ndx As Integer, Args(0) As Object, Entry As Object
 
         Args(0) = m_ILScheduler.Images(8)
         Try
@@ -1492,12 +1492,12 @@ Partial Public Class CFtpListView
         Try
             Me.Invoke(New DlgAddToRefreshCollection(AddressOf AddItemToRefreshCollection), New Object() {m_RemotePath})
 
-            ' Walks the 1-based Collection from the end so that removing entry ch leaves lower
+            ' Walks the 1-based Collection from the end so that removing entry Ndx leaves lower
             ' indices unchanged.
-            For ch = M_AttrCollection.Count To 1 Step -1
-                Str = M_AttrCollection.Item(ch)
-                m_FtpSession.ChangeAttributes(Str.ToString.Substring(0, Str.ToString.IndexOf("|")), Str.ToString.Substring(Str.ToString.IndexOf("|") + 1))
-                M_AttrCollection.Remove(ch)
+            For Ndx = M_AttrCollection.Count To 1 Step -1
+                Entry = M_AttrCollection.Item(Ndx)
+                m_FtpSession.ChangeAttributes(Entry.ToString.Substring(0, Entry.ToString.IndexOf("|")), Entry.ToString.Substring(Entry.ToString.IndexOf("|") + 1))
+                M_AttrCollection.Remove(Ndx)
             Next
             m_FtpSession.RefreshCurrentDirectory()
         Catch
@@ -1513,7 +1513,7 @@ Partial Public Class CFtpListView
     ''' between. Example: "/pub" and "a.txt" give "/pub/a.txt".
     ''' </summary>
     Private Sub ProcessMOVE()
-        Dim lstitem As ListViewItem, Str As String
+        Dim lstitem As ListViewItem, FolderPath As String
         Dim Args(0) As Object
         Args(0) = m_ILScheduler.Images(8)
         Try
@@ -1538,10 +1538,10 @@ Partial Public Class CFtpListView
                 End If
                 ' A moved folder's old path, with trailing "/", is removed from the remote combo.
                 If lstitem.ImageIndex = 1 Or lstitem.ImageIndex = 2 Then
-                    Str = m_FtpSession.CurrentDirectory
-                    If Not Str.EndsWith("/") Then Str += "/"
-                    Str = Str + lstitem.Text + "/"
-                    m_Parent.CmbRemote.Invoke(New DlgDeleteItemFromRemoteCmb(AddressOf DeleteItemFromRemoteCmb), New Object() {Str})
+                    FolderPath = m_FtpSession.CurrentDirectory
+                    If Not FolderPath.EndsWith("/") Then FolderPath += "/"
+                    FolderPath = FolderPath + lstitem.Text + "/"
+                    m_Parent.CmbRemote.Invoke(New DlgDeleteItemFromRemoteCmb(AddressOf DeleteItemFromRemoteCmb), New Object() {FolderPath})
 
                 End If
             Next
