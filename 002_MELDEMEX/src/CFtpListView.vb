@@ -418,7 +418,7 @@ Partial Public Class CFtpListView
     ''' Column 3 holds a Unix permission string such as "drwxr-xr-x". Index 0 is the type and 1 to 9
     ''' map to checkboxes 0 to 8.
     ''' </summary>
-    Public Sub ChangeAttibutes()
+    Public Sub ChangeAttributes()
 
         Dim Dlg As New FrmFileAttr
         Dim lstitem As ListViewItem, CArr() As Char
@@ -1036,7 +1036,7 @@ Partial Public Class CFtpListView
                 m_Parent.MoveRemoteSelected(CurrentDir)
             End If
         ElseIf sMenuTxt = MIFileAttributes.Text Then
-            ChangeAttibutes()
+            ChangeAttributes()
         End If
     End Sub
 
