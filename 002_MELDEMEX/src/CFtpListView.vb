@@ -421,23 +421,23 @@ Partial Public Class CFtpListView
     Public Sub ChangeAttributes()
 
         Dim Dlg As New FrmFileAttr
-        Dim lstitem As ListViewItem, CArr() As Char
+        Dim lstitem As ListViewItem, CommonPerms() As Char
         If SelectedItems.Count > 0 Then
-            CArr = SelectedItems(0).SubItems(3).Text.ToCharArray
+            CommonPerms = SelectedItems(0).SubItems(3).Text.ToCharArray
             For Each lstitem In SelectedItems
                 ' Every position where the selected items differ becomes "ƒ" and shows as an
                 ' indeterminate checkbox. The first item is compared with itself, which changes
                 ' nothing.
-                CompareBitwise(CArr, lstitem.SubItems(3).Text.ToCharArray)
+                CompareBitwise(CommonPerms, lstitem.SubItems(3).Text.ToCharArray)
             Next
 
             Dlg.TxtAttr.Text = "000"
             Dlg.selectedcount = SelectedItems.Count
 
             Dim i As Integer
-            For i = 0 To CArr.Length - 2
+            For i = 0 To CommonPerms.Length - 2
                 With Dlg
-                    Select Case CArr(i + 1)
+                    Select Case CommonPerms(i + 1)
 
                         Case "r"c, "w"c, "x"c
                             Dlg.ChArray(CShort(i)).CheckState = CheckState.Checked
@@ -459,11 +459,11 @@ Partial Public Class CFtpListView
             Next
 
             If Dlg.ShowDialog = DialogResult.OK Then
-                Dim Stmp As String, CTemp() As Char, chk As Boolean
+                Dim Mode As String, ItemPerms() As Char, chk As Boolean
                 For Each lstitem In SelectedItems
 
-                    Stmp = ""
-                    CTemp = lstitem.SubItems(3).Text.ToCharArray
+                    Mode = ""
+                    ItemPerms = lstitem.SubItems(3).Text.ToCharArray
 
                     ' Builds an octal mode. A "0" digit is appended per group of three, then 4, 2
                     ' or 1 are added to its integer form. Example: "rwxr-x---" gives 7, then
@@ -471,11 +471,11 @@ Partial Public Class CFtpListView
                     For i = 0 To 8
                         chk = False
 
-                        If i Mod 3 = 0 Then Stmp = Stmp + "0"
+                        If i Mod 3 = 0 Then Mode = Mode + "0"
                         If Dlg.ChArray(CShort(i)).CheckState <> CheckState.Indeterminate Then
                             chk = Dlg.ChArray(CShort(i)).Checked
                         Else
-                            chk = CType(IIf(CTemp(i + 1) <> "-", True, False), Boolean)
+                            chk = CType(IIf(ItemPerms(i + 1) <> "-", True, False), Boolean)
                         End If
 
                         If chk = True Then
@@ -483,12 +483,12 @@ Partial Public Class CFtpListView
                             Select Case i Mod 3
 
                                 Case 0 'r
-                                    Stmp = CStr(CType(Stmp, Integer) + 4)
+                                    Mode = CStr(CType(Mode, Integer) + 4)
 
                                 Case 1 'w
-                                    Stmp = CStr(CType(Stmp, Integer) + 2)
+                                    Mode = CStr(CType(Mode, Integer) + 2)
                                 Case 2 'x
-                                    Stmp = CStr(CType(Stmp, Integer) + 1)
+                                    Mode = CStr(CType(Mode, Integer) + 1)
                             End Select
 
                         End If
@@ -498,7 +498,7 @@ Partial Public Class CFtpListView
                     End If
                     ' Each entry is "mode|remote path". ProcessCHMOD splits at the first "|", and
                     ' the Tag holds the item's path.
-                    M_AttrCollection.Add(Stmp + "|" + CStr(lstitem.Tag))
+                    M_AttrCollection.Add(Mode + "|" + CStr(lstitem.Tag))
                 Next
 
                 If Not m_isConnected Then
