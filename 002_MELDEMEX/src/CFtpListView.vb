@@ -1741,9 +1741,9 @@ Partial Public Class CFtpListView
         ' Backspace goes to the parent folder.
         If e.KeyCode = Keys.Back Then ChangeDirectory("..")
         If e.KeyCode = Keys.A And e.Modifiers = Keys.Control Then
-            Dim NdxToSelect As ListViewItem
-            For Each NdxToSelect In Items
-                NdxToSelect.Selected = True
+            Dim LstItem As ListViewItem
+            For Each LstItem In Items
+                LstItem.Selected = True
             Next
         End If
         If e.KeyCode = Keys.F2 And SelectedItems.Count > 0 Then
