@@ -349,7 +349,7 @@ Partial Public Class MeldeMexListView
         End Try
         Try
             ' Remove throws when the key is absent, and the catch turns that into a no-op.
-            m_RefreshNeededDirectoriesCollection.Remove(CType(m_FtpSession.CurrentDirectory.ToLower, String))
+            m_RefreshNeededDirectoriesCollection.Remove(m_FtpSession.CurrentDirectory.ToLower)
         Catch ex As Exception
         End Try
         Try
@@ -465,7 +465,7 @@ Partial Public Class MeldeMexListView
                 End Try
                 ' Files are deleted by their displayed name, so this relies on the session being
                 ' in the directory that lists them.
-                m_FtpSession.DeleteFile(CStr(Item.Text))
+                m_FtpSession.DeleteFile(Item.Text)
 NextIt:
             Next
 
@@ -536,7 +536,7 @@ NextIt:
     End Sub
     Private Sub ProcessRENAME()
         Try
-            m_FtpSession.RenameFile(CStr(m_OldName), CStr(m_NewName))
+            m_FtpSession.RenameFile(m_OldName, m_NewName)
         Catch
         End Try
         m_State = StateConstants.IDLE
@@ -547,7 +547,7 @@ NextIt:
         ' Connects on this thread first when the session is down, so the directory change below
         ' runs on a live session.
         If Not m_isConnected Then Connect()
-        oStatus(0) = "Host:" & m_FtpSession.FtpDetails.Host & Chr(13) & Chr(10) & "Changing directory to " & CStr(m_NewDirectory) & " ..."
+        oStatus(0) = "Host:" & m_FtpSession.FtpDetails.Host & Chr(13) & Chr(10) & "Changing directory to " & m_NewDirectory & " ..."
         Try
             m_TotalPanel.AutoSize = StatusBarPanelAutoSize.Spring
             m_TotalPanel.Width = 0
@@ -559,7 +559,7 @@ NextIt:
             ' m_directory is set only by callers that reconnect on their own thread. It holds the
             ' combo's path and is applied with False, while m_NewDirectory is applied with True.
             If m_directory = "" Then
-                m_FtpSession.ChangeDirectory(CStr(m_NewDirectory), True)
+                m_FtpSession.ChangeDirectory(m_NewDirectory, True)
             Else
                 m_FtpSession.ChangeDirectory(m_directory, False)
             End If
