@@ -219,17 +219,17 @@ Partial Public Class MeldeMexListView
         ElseIf strCaption = MIRemoteRefreshDirectory.Text Then
             RefreshList()
         ElseIf strCaption = MIRemoteMoveToParentFolder.Text Then
-            Dim s1 As String
-            s1 = m_FtpSession.CurrentDirectory
+            Dim CurrentDir As String
+            CurrentDir = m_FtpSession.CurrentDirectory
             ' The root "/" has no parent and is skipped. Example: "/a/b/" becomes "/a/b", the last
             ' slash is at index 2, and the result is "/a/".
-            If s1.Length > 1 Then
-                If s1.EndsWith("/") Then
-                    s1 = s1.Substring(0, s1.Length - 1)
+            If CurrentDir.Length > 1 Then
+                If CurrentDir.EndsWith("/") Then
+                    CurrentDir = CurrentDir.Substring(0, CurrentDir.Length - 1)
                 End If
-                index = s1.LastIndexOf("/")
-                s1 = s1.Substring(0, index + 1)
-                MoveSelected(s1)
+                index = CurrentDir.LastIndexOf("/")
+                CurrentDir = CurrentDir.Substring(0, index + 1)
+                MoveSelected(CurrentDir)
             End If
         End If
     End Sub
@@ -519,11 +519,10 @@ NextIt:
                 ' The old path of a moved directory, with a trailing slash, is taken out of the
                 ' remote combo list.
                 If item.ImageIndex = 1 Or item.ImageIndex = 2 Then
-                    Dim s As String = m_FtpSession.CurrentDirectory
-                    If Not s.EndsWith("/") Then s = s & "/"
-                    Dim a As New DlgDeleteItemFromRemoteCmb(AddressOf DeleteItemFromRemoteCmb)
-                    s = s & item.Text & "/"
-                    m_Parent.CmbRemote.Invoke(a, New Object() {s})
+                    Dim FolderPath As String = m_FtpSession.CurrentDirectory
+                    If Not FolderPath.EndsWith("/") Then FolderPath = FolderPath & "/"
+                    FolderPath = FolderPath & item.Text & "/"
+                    m_Parent.CmbRemote.Invoke(New DlgDeleteItemFromRemoteCmb(AddressOf DeleteItemFromRemoteCmb), New Object() {FolderPath})
                 End If
             Next
             m_FtpSession.RefreshCurrentDirectory()
@@ -795,10 +794,10 @@ NextIt:
     End Sub
 
     Public Sub CreateDirectory()
-        Dim o As New FrmInput
-        o.Text = "Create Directory"
-        o.TxtMessage.Text = "Enter the name of the directory."
-        If o.ShowDialog = DialogResult.OK Then
+        Dim Dlg As New FrmInput
+        Dlg.Text = "Create Directory"
+        Dlg.TxtMessage.Text = "Enter the name of the directory."
+        If Dlg.ShowDialog = DialogResult.OK Then
             If Not m_isConnected Then
                 CallIdle = False
                 m_directory = m_Parent.CmbRemote.Text
@@ -812,7 +811,7 @@ NextIt:
                     If ((m_Thread.ThreadState And System.Threading.ThreadState.WaitSleepJoin) = System.Threading.ThreadState.WaitSleepJoin) Or ((m_Thread.ThreadState And System.Threading.ThreadState.Running) = System.Threading.ThreadState.Running) Then _
                        m_Thread.Abort()
                 End If
-                m_NewDirectory = o.TxtResult.Text
+                m_NewDirectory = Dlg.TxtResult.Text
                 m_State = StateConstants.BUSY
                 m_Thread = New System.Threading.Thread(AddressOf ProcessMKD)
                 m_Thread.IsBackground = True
