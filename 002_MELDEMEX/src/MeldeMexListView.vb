@@ -179,26 +179,26 @@ Partial Public Class MeldeMexListView
     End Sub
 
     Private Sub m_FtpSession_ResponseReceived(ByVal sender As Object, ByVal e As CFtpLibrary2.Core.CFtpResponseEventargs) Handles m_FtpSession.ResponseReceived
-        Dim c As Color
+        Dim ReplyColor As Color
         Dim Response(1) As Object
         ' FTP reply codes of 500 and up are permanent negative replies, shown in a darker colour
         ' than the rest.
         Select Case e.ResponseCode
             Case Is >= 500
-                c = Color.SaddleBrown
+                ReplyColor = Color.SaddleBrown
             Case Else
-                c = Color.Green
+                ReplyColor = Color.Green
         End Select
         Dim Message As String
-        Dim v As Object
+        Dim ReplyLine As Object
         ' Each reply line is prefixed with "< " and the lines are joined with CRLF.
-        For Each v In e.Responses
-            Message += "< " + v + vbCrLf
+        For Each ReplyLine In e.Responses
+            Message += "< " + ReplyLine + vbCrLf
         Next
         ' TrimEnd removes every trailing CR and LF, so the last line loses its separator.
         Message = Message.TrimEnd(vbCrLf.ToCharArray())
         Response(0) = Message
-        Response(1) = c
+        Response(1) = ReplyColor
 
     End Sub
 
