@@ -65,9 +65,7 @@ Public Class CMenu
             End If
         End If
         Dim s As SizeF = e.Graphics.MeasureString(AppendShortcut(), m_font)
-        Dim nWidth As Integer
-        nWidth = CInt(s.Width)
-        itemWidth = nWidth + 5
+        itemWidth = CInt(s.Width) + 5
 
 
 
