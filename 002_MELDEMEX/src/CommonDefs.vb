@@ -44,8 +44,7 @@ Public Class CFtpLvSortOrder
 
                 Case SortType.SortDate
 
-                    Dim date1 As DateTime = CDate(xItem.SubItems(Column).Text)
-                    iCompare = date1.CompareTo(CDate(yItem.SubItems(Column).Text))
+                    iCompare = CDate(xItem.SubItems(Column).Text).CompareTo(CDate(yItem.SubItems(Column).Text))
 
             End Select
         Catch
