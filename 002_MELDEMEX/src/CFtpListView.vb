@@ -381,7 +381,7 @@ Partial Public Class CFtpListView
     Public Sub RefreshList()
         If Not m_isConnected Then
             CallIdle = False
-            m_directory = CStr(m_Parent.CmbRemote.Text)
+            m_directory = m_Parent.CmbRemote.Text
             ProcessCD()
             m_directory = ""
         End If
@@ -399,7 +399,7 @@ Partial Public Class CFtpListView
     Public Sub CreateDirectory(ByVal name As String)
         If Not m_isConnected Then
             CallIdle = False
-            m_directory = CStr(m_Parent.CmbRemote.Text)
+            m_directory = m_Parent.CmbRemote.Text
             ProcessCD()
             m_directory = ""
         End If
@@ -418,26 +418,26 @@ Partial Public Class CFtpListView
     ''' Column 3 holds a Unix permission string such as "drwxr-xr-x". Index 0 is the type and 1 to 9
     ''' map to checkboxes 0 to 8.
     ''' </summary>
-    Public Sub ChangeAttibutes()
+    Public Sub ChangeAttributes()
 
         Dim Dlg As New FrmFileAttr
-        Dim lstitem As ListViewItem, CArr() As Char
+        Dim lstitem As ListViewItem, CommonPerms() As Char
         If SelectedItems.Count > 0 Then
-            CArr = SelectedItems(0).SubItems(3).Text.ToCharArray
+            CommonPerms = SelectedItems(0).SubItems(3).Text.ToCharArray
             For Each lstitem In SelectedItems
                 ' Every position where the selected items differ becomes "ƒ" and shows as an
                 ' indeterminate checkbox. The first item is compared with itself, which changes
                 ' nothing.
-                CompareBitwise(CArr, lstitem.SubItems(3).Text.ToCharArray)
+                CompareBitwise(CommonPerms, lstitem.SubItems(3).Text.ToCharArray)
             Next
 
             Dlg.TxtAttr.Text = "000"
             Dlg.selectedcount = SelectedItems.Count
 
             Dim i As Integer
-            For i = 0 To CArr.Length - 2
+            For i = 0 To CommonPerms.Length - 2
                 With Dlg
-                    Select Case CArr(i + 1)
+                    Select Case CommonPerms(i + 1)
 
                         Case "r"c, "w"c, "x"c
                             Dlg.ChArray(CShort(i)).CheckState = CheckState.Checked
@@ -459,11 +459,11 @@ Partial Public Class CFtpListView
             Next
 
             If Dlg.ShowDialog = DialogResult.OK Then
-                Dim Stmp As String, CTemp() As Char, chk As Boolean
+                Dim Mode As String, ItemPerms() As Char, chk As Boolean
                 For Each lstitem In SelectedItems
 
-                    Stmp = ""
-                    CTemp = lstitem.SubItems(3).Text.ToCharArray
+                    Mode = ""
+                    ItemPerms = lstitem.SubItems(3).Text.ToCharArray
 
                     ' Builds an octal mode. A "0" digit is appended per group of three, then 4, 2
                     ' or 1 are added to its integer form. Example: "rwxr-x---" gives 7, then
@@ -471,11 +471,11 @@ Partial Public Class CFtpListView
                     For i = 0 To 8
                         chk = False
 
-                        If i Mod 3 = 0 Then Stmp = Stmp + "0"
+                        If i Mod 3 = 0 Then Mode = Mode + "0"
                         If Dlg.ChArray(CShort(i)).CheckState <> CheckState.Indeterminate Then
                             chk = Dlg.ChArray(CShort(i)).Checked
                         Else
-                            chk = CType(IIf(CTemp(i + 1) <> "-", True, False), Boolean)
+                            chk = CType(IIf(ItemPerms(i + 1) <> "-", True, False), Boolean)
                         End If
 
                         If chk = True Then
@@ -483,12 +483,12 @@ Partial Public Class CFtpListView
                             Select Case i Mod 3
 
                                 Case 0 'r
-                                    Stmp = CStr(CType(Stmp, Integer) + 4)
+                                    Mode = CStr(CType(Mode, Integer) + 4)
 
                                 Case 1 'w
-                                    Stmp = CStr(CType(Stmp, Integer) + 2)
+                                    Mode = CStr(CType(Mode, Integer) + 2)
                                 Case 2 'x
-                                    Stmp = CStr(CType(Stmp, Integer) + 1)
+                                    Mode = CStr(CType(Mode, Integer) + 1)
                             End Select
 
                         End If
@@ -498,12 +498,12 @@ Partial Public Class CFtpListView
                     End If
                     ' Each entry is "mode|remote path". ProcessCHMOD splits at the first "|", and
                     ' the Tag holds the item's path.
-                    M_AttrCollection.Add(Stmp + "|" + CStr(lstitem.Tag))
+                    M_AttrCollection.Add(Mode + "|" + CStr(lstitem.Tag))
                 Next
 
                 If Not m_isConnected Then
                     CallIdle = False
-                    m_directory = CStr(m_Parent.CmbRemote.Text)
+                    m_directory = m_Parent.CmbRemote.Text
                     ProcessCD()
                     m_directory = ""
                 End If
@@ -530,7 +530,7 @@ Partial Public Class CFtpListView
         End If
         If Not m_isConnected Then
             CallIdle = False
-            m_directory = CStr(m_Parent.CmbRemote.Text)
+            m_directory = m_Parent.CmbRemote.Text
             ProcessCD()
             m_directory = ""
         End If
@@ -552,7 +552,7 @@ Partial Public Class CFtpListView
     Public Sub Download(ByVal localpath As String)
         If Not m_isConnected Then
             CallIdle = False
-            m_directory = CStr(m_Parent.CmbRemote.Text)
+            m_directory = m_Parent.CmbRemote.Text
             ProcessCD()
             m_directory = ""
         End If
@@ -561,7 +561,7 @@ Partial Public Class CFtpListView
             If Not m_Thread Is Nothing AndAlso ((m_Thread.ThreadState And ThreadState.WaitSleepJoin) = ThreadState.WaitSleepJoin Or (m_Thread.ThreadState And ThreadState.Running) = ThreadState.Running) Then m_Thread.Abort()
             m_LocalPath = localpath
             m_State = StateConstants.BUSY
-            m_Thread = New Thread(AddressOf processTime)
+            m_Thread = New Thread(AddressOf ProcessDownloadSelected)
             m_Thread.IsBackground = True
             m_Thread.Start()
         End If
@@ -571,9 +571,9 @@ Partial Public Class CFtpListView
     ''' Queue columns: bookmark, local path, remote path, size, "0", "True". Folders (remote image 1
     ''' or 2) get queue image 0, files image 2.
     ''' </summary>
-    Public Sub processTime()
-        Dim Srcpath As String, LstItem As ListViewItem, ndx As Integer
-        Dim Destpath As String, SearchItem As ListViewItem, arg(0) As Object, Filesize As String
+    Public Sub ProcessDownloadSelected()
+        Dim LstItem As ListViewItem, ndx As Integer
+        Dim RemotePath As String, SearchItem As ListViewItem, arg(0) As Object, Filesize As String
         Try
 
 
@@ -581,12 +581,11 @@ Partial Public Class CFtpListView
                 SearchItem = SelectedItems(ndx)
                 LstItem = New ListViewItem(m_BookMark)
                 Filesize = SearchItem.SubItems(1).Text
-                Destpath = m_FtpSession.CurrentDirectory
-                If Not Destpath.EndsWith("/") Then Destpath = Destpath + "/"
-                Destpath = Destpath + SearchItem.Text
-                Srcpath = m_LocalPath
-                LstItem.SubItems.Add(Srcpath)
-                LstItem.SubItems.Add(Destpath)
+                RemotePath = m_FtpSession.CurrentDirectory
+                If Not RemotePath.EndsWith("/") Then RemotePath = RemotePath + "/"
+                RemotePath = RemotePath + SearchItem.Text
+                LstItem.SubItems.Add(m_LocalPath)
+                LstItem.SubItems.Add(RemotePath)
                 LstItem.SubItems.Add(Filesize)
                 LstItem.SubItems.Add("0")
                 LstItem.SubItems.Add("True")
@@ -616,7 +615,7 @@ Partial Public Class CFtpListView
     Public Sub Rename()
         If Not m_isConnected Then
             CallIdle = False
-            m_directory = CStr(m_Parent.CmbRemote.Text)
+            m_directory = m_Parent.CmbRemote.Text
             ProcessCD()
             m_directory = ""
         End If
@@ -636,7 +635,7 @@ Partial Public Class CFtpListView
         m_NewDirectory = ""
         If Not m_isConnected Then
             CallIdle = True
-            m_NewDirectory = CStr(m_Parent.CmbRemote.Text)
+            m_NewDirectory = m_Parent.CmbRemote.Text
             m_BookMark = Previous_Bookmark
             Connect()
             m_directory = ""
@@ -725,7 +724,7 @@ Partial Public Class CFtpListView
         End If
         If Not m_isConnected Then
             CallIdle = False
-            m_directory = CStr(m_Parent.CmbRemote.Text)
+            m_directory = m_Parent.CmbRemote.Text
             ProcessCD()
             m_directory = ""
         End If
@@ -747,7 +746,7 @@ Partial Public Class CFtpListView
         Else
             If Not m_isConnected Then
                 CallIdle = False
-                m_directory = CStr(m_Parent.CmbRemote.Text)
+                m_directory = m_Parent.CmbRemote.Text
                 ProcessCD()
                 m_directory = ""
             End If
@@ -773,7 +772,7 @@ Partial Public Class CFtpListView
     Public Sub MoveSelected(ByVal path As String)
         If Not m_isConnected Then
             CallIdle = False
-            m_directory = CStr(m_Parent.CmbRemote.Text)
+            m_directory = m_Parent.CmbRemote.Text
             ProcessCD()
             m_directory = ""
         End If
@@ -897,8 +896,7 @@ Partial Public Class CFtpListView
             If m_ConnectionRetry >= m_TotalLoginRetries Then m_FailureRetry = m_MaxAttempts
         End If
 
-        Dim IMod As Integer = CInt(m_FailureRetry Mod 3)
-        Select Case IMod
+        Select Case m_FailureRetry Mod 3
 
             Case 0
                 Args(0) = Brushes.Blue
@@ -954,9 +952,8 @@ Partial Public Class CFtpListView
     End Sub
 
     Private Sub m_FtpSession_CommandSent(ByVal sender As Object, ByVal e As CFtpLibrary2.Core.CFtpCommandEventargs) Handles m_FtpSession.CommandSent
-        Dim Cmd As Object, Args(1) As Object
-        Cmd = "> " + e.Command
-        Args(0) = Cmd
+        Dim Args(1) As Object
+        Args(0) = "> " + e.Command
         Args(1) = Color.Blue
         Try
             m_Parent.RFTSvrMsg.Invoke(New RtfDelegate(AddressOf SetRtfText), Args)
@@ -1039,7 +1036,7 @@ Partial Public Class CFtpListView
                 m_Parent.MoveRemoteSelected(CurrentDir)
             End If
         ElseIf sMenuTxt = MIFileAttributes.Text Then
-            ChangeAttibutes()
+            ChangeAttributes()
         End If
     End Sub
 
@@ -1209,8 +1206,7 @@ Partial Public Class CFtpListView
         Try
             m_Panel.Invoke(New PanelDelegate(AddressOf ShowPanel), Args)
         Catch ex As Exception
-            Dim exx = ex
-            MsgBox(exx.Message + "|" + exx.StackTrace)
+            MsgBox(ex.Message + "|" + ex.StackTrace)
         End Try
         Args(0) = m_ILScheduler.Images(4)
         Try
@@ -1236,8 +1232,7 @@ Partial Public Class CFtpListView
             ' Details are rebuilt, and a login retry counted, only when the target site changed or
             ' the session is down. Reconnecting the same live site does not use up retries.
             If m_FtpSession.FtpDetails.Bookmark <> m_BookMark Or Not m_FtpSession.IsConnected Then
-                Dim FD As New CFtpLibrary2.Common.CFtpDetails(m_BookMark)
-                m_FtpSession.FtpDetails = FD
+                m_FtpSession.FtpDetails = New CFtpLibrary2.Common.CFtpDetails(m_BookMark)
                 m_ConnectionRetry += 1
             End If
             ' Connect is always made from a closed session.
@@ -1445,7 +1440,7 @@ Partial Public Class CFtpListView
     ''' is removed from the combo. Files are deleted by name in the current folder.
     ''' </summary>
     Private Sub ProcessDELE()
-        Dim lstitem As ListViewItem, ndx As Integer, Args(0) As Object, Str As String
+        Dim lstitem As ListViewItem, ndx As Integer, Args(0) As Object, FolderPath As String
         Args(0) = m_ILScheduler.Images(8)
         Try
             m_Panel.Invoke(New PanelDelegate(AddressOf setPanelImage), Args)
@@ -1465,10 +1460,10 @@ Partial Public Class CFtpListView
                 lstitem = SelectedItems(ndx)
                 If lstitem.ImageIndex = 1 Or lstitem.ImageIndex = 2 Then
                     ProcessRECURDELE(lstitem)
-                    Str = m_FtpSession.CurrentDirectory
-                    If Not Str.EndsWith("/") Then Str += "/"
-                    Str = Str + lstitem.Text + "/"
-                    m_Parent.CmbRemote.Invoke(New DlgDeleteItemFromRemoteCmb(AddressOf DeleteItemFromRemoteCmb), New Object() {Str})
+                    FolderPath = m_FtpSession.CurrentDirectory
+                    If Not FolderPath.EndsWith("/") Then FolderPath += "/"
+                    FolderPath = FolderPath + lstitem.Text + "/"
+                    m_Parent.CmbRemote.Invoke(New DlgDeleteItemFromRemoteCmb(AddressOf DeleteItemFromRemoteCmb), New Object() {FolderPath})
                 Else
                     m_FtpSession.DeleteFile(lstitem.Text)
                 End If
@@ -1481,7 +1476,7 @@ Partial Public Class CFtpListView
     End Sub
 
     Private Sub ProcessCHMOD()
-        Dim ch As Integer, Args(0) As Object, Str As Object
+        Dim Ndx As Integer, Args(0) As Object, Entry As Object
 
         Args(0) = m_ILScheduler.Images(8)
         Try
@@ -1497,12 +1492,12 @@ Partial Public Class CFtpListView
         Try
             Me.Invoke(New DlgAddToRefreshCollection(AddressOf AddItemToRefreshCollection), New Object() {m_RemotePath})
 
-            ' Walks the 1-based Collection from the end so that removing entry ch leaves lower
+            ' Walks the 1-based Collection from the end so that removing entry Ndx leaves lower
             ' indices unchanged.
-            For ch = M_AttrCollection.Count To 1 Step -1
-                Str = M_AttrCollection.Item(ch)
-                m_FtpSession.ChangeAttributes(Str.ToString.Substring(0, Str.ToString.IndexOf("|")), Str.ToString.Substring(Str.ToString.IndexOf("|") + 1))
-                M_AttrCollection.Remove(ch)
+            For Ndx = M_AttrCollection.Count To 1 Step -1
+                Entry = M_AttrCollection.Item(Ndx)
+                m_FtpSession.ChangeAttributes(Entry.ToString.Substring(0, Entry.ToString.IndexOf("|")), Entry.ToString.Substring(Entry.ToString.IndexOf("|") + 1))
+                M_AttrCollection.Remove(Ndx)
             Next
             m_FtpSession.RefreshCurrentDirectory()
         Catch
@@ -1518,7 +1513,7 @@ Partial Public Class CFtpListView
     ''' between. Example: "/pub" and "a.txt" give "/pub/a.txt".
     ''' </summary>
     Private Sub ProcessMOVE()
-        Dim lstitem As ListViewItem, Str As String
+        Dim lstitem As ListViewItem, FolderPath As String
         Dim Args(0) As Object
         Args(0) = m_ILScheduler.Images(8)
         Try
@@ -1543,10 +1538,10 @@ Partial Public Class CFtpListView
                 End If
                 ' A moved folder's old path, with trailing "/", is removed from the remote combo.
                 If lstitem.ImageIndex = 1 Or lstitem.ImageIndex = 2 Then
-                    Str = m_FtpSession.CurrentDirectory
-                    If Not Str.EndsWith("/") Then Str += "/"
-                    Str = Str + lstitem.Text + "/"
-                    m_Parent.CmbRemote.Invoke(New DlgDeleteItemFromRemoteCmb(AddressOf DeleteItemFromRemoteCmb), New Object() {Str})
+                    FolderPath = m_FtpSession.CurrentDirectory
+                    If Not FolderPath.EndsWith("/") Then FolderPath += "/"
+                    FolderPath = FolderPath + lstitem.Text + "/"
+                    m_Parent.CmbRemote.Invoke(New DlgDeleteItemFromRemoteCmb(AddressOf DeleteItemFromRemoteCmb), New Object() {FolderPath})
 
                 End If
             Next
@@ -1588,23 +1583,22 @@ Partial Public Class CFtpListView
     End Sub
 
     ''' <summary>
-    ''' Same queue entry as processTime but without the last two columns and with Tag "-".
+    ''' Same queue entry as ProcessDownloadSelected but without the last two columns and with Tag "-".
     ''' </summary>
     Private Sub ProcessDOWNLOAD()
-        Dim Srcpath As String, LstItem As ListViewItem, ndx As Integer
-        Dim Destpath As String, SearchItem As ListViewItem, arg(0) As Object, Filesize As String
+        Dim LstItem As ListViewItem, ndx As Integer
+        Dim RemotePath As String, SearchItem As ListViewItem, arg(0) As Object, Filesize As String
         Try
 
             For ndx = 0 To SelectedItems.Count - 1
                 SearchItem = SelectedItems(ndx)
                 LstItem = New ListViewItem(m_BookMark)
                 Filesize = SearchItem.SubItems(1).Text
-                Destpath = m_FtpSession.CurrentDirectory
-                If Not Destpath.EndsWith("/") Then Destpath = Destpath + "/"
-                Destpath = Destpath + SearchItem.Text
-                Srcpath = m_LocalPath
-                LstItem.SubItems.Add(Srcpath)
-                LstItem.SubItems.Add(Destpath)
+                RemotePath = m_FtpSession.CurrentDirectory
+                If Not RemotePath.EndsWith("/") Then RemotePath = RemotePath + "/"
+                RemotePath = RemotePath + SearchItem.Text
+                LstItem.SubItems.Add(m_LocalPath)
+                LstItem.SubItems.Add(RemotePath)
                 LstItem.SubItems.Add(Filesize)
 
 
@@ -1747,9 +1741,9 @@ Partial Public Class CFtpListView
         ' Backspace goes to the parent folder.
         If e.KeyCode = Keys.Back Then ChangeDirectory("..")
         If e.KeyCode = Keys.A And e.Modifiers = Keys.Control Then
-            Dim NdxToSelect As ListViewItem
-            For Each NdxToSelect In Items
-                NdxToSelect.Selected = True
+            Dim LstItem As ListViewItem
+            For Each LstItem In Items
+                LstItem.Selected = True
             Next
         End If
         If e.KeyCode = Keys.F2 And SelectedItems.Count > 0 Then
@@ -1766,7 +1760,7 @@ Partial Public Class CFtpListView
             If Not e.Label = Items(e.Item).Text And Not e.Label = "" Then
                 If Not m_isConnected Then
                     CallIdle = False
-                    m_directory = CStr(m_Parent.CmbRemote.Text)
+                    m_directory = m_Parent.CmbRemote.Text
                     ProcessCD()
                     m_directory = ""
                 End If

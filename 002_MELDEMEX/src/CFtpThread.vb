@@ -88,7 +88,7 @@ Partial Public Class CFtpThread
         End Set
     End Property
 
-    Private m_cancellingTranfer As Boolean
+    Private m_CancellingTransfer As Boolean
     Dim is_Numeric As Boolean = False
 
     ''' <summary>
@@ -300,8 +300,7 @@ Partial Public Class CFtpThread
             ' keeps the session connected during its countdown, so the next item for that bookmark
             ' skips the reconnect.
             If m_FtpSession.FtpDetails.Bookmark <> m_ListItem.Text Or Not m_FtpSession.IsConnected Then
-                Dim ftpdtl As New CFtpLibrary2.Common.CFtpDetails(m_ListItem.Text)
-                m_FtpSession.FtpDetails = ftpdtl
+                m_FtpSession.FtpDetails = New CFtpLibrary2.Common.CFtpDetails(m_ListItem.Text)
                 m_ConnectionRetry += 1
                 If m_FtpSession.IsConnected Then
                     m_FtpSession.Disconnect()
@@ -333,8 +332,8 @@ Partial Public Class CFtpThread
                             m_Panel.Invoke(New PanelDelegate(AddressOf setPanelText), pbVal)
                         Catch ex As Exception
                         End Try
-                        Dim str As String
-                        str = m_ListItem.SubItems(1).Text
+                        Dim strLocalPath As String
+                        strLocalPath = m_ListItem.SubItems(1).Text
                         Try
                             m_IsManualDownload = CBool(m_ListItem.SubItems(5).Text)
                         Catch ex As Exception
@@ -342,7 +341,7 @@ Partial Public Class CFtpThread
                         End Try
                         ' Both outcomes set prsuccess, so a folder download makes one pass per
                         ' queue item and a failure only raises the counter.
-                        If m_FtpSession.DownloadFolder(m_ListItem.SubItems(2).Text, str, strTemp, m_IsManualDownload) Then
+                        If m_FtpSession.DownloadFolder(m_ListItem.SubItems(2).Text, strLocalPath, strTemp, m_IsManualDownload) Then
                             prsuccess = True
                             '// Set it to idle whatever happens, is it correct cant find a way to cancel files once you press cancel
                         Else
@@ -382,28 +381,28 @@ Partial Public Class CFtpThread
                         End Try
                         m_TransferStarted = True
                         m_PrevTime = Now
-                        Dim str As String
-                        str = m_ListItem.SubItems(1).Text
+                        Dim strLocalPath As String
+                        strLocalPath = m_ListItem.SubItems(1).Text
                         If is_Numeric Then '// For selected dir so we get it from the root for the file
-                            m_FtpSession.ExplorePath("", str, strTemp)
+                            m_FtpSession.ExplorePath("", strLocalPath, strTemp)
                             If strTemp <> "" Then
-                                str = Path.Combine(str, strTemp)
+                                strLocalPath = Path.Combine(strLocalPath, strTemp)
                                 strTemp = ""
                             End If
                         Else
                             ' A Tag ending in "-" means the local folder is used as is, without
                             ' exploring the remote path.
                             If strTemp.EndsWith("-") = False Then
-                                m_FtpSession.ExplorePath(m_ListItem.SubItems(2).Text, str, strTemp)
+                                m_FtpSession.ExplorePath(m_ListItem.SubItems(2).Text, strLocalPath, strTemp)
                                 If strTemp <> "" Then
-                                    str = Path.Combine(str, strTemp)
+                                    strLocalPath = Path.Combine(strLocalPath, strTemp)
                                     strTemp = ""
                                 End If
-                                str = str.Substring(0, str.Length)
+                                strLocalPath = strLocalPath.Substring(0, strLocalPath.Length)
                             End If
                         End If
                         Dim outputfilename As String
-                        If m_FtpSession.DownloadFile(m_ListItem.SubItems(2).Text, str, CLng(m_ListItem.SubItems(3).Text), outputfilename) Then
+                        If m_FtpSession.DownloadFile(m_ListItem.SubItems(2).Text, strLocalPath, CLng(m_ListItem.SubItems(3).Text), outputfilename) Then
                             ' The remote file is deleted only after DownloadFile reports success.
                             If m_ListItem.ImageIndex = 14 Then
                                 Me.m_FtpSession.DeleteFile(m_ListItem.SubItems(2).Text)
@@ -823,32 +822,32 @@ Partial Public Class CFtpThread
         Dim msg(1) As Object
         Dim vrt(0) As Object
         Select Case e.State
-            Case 1
+            Case CFtpLibrary2.Core.CFtpStateChangedEventArgs.StateConstants.Connecting
                 Try
                     vrt(0) = m_ILScheduler.Images(4)
                     m_Panel.Invoke(New PanelDelegate(AddressOf setPanelImage), vrt)
                 Catch ex As Exception
                 End Try
-            Case 0
-            Case 2
+            Case CFtpLibrary2.Core.CFtpStateChangedEventArgs.StateConstants.Disconnected
+            Case CFtpLibrary2.Core.CFtpStateChangedEventArgs.StateConstants.Connected
                 Try
                     vrt(0) = m_ILScheduler.Images(4)
                     m_Panel.Invoke(New PanelDelegate(AddressOf setPanelImage), vrt)
                 Catch ex As Exception
                 End Try
-            Case 3 ' Connected
+            Case CFtpLibrary2.Core.CFtpStateChangedEventArgs.StateConstants.LoggingIn ' Connected
                 Try
                     vrt(0) = m_ILScheduler.Images(5)
                     m_Panel.Invoke(New PanelDelegate(AddressOf setPanelImage), vrt)
                 Catch ex As Exception
                 End Try
-            Case 4
+            Case CFtpLibrary2.Core.CFtpStateChangedEventArgs.StateConstants.LoggedIn
                 Try
                     vrt(0) = m_ILScheduler.Images(4)
                     m_Panel.Invoke(New PanelDelegate(AddressOf setPanelImage), vrt)
                 Catch ex As Exception
                 End Try
-            Case 5 'set the down/upload
+            Case CFtpLibrary2.Core.CFtpStateChangedEventArgs.StateConstants.IDLE 'set the down/upload
                 ' The speed and the start flag are reset here so a finished transfer no longer
                 ' updates the speed.
                 m_TransferSpeed = 0
@@ -885,15 +884,15 @@ Partial Public Class CFtpThread
 
     Private Sub m_FtpSession_FileTransferProgressEvent(ByVal sender As Object, ByVal e As CFtpLibrary2.Core.CFtpFileTransferProgressEventArgs) Handles m_FtpSession.FileTransferProgressEvent
         Dim pbVal(0) As Object
-        Dim al1 As Double
+        Dim ElapsedSeconds As Double
         If m_TransferStarted Then
             ' DateDiff counts whole seconds, so the first second gives 0 and the division is
             ' skipped.
-            al1 = DateDiff(DateInterval.Second, m_PrevTime, Now)
-            If al1 > 0 Then
+            ElapsedSeconds = DateDiff(DateInterval.Second, m_PrevTime, Now)
+            If ElapsedSeconds > 0 Then
                 ' The speed is in KB/s averaged from the start of the transfer. 2,048,000 bytes
                 ' after 10 seconds gives 200.
-                m_TransferSpeed = e.TotalBytesTransfered / 1024 / al1
+                m_TransferSpeed = e.TotalBytesTransfered / 1024 / ElapsedSeconds
             End If
         End If
         pbVal(0) = e.TransferedPercentage
@@ -999,7 +998,7 @@ Partial Public Class CFtpThread
         Dim Errmsg(1) As Object
         Dim vrt(0) As Object
 
-        m_cancellingTranfer = False
+        m_CancellingTransfer = False
         ' While connected, each error counts as one failed attempt. When disconnected with the
         ' login retries used up, the count jumps to m_MaxAttempts so ProcessItem stops.
         If m_FtpSession.IsConnected Then
@@ -1265,7 +1264,7 @@ Partial Public Class CFtpThread
     ''' </summary>
     Public Sub CancelTransfer(ByVal Requeue As Boolean)
         Dim Item As ListViewItem = m_ListItem
-        m_cancellingTranfer = True
+        m_CancellingTransfer = True
         ' Abort waits on the session, whose events Invoke the panel: it runs off the UI thread. The worker
         ' is ended first, as its unwinding still reads replies on the session that Abort's ABOR would race.
         Dim Worker As Thread = m_Thread

@@ -179,26 +179,26 @@ Partial Public Class MeldeMexListView
     End Sub
 
     Private Sub m_FtpSession_ResponseReceived(ByVal sender As Object, ByVal e As CFtpLibrary2.Core.CFtpResponseEventargs) Handles m_FtpSession.ResponseReceived
-        Dim c As Color
+        Dim ReplyColor As Color
         Dim Response(1) As Object
         ' FTP reply codes of 500 and up are permanent negative replies, shown in a darker colour
         ' than the rest.
         Select Case e.ResponseCode
             Case Is >= 500
-                c = Color.SaddleBrown
+                ReplyColor = Color.SaddleBrown
             Case Else
-                c = Color.Green
+                ReplyColor = Color.Green
         End Select
         Dim Message As String
-        Dim v As Object
+        Dim ReplyLine As Object
         ' Each reply line is prefixed with "< " and the lines are joined with CRLF.
-        For Each v In e.Responses
-            Message += "< " + v + vbCrLf
+        For Each ReplyLine In e.Responses
+            Message += "< " + ReplyLine + vbCrLf
         Next
         ' TrimEnd removes every trailing CR and LF, so the last line loses its separator.
         Message = Message.TrimEnd(vbCrLf.ToCharArray())
         Response(0) = Message
-        Response(1) = c
+        Response(1) = ReplyColor
 
     End Sub
 
@@ -219,17 +219,17 @@ Partial Public Class MeldeMexListView
         ElseIf strCaption = MIRemoteRefreshDirectory.Text Then
             RefreshList()
         ElseIf strCaption = MIRemoteMoveToParentFolder.Text Then
-            Dim s1 As String
-            s1 = m_FtpSession.CurrentDirectory
+            Dim CurrentDir As String
+            CurrentDir = m_FtpSession.CurrentDirectory
             ' The root "/" has no parent and is skipped. Example: "/a/b/" becomes "/a/b", the last
             ' slash is at index 2, and the result is "/a/".
-            If s1.Length > 1 Then
-                If s1.EndsWith("/") Then
-                    s1 = s1.Substring(0, s1.Length - 1)
+            If CurrentDir.Length > 1 Then
+                If CurrentDir.EndsWith("/") Then
+                    CurrentDir = CurrentDir.Substring(0, CurrentDir.Length - 1)
                 End If
-                index = s1.LastIndexOf("/")
-                s1 = s1.Substring(0, index + 1)
-                MoveSelected(s1)
+                index = CurrentDir.LastIndexOf("/")
+                CurrentDir = CurrentDir.Substring(0, index + 1)
+                MoveSelected(CurrentDir)
             End If
         End If
     End Sub
@@ -300,8 +300,7 @@ Partial Public Class MeldeMexListView
             ' The details are rebuilt from the bookmark whenever the bookmark changed or the
             ' session is down. Only then does an attempt count as a login retry.
             If m_FtpSession.FtpDetails.Bookmark <> m_BookMark Or Not (m_FtpSession.IsConnected) Then
-                Dim r As New CFtpDetails(m_BookMark)
-                m_FtpSession.FtpDetails = r
+                m_FtpSession.FtpDetails = New CFtpDetails(m_BookMark)
                 m_ConnectionRetry = m_ConnectionRetry + 1
             End If
             ' Any live session is closed first, so each pass starts from a fresh login.
@@ -350,7 +349,7 @@ Partial Public Class MeldeMexListView
         End Try
         Try
             ' Remove throws when the key is absent, and the catch turns that into a no-op.
-            m_RefreshNeededDirectoriesCollection.Remove(CType(m_FtpSession.CurrentDirectory.ToLower, String))
+            m_RefreshNeededDirectoriesCollection.Remove(m_FtpSession.CurrentDirectory.ToLower)
         Catch ex As Exception
         End Try
         Try
@@ -466,7 +465,7 @@ Partial Public Class MeldeMexListView
                 End Try
                 ' Files are deleted by their displayed name, so this relies on the session being
                 ' in the directory that lists them.
-                m_FtpSession.DeleteFile(CStr(Item.Text))
+                m_FtpSession.DeleteFile(Item.Text)
 NextIt:
             Next
 
@@ -520,11 +519,10 @@ NextIt:
                 ' The old path of a moved directory, with a trailing slash, is taken out of the
                 ' remote combo list.
                 If item.ImageIndex = 1 Or item.ImageIndex = 2 Then
-                    Dim s As String = m_FtpSession.CurrentDirectory
-                    If Not s.EndsWith("/") Then s = s & "/"
-                    Dim a As New DlgDeleteItemFromRemoteCmb(AddressOf DeleteItemFromRemoteCmb)
-                    s = s & item.Text & "/"
-                    m_Parent.CmbRemote.Invoke(a, New Object() {s})
+                    Dim FolderPath As String = m_FtpSession.CurrentDirectory
+                    If Not FolderPath.EndsWith("/") Then FolderPath = FolderPath & "/"
+                    FolderPath = FolderPath & item.Text & "/"
+                    m_Parent.CmbRemote.Invoke(New DlgDeleteItemFromRemoteCmb(AddressOf DeleteItemFromRemoteCmb), New Object() {FolderPath})
                 End If
             Next
             m_FtpSession.RefreshCurrentDirectory()
@@ -537,7 +535,7 @@ NextIt:
     End Sub
     Private Sub ProcessRENAME()
         Try
-            m_FtpSession.RenameFile(CStr(m_OldName), CStr(m_NewName))
+            m_FtpSession.RenameFile(m_OldName, m_NewName)
         Catch
         End Try
         m_State = StateConstants.IDLE
@@ -548,7 +546,7 @@ NextIt:
         ' Connects on this thread first when the session is down, so the directory change below
         ' runs on a live session.
         If Not m_isConnected Then Connect()
-        oStatus(0) = "Host:" & m_FtpSession.FtpDetails.Host & Chr(13) & Chr(10) & "Changing directory to " & CStr(m_NewDirectory) & " ..."
+        oStatus(0) = "Host:" & m_FtpSession.FtpDetails.Host & Chr(13) & Chr(10) & "Changing directory to " & m_NewDirectory & " ..."
         Try
             m_TotalPanel.AutoSize = StatusBarPanelAutoSize.Spring
             m_TotalPanel.Width = 0
@@ -560,7 +558,7 @@ NextIt:
             ' m_directory is set only by callers that reconnect on their own thread. It holds the
             ' combo's path and is applied with False, while m_NewDirectory is applied with True.
             If m_directory = "" Then
-                m_FtpSession.ChangeDirectory(CStr(m_NewDirectory), True)
+                m_FtpSession.ChangeDirectory(m_NewDirectory, True)
             Else
                 m_FtpSession.ChangeDirectory(m_directory, False)
             End If
@@ -796,10 +794,10 @@ NextIt:
     End Sub
 
     Public Sub CreateDirectory()
-        Dim o As New FrmInput
-        o.Text = "Create Directory"
-        o.TxtMessage.Text = "Enter the name of the directory."
-        If o.ShowDialog = DialogResult.OK Then
+        Dim Dlg As New FrmInput
+        Dlg.Text = "Create Directory"
+        Dlg.TxtMessage.Text = "Enter the name of the directory."
+        If Dlg.ShowDialog = DialogResult.OK Then
             If Not m_isConnected Then
                 CallIdle = False
                 m_directory = m_Parent.CmbRemote.Text
@@ -813,7 +811,7 @@ NextIt:
                     If ((m_Thread.ThreadState And System.Threading.ThreadState.WaitSleepJoin) = System.Threading.ThreadState.WaitSleepJoin) Or ((m_Thread.ThreadState And System.Threading.ThreadState.Running) = System.Threading.ThreadState.Running) Then _
                        m_Thread.Abort()
                 End If
-                m_NewDirectory = o.TxtResult.Text
+                m_NewDirectory = Dlg.TxtResult.Text
                 m_State = StateConstants.BUSY
                 m_Thread = New System.Threading.Thread(AddressOf ProcessMKD)
                 m_Thread.IsBackground = True
