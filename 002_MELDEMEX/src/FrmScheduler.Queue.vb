@@ -11,14 +11,14 @@ Partial Public Class FrmScheduler
 
     ''' <summary>
     ''' Queue row types: each value is the row's ImageIndex, which CFtpThread.ProcessItem dispatches on.
-    ''' LOCALMOVE(FILE) are the task dialog's uploads and UPLOAD its "Download new using snapshot".
+    ''' UPLOAD(FILE) are the task dialog's uploads and SNAPSHOTDOWNLOAD its "Download new using snapshot".
     ''' </summary>
     Private Enum TransferType
         DOWNLOAD = 0
-        LOCALMOVE = 1
+        UPLOAD = 1
         DOWNLOADFILE = 2
-        LOCALMOVEFILE = 3
-        UPLOAD = 12
+        UPLOADFILE = 3
+        SNAPSHOTDOWNLOAD = 12
     End Enum
 
     ''' <summary>
@@ -29,7 +29,7 @@ Partial Public Class FrmScheduler
         Dim Item As New ListViewItem(Site)
         Item.SubItems.Add(LocalPath)
         Item.SubItems.Add(RemotePath)
-        Item.SubItems.Add(CStr(IIf(Type = TransferType.UPLOAD, Interval, TimeOrSize)))
+        Item.SubItems.Add(CStr(IIf(Type = TransferType.SNAPSHOTDOWNLOAD, Interval, TimeOrSize)))
         Item.SubItems.Add("0")
         Item.SubItems.Add(CStr(IsManual))
         Item.ImageIndex = Type

@@ -564,9 +564,9 @@ Partial Public Class FrmScheduler
               Destination = .ActionSettings.LocalName
 
               If .ActionSettings.IsLocalFolder = True Then
-                type = CType(TransferType.LOCALMOVE, Integer)
+                type = CType(TransferType.UPLOAD, Integer)
               Else
-                type = CType(TransferType.LOCALMOVEFILE, Integer)
+                type = CType(TransferType.UPLOADFILE, Integer)
               End If
 
             Case 1
@@ -584,7 +584,7 @@ Partial Public Class FrmScheduler
 
 
               CheckFolderFormat(Source)
-              type = CType(TransferType.UPLOAD, Integer)
+              type = CType(TransferType.SNAPSHOTDOWNLOAD, Integer)
 
           End Select
           ' tempTime stays 0 on this path. Status is updated and the queue thread woken only when
