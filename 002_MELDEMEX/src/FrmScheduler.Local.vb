@@ -10,7 +10,7 @@ Partial Public Class FrmScheduler
 
     Private Sub MILocalUpload_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MILocalUpload.Click
 
-        Dim startTime As String
+        Dim LocalPath As String
         Dim Item As ListViewItem
         Dim CurrentDir As String
 
@@ -36,10 +36,10 @@ Partial Public Class FrmScheduler
 
                 CurrentDir = LvRemote.GetCurrentDirectory()
 
-                startTime = CStr(LvLocal.Tag)
+                LocalPath = CStr(LvLocal.Tag)
 
-                If Not startTime.EndsWith("\") Then startTime = startTime & "\"
-                startTime = startTime & SelItem.Text
+                If Not LocalPath.EndsWith("\") Then LocalPath = LocalPath & "\"
+                LocalPath = LocalPath & SelItem.Text
                 Size = SelItem.SubItems(1).Text
 
                 ' Files queue with image 3 and folders with image 1.
@@ -48,7 +48,7 @@ Partial Public Class FrmScheduler
                 Else
                     Item.ImageIndex = 1
                 End If
-                Item.SubItems.Add(startTime)
+                Item.SubItems.Add(LocalPath)
 
                 Item.SubItems.Add(CurrentDir)
                 Item.SubItems.Add(Size)
