@@ -44,9 +44,9 @@ Partial Public Class FrmScheduler
 
                 ' Files queue with image 3 and folders with image 1.
                 If SelItem.ImageIndex > 1 Then
-                    Item.ImageIndex = 3
+                    Item.ImageIndex = TransferType.UPLOADFILE
                 Else
-                    Item.ImageIndex = 1
+                    Item.ImageIndex = TransferType.UPLOAD
                 End If
                 Item.SubItems.Add(LocalPath)
 
