@@ -425,8 +425,8 @@ Partial Public Class FrmScheduler
     Private Function SearchNode(ByVal Item As ListViewItem, ByVal LvSearch As System.Windows.Forms.ListView) As Boolean
         SearchNode = False
         Dim TItem As ListViewItem
-        Dim ItemDate As Long
-        Dim TDate As Long
+        Dim ItemSize As Long
+        Dim TItemSize As Long
 
         For Each TItem In LvSearch.Items
 
@@ -443,9 +443,9 @@ Partial Public Class FrmScheduler
                 ' still gets selected.
                 If IsNumeric(TItem.SubItems(1).Text) And IsNumeric(Item.SubItems(1).Text) Then
                     Try
-                        ItemDate = CLng(Item.SubItems(1).Text)
-                        TDate = CLng(TItem.SubItems(1).Text)
-                        If ItemDate >= TDate Then
+                        ItemSize = CLng(Item.SubItems(1).Text)
+                        TItemSize = CLng(TItem.SubItems(1).Text)
+                        If ItemSize >= TItemSize Then
                             SearchNode = True
                         End If
                     Catch ex As Exception
