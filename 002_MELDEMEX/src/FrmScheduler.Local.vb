@@ -614,12 +614,10 @@ Partial Public Class FrmScheduler
             ' Scheduling stops while the dialog is open. InitSchedule restarts it once the dialog
             ' is closed, or after an error.
             StopSchedule()
-            Dim x As FrmTaskSettings
-            x = frm
 
             Dim err As Exception
 
-            x.Text = x.Text & " " & "[New Task]"
+            frm.Text = frm.Text & " " & "[New Task]"
             GetValueToDialog(Task, frm)
 
 
