@@ -608,7 +608,6 @@ Partial Public Class FrmScheduler
             Dim Task As New CTasksettings
             Dim outLocol As String
             Dim outRemote As String
-            Dim NextRunTime As String
             Dim frm As New FrmTaskSettings
             Dim strbookmark As String
             ' Scheduling stops while the dialog is open. InitSchedule restarts it once the dialog
@@ -680,8 +679,7 @@ Partial Public Class FrmScheduler
 
             ' The next run time is set before the task is stored. The task is then shown, the
             ' schedule restarted and the collection saved, in that order.
-            NextRunTime = CalculateNextRuntime(Task)
-            Task.NextRunTime = NextRunTime
+            Task.NextRunTime = CalculateNextRuntime(Task)
             m_TaskCollection.Add(Task)
             AddItemToListview(Task)
             InitSchedule()

@@ -297,14 +297,12 @@ Partial Public Class FrmScheduler
     End Sub
     Private Sub AddNewTask()
         Dim mobj As New CTasksettings
-        Dim DlgNextRunTime As String
         Dim mDlg As New FrmTaskSettings
         mDlg.Text &= " [New Task]"
         GetValueToDialog(mobj, mDlg)
         If mDlg.ShowDialog(Me) = Windows.Forms.DialogResult.Cancel Then Exit Sub
         GetValueFromDialog(mobj, mDlg)
-        DlgNextRunTime = CalculateNextRuntime(mobj)
-        mobj.NextRunTime = DlgNextRunTime
+        mobj.NextRunTime = CalculateNextRuntime(mobj)
         m_TaskCollection.Add(mobj)
         AddItemToListview(mobj)
         If mobj.TaskSettings.Enabled Then
@@ -319,14 +317,12 @@ Partial Public Class FrmScheduler
     Private Sub EditTask(ByVal DD As Integer)
         Dim mObj As CTasksettings = m_TaskCollection.Item(DD + 1)
         Dim mDlg As New FrmTaskSettings
-        Dim DlgNextRunTime As String
         GetValueToDialog(mObj, mDlg)
         mDlg.Text &= " [Edit Task]"
         If mDlg.ShowDialog(Me) = Windows.Forms.DialogResult.Cancel Then Exit Sub
         GetValueFromDialog(mObj, mDlg)
         mObj.LastRunTime = ""
-        DlgNextRunTime = CalculateNextRuntime(mObj)
-        mObj.NextRunTime = DlgNextRunTime
+        mObj.NextRunTime = CalculateNextRuntime(mObj)
         If mObj.TaskSettings.Enabled Then
             TBBDisableAll.Enabled = True
         Else
