@@ -314,8 +314,8 @@ Partial Public Class FrmScheduler
     End Sub
 
 
-    Private Sub EditTask(ByVal DD As Integer)
-        Dim mObj As CTasksettings = m_TaskCollection.Item(DD + 1)
+    Private Sub EditTask(ByVal Index As Integer)
+        Dim mObj As CTasksettings = m_TaskCollection.Item(Index + 1)
         Dim mDlg As New FrmTaskSettings
         GetValueToDialog(mObj, mDlg)
         mDlg.Text &= " [Edit Task]"
@@ -328,7 +328,7 @@ Partial Public Class FrmScheduler
         Else
             TBBEnableAll.Enabled = True
         End If
-        UpdateListItem(DD, mObj)
+        UpdateListItem(Index, mObj)
         SaveToFile(Nothing)
     End Sub
 
