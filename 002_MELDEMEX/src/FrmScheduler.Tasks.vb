@@ -45,9 +45,7 @@ Partial Public Class FrmScheduler
             UPPath = Path.Combine(Path.GetTempPath, "FtpMaxAttempts.dat")
             If File.Exists(UPPath) Then
                 Dim READFile As FileStream
-                Dim READArray() As Byte
                 READFile = New FileStream(UPPath, FileMode.Open, FileAccess.Read)
-                ReDim READArray(255)
                 Dim Attempts As Integer = READFile.ReadByte
                 READFile.Close()
                 ' An empty file (-1) keeps the default.
