@@ -233,10 +233,10 @@ Partial Public Class FrmScheduler
     End Sub
 
     Private Sub MIContents_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MIContents.Click
-        Const loc2 As String = "ZALVETIA FTP Help.chm"
+        Const HelpFileName As String = "ZALVETIA FTP Help.chm"
         Dim helpFile As String
         ' The help file is looked up in the folder of the running assembly.
-        helpFile = IO.Path.Combine(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location), loc2)
+        helpFile = IO.Path.Combine(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location), HelpFileName)
         If File.Exists(helpFile) = False Then
             MessageBox.Show("Help file does not exist. Contact Bluefield Labs for the help file.", "ZALVETIA FTP Help", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Else
