@@ -267,13 +267,13 @@ Partial Public Class FrmScheduler
     End Sub
 
     Public Sub SetSelectedString(ByVal lv As ListView, ByVal selectedPanel As StatusBarPanel, ByVal Totalpanel As StatusBarPanel)
-        Dim FileCount, dirCount As Long
+        Dim FolderCount, FileCount As Long
         Dim li As ListViewItem
         Dim Selected As ListView.SelectedListViewItemCollection
         Dim Size As Double
 
+        FolderCount = 0
         FileCount = 0
-        dirCount = 0
         Selected = lv.SelectedItems
         For Each li In Selected
             ' Image index 1 is the folder icon used for new directories, so items above 1
@@ -281,18 +281,18 @@ Partial Public Class FrmScheduler
             ' files of 100 and 250 bytes plus one folder give "Selected: 1 Folder(s) and 2
             ' File(s) with 350 bytes".
             If (li.ImageIndex > 1) Then
-                dirCount = dirCount + 1
+                FileCount = FileCount + 1
                 ' The size column text is converted to Double implicitly, so the size subitem
                 ' must hold plain digits or the loop throws.
                 Size = Size + li.SubItems(1).Text
 
             Else
-                FileCount = FileCount + 1
+                FolderCount = FolderCount + 1
             End If
         Next
 
 
-        selectedPanel.Text = "Selected: " & FileCount & " Folder(s) and " & dirCount & " File(s) with " & Size & " bytes"
+        selectedPanel.Text = "Selected: " & FolderCount & " Folder(s) and " & FileCount & " File(s) with " & Size & " bytes"
 
         ' Only one of the two panels is visible at a time: the one in use springs to fill the
         ' bar and the other is collapsed to width 0.
