@@ -354,10 +354,8 @@ Partial Public Class FrmScheduler
 
     Private Sub ListViewItemDragOver(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles LvRemote.DragOver, LvLocal.DragOver, LVQueue.DragOver
 
-        Dim li As ListView
         Dim ht As ListViewItem
         Dim dragdata As CDragDropData
-        li = CType(sender, ListView)
 
         ' DoDragDrop with a plain object stores it under its type's full name, so this format
         ' string must match the namespace and class of CDragDropData. Drags from other sources
@@ -435,9 +433,7 @@ Partial Public Class FrmScheduler
 
     Private Sub ListViewDragEnter(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles LvRemote.DragEnter, LvLocal.DragEnter, LVQueue.DragEnter
 
-        Dim li As ListView
         Dim ht As ListViewItem
-        li = CType(sender, ListView)
 
         If e.Data.GetDataPresent("MELDEMEX.CDragDropData", False) Then
             Dim dragdata As CDragDropData
