@@ -250,7 +250,7 @@ Partial Public Class FrmScheduler
         ShellExecute(0, "open", "http://www.bluefield-labs.example/support.php", "", "", 1)
     End Sub
 
-    Private Sub MIAbout_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MIAbout.Click
+    Private Sub MIAbout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MIAbout.Click
 
         Dim aboutForm As About
         aboutForm = New About()
