@@ -26,21 +26,21 @@ Partial Public Class FrmScheduler
 
 
         'dim a reference to a new custom drag drop object
-        Dim Blah As CDragDropData
+        Dim DragData As CDragDropData
 
         'check to see if our drag drop object in the data matches
         If e.Data.GetDataPresent("MELDEMEX.CDragDropData", False) Then
             'assign our data to the empty object
-            Blah = e.Data.GetData("MELDEMEX.CDragDropData")
+            DragData = e.Data.GetData("MELDEMEX.CDragDropData")
             'is the listview the data is coming from the local
             'left or  remote right listview
-            If (Blah.ListviewName = LvLocal.Name Or _
-            Blah.ListviewName = LvRemote.Name) And _
+            If (DragData.ListviewName = LvLocal.Name Or _
+            DragData.ListviewName = LvRemote.Name) And _
             (sender.Name = LvLocal.Name Or sender.Name = LvRemote.Name) Then
                 'is the listview droping it on a different
                 'listview from its self if so then upload
                 'or download
-                If Not (Blah.ListviewName = sender.Name) Then
+                If Not (DragData.ListviewName = sender.Name) Then
                     'are we downloading
                     Select Case sender.Name
                         ' Dropping remote items on the local list downloads them.
@@ -53,7 +53,7 @@ Partial Public Class FrmScheduler
                             Me.MILocalUpload.PerformClick()
                     End Select
                 Else
-                    Select Case Blah.ListviewName
+                    Select Case DragData.ListviewName
                         Case LvLocal.Name
                             'call normal move sub
                             If dlLocalQueue Is Nothing Then Exit Sub
@@ -65,7 +65,7 @@ Partial Public Class FrmScheduler
                             Me.MoveRemoteSelected(dlLocalQueue.Tag)
                     End Select
                 End If
-            ElseIf Blah.ListviewName = LVQueue.Name And _
+            ElseIf DragData.ListviewName = LVQueue.Name And _
             sender.Name = LVQueue.Name Then
                 'move items in listview
                 Try
