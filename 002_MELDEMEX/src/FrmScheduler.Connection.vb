@@ -19,10 +19,10 @@ Partial Public Class FrmScheduler
         Dim ItemList As ListView = sender
         ' Drag coordinates are in screen space and must be converted to the target list's client
         ' space before hit-testing.
-        Dim LV As Point = sender.PointToClient(New Point(e.X, e.Y))
+        Dim Pos As Point = sender.PointToClient(New Point(e.X, e.Y))
         ' GetItemAt returns Nothing when the drop lands on empty space. Each branch that needs a
         ' target exits in that case.
-        Dim dlLocalQueue As ListViewItem = sender.GetItemAt(LV.X, LV.Y)
+        Dim DropItem As ListViewItem = sender.GetItemAt(Pos.X, Pos.Y)
 
 
         'dim a reference to a new custom drag drop object
@@ -56,13 +56,13 @@ Partial Public Class FrmScheduler
                     Select Case DragData.ListviewName
                         Case LvLocal.Name
                             'call normal move sub
-                            If dlLocalQueue Is Nothing Then Exit Sub
+                            If DropItem Is Nothing Then Exit Sub
                             ' Dropping within the same list moves the selection into the item
                             ' under the cursor, passing that item's Tag.
-                            Me.MoveSelected(dlLocalQueue.Tag)
+                            Me.MoveSelected(DropItem.Tag)
                         Case LvRemote.Name
-                            If dlLocalQueue Is Nothing Then Exit Sub
-                            Me.MoveRemoteSelected(dlLocalQueue.Tag)
+                            If DropItem Is Nothing Then Exit Sub
+                            Me.MoveRemoteSelected(DropItem.Tag)
                     End Select
                 End If
             ElseIf DragData.ListviewName = LVQueue.Name And _
@@ -70,13 +70,13 @@ Partial Public Class FrmScheduler
                 'move items in listview
                 Try
                     ' A drop onto one of the dragged items moves nothing.
-                    If dlLocalQueue Is Nothing OrElse dlLocalQueue.Selected Then Exit Sub
+                    If DropItem Is Nothing OrElse DropItem.Selected Then Exit Sub
                     Dim item As ListViewItem
                     ' Each selected item is taken out and reinserted at the drop target's current
                     ' index, so the dragged items end up placed around the target.
                     For Each item In LVQueue.SelectedItems
                         LVQueue.Items.RemoveAt(item.Index)
-                        LVQueue.Items.Insert(dlLocalQueue.Index, item)
+                        LVQueue.Items.Insert(DropItem.Index, item)
                     Next
 
                 Catch ex As Exception
@@ -84,10 +84,10 @@ Partial Public Class FrmScheduler
             End If
         End If
         'select the dragdrop directory
-        If Not dlLocalQueue Is Nothing And Not sender.name = LVQueue.Name Then
+        If Not DropItem Is Nothing And Not sender.name = LVQueue.Name Then
             ' Highlights the drop target in the local and remote lists only. In the queue, the
             ' selection must stay on the moved items.
-            dlLocalQueue.Selected = True
+            DropItem.Selected = True
         End If
     End Sub
 
