@@ -16,7 +16,6 @@ Partial Public Class FrmScheduler
         'you can ignore this once error.that occurs due to the use
         'of latebinding is because the next two lines can be empty
         '.i already catch it.
-        Dim ItemList As ListView = sender
         ' Drag coordinates are in screen space and must be converted to the target list's client
         ' space before hit-testing.
         Dim Pos As Point = sender.PointToClient(New Point(e.X, e.Y))
