@@ -311,7 +311,7 @@ Partial Public Class FrmScheduler
     Private Sub TxtPort_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TxtAddress.KeyPress, TxtUsername.KeyPress, TxtPassword.KeyPress, TxtPort.KeyPress
 
         Dim Qc As String = ""
-        Dim Temp As String
+        Dim EncryptedPassword As String
 
         'limit entry in port field to numbers only
         If sender Is TxtPort Then
@@ -356,10 +356,10 @@ Partial Public Class FrmScheduler
                 SaveSetting("CFTP", Qc, "PORT", TxtPort.Text)
                 SaveSetting("CFTP", Qc, "USERNAME", TxtUsername.Text)
 
-                ' Only the value returned in Temp is stored as PASSWORD, never the typed text.
-                Call CFtpLibrary2.Common.CCryptography.Encrypt(TxtPassword.Text, Temp)
+                ' Only the value returned in EncryptedPassword is stored as PASSWORD, never the typed text.
+                Call CFtpLibrary2.Common.CCryptography.Encrypt(TxtPassword.Text, EncryptedPassword)
 
-                SaveSetting("CFTP", Qc, "PASSWORD", Temp)
+                SaveSetting("CFTP", Qc, "PASSWORD", EncryptedPassword)
 
                 SaveSetting("CFTP", Qc, "STARTUP", "")
 
