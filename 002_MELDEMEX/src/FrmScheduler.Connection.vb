@@ -250,8 +250,8 @@ Partial Public Class FrmScheduler
         Select Case OpenSchdulesFileDialog.ShowDialog
             'if they pressed ok
             Case Windows.Forms.DialogResult.OK
-                Dim TempFile As String
-                TempFile = OpenSchdulesFileDialog.FileName
+                Dim ScheduleFile As String
+                ScheduleFile = OpenSchdulesFileDialog.FileName
                 If LVScheduler.Items.Count > 0 Then
                     ' The default button is No, so pressing Enter keeps the current schedule and
                     ' calls LoadItems with True.
@@ -264,17 +264,17 @@ Partial Public Class FrmScheduler
                         StopSchedule()
 
                         'load the new items
-                        LoadItems(TempFile, False)
+                        LoadItems(ScheduleFile, False)
 
                         'start the new schedule
                         InitSchedule()
                     Else
                         'just copy the items to current list view
-                        LoadItems(TempFile, True)
+                        LoadItems(ScheduleFile, True)
                     End If
                 Else
                     'copy the new items to current list view
-                    LoadItems(TempFile, False)
+                    LoadItems(ScheduleFile, False)
                 End If
 
                 'save all items to file
