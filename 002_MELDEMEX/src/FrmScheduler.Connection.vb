@@ -290,9 +290,8 @@ Partial Public Class FrmScheduler
             'if user pressed ok
             Case Windows.Forms.DialogResult.OK
                 'save the items to the file
-                Dim tempFile As Object = SaveScheduleFileDialog.FileName
                 ' Export passes the chosen path, while import passes Nothing.
-                SaveToFile(tempFile)
+                SaveToFile(SaveScheduleFileDialog.FileName)
         End Select
 
     End Sub
