@@ -218,7 +218,6 @@ Partial Public Class FrmScheduler
         If Not LblLocalTop.Text = CmbLocal.Text Then
             If Not CmbLocal.Items.IndexOf(LblLocalTop.Text) = -1 Then
                 Dim a As Integer
-                Dim b As Integer
                 ' Entries up to index DriveCount are never removed here. If the path is found
                 ' after that, everything below it is trimmed. For example, with DriveCount 3,
                 ' seven items and the path at index 5, only index 6 is removed. If it is found at
