@@ -524,7 +524,7 @@ Partial Public Class FrmScheduler
     End Try
 
     With CType(m_TaskCollection.Item(Index), CTasksettings)
-      Dim site As String = CType(.TaskSettings.Site, String)
+      Dim site As String = .TaskSettings.Site
 
       If Not .ActionSettings.UseTMLog Then
         Dim opt As Integer
@@ -624,9 +624,9 @@ Partial Public Class FrmScheduler
           ' equals "" in Visual Basic.
           Do Until l_sLogLine = ""
             type = Convert.ToInt32(l_sLogLine.Split("|"c)(0))
-            site = CStr(l_sLogLine.Split("|"c)(1))
-            Destination = CStr(l_sLogLine.Split("|"c)(2))
-            Source = CStr(l_sLogLine.Split("|"c)(3))
+            site = l_sLogLine.Split("|"c)(1)
+            Destination = l_sLogLine.Split("|"c)(2)
+            Source = l_sLogLine.Split("|"c)(3)
 
             ' Type 2 is queued as type 14, and its destination folder is created first.
             If type = 2 Then
