@@ -171,8 +171,7 @@ Partial Public Class FrmScheduler
       ' Tasks are written one after another in collection order, so a reader must deserialize the
       ' same number of objects in the same order.
       For i As Integer = 1 To m_TaskCollection.Count
-        Dim temp As Object = m_TaskCollection(i)
-        BinForm.Serialize(L_oFS, temp)
+        BinForm.Serialize(L_oFS, m_TaskCollection(i))
       Next
     Catch ex As Exception
       MsgBox(ex.Message, MsgBoxStyle.Critical)
