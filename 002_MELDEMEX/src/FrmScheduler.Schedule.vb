@@ -13,7 +13,7 @@ Partial Public Class FrmScheduler
 
   Private Sub GetValueToDialog(ByRef Obj As CTasksettings, ByRef Dlg As FrmTaskSettings)
     Dim IOpt As Integer
-    Dim DoStr As String
+    Dim TimeUnitText As String
     With Obj
       Dlg.TxtSite.Text = .TaskSettings.Site
       Dlg.CBEnable.Checked = .TaskSettings.Enabled
@@ -104,11 +104,11 @@ Partial Public Class FrmScheduler
           ' Age column: Timeunit 0 shows minutes and 1 shows hours, for example "30 Minutes".
           If .ActionSettings.RemotePathProperties(IOpt).RemoteProperties.Filecreatedtime = True Then
             If .ActionSettings.RemotePathProperties(IOpt).RemoteProperties.Timeunit = 0 Then
-              DoStr = " Minutes"
+              TimeUnitText = " Minutes"
             ElseIf .ActionSettings.RemotePathProperties(IOpt).RemoteProperties.Timeunit = 1 Then
-              DoStr = " Hours"
+              TimeUnitText = " Hours"
             End If
-            LvitemRemotes.SubItems.Add(.ActionSettings.RemotePathProperties(IOpt).RemoteProperties.Time.ToString & DoStr)
+            LvitemRemotes.SubItems.Add(.ActionSettings.RemotePathProperties(IOpt).RemoteProperties.Time.ToString & TimeUnitText)
           Else
             LvitemRemotes.SubItems.Add("")
           End If
