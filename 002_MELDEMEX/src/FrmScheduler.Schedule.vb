@@ -341,8 +341,8 @@ Partial Public Class FrmScheduler
               ' 3rd with WeekNumber 4 gives the 31st in a 31-day month and the 24th otherwise.
               For DayCount = 1 To Obj.MonthlyProperties.WeekNumber
                 'Check if addition of a week takes LastRunTime to next month.
-                Dim IsNextMonth As Date = DateAdd(DateInterval.Day, 7, LastRunTime)
-                If IsNextMonth.Month = LastRunTime.Month Then
+                Dim WeekLater As Date = DateAdd(DateInterval.Day, 7, LastRunTime)
+                If WeekLater.Month = LastRunTime.Month Then
                   LastRunTime = DateAdd(DateInterval.Day, 7, LastRunTime)
                 End If
               Next
