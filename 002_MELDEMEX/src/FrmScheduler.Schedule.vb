@@ -424,15 +424,15 @@ Partial Public Class FrmScheduler
     Dim LviScheduleItem As ListViewItem
     Dim DoTime As Date
     Dim iTimeDiff As Integer
-    Dim DoInt As Integer = 0
+    Dim RowIndex As Integer = 0
     Dim LastTime As Date
     Dim SleepTime As Integer = 0
     ' LastTime holds the earliest upcoming run. It starts two days ahead, which caps a single
     ' sleep at 172800 s, or 172800000 ms, within Integer range.
     LastTime = Now.AddDays(2) 'Schedule time to be checked 2 days from current time.
     While (True)
-      If DoInt > LVScheduler.Items.Count - 1 Then
-        DoInt = 0
+      If RowIndex > LVScheduler.Items.Count - 1 Then
+        RowIndex = 0
         ' After a full pass over the rows, sleep until the earliest run. WakeUpSchedule ends the
         ' sleep early and starts a new pass.
         iTimeDiff = DateDiff(DateInterval.Second, Now, LastTime)
@@ -447,26 +447,26 @@ Partial Public Class FrmScheduler
       Else
         ' The rows and tasks are read and written on the form's thread, where the user adds and deletes them.
         Me.Invoke(New MethodInvoker(Sub()
-          If DoInt > LVScheduler.Items.Count - 1 Then Exit Sub ' a row deleted since the check above
-          LviScheduleItem = LVScheduler.Items(DoInt)
+          If RowIndex > LVScheduler.Items.Count - 1 Then Exit Sub ' a row deleted since the check above
+          LviScheduleItem = LVScheduler.Items(RowIndex)
           ' Rows showing "-" and disabled tasks are skipped.
           If LviScheduleItem.SubItems(7).Text <> "-" And _
-              (CType(m_TaskCollection.Item(DoInt + 1), CTasksettings).TaskSettings.Enabled = True) Then
+              (CType(m_TaskCollection.Item(RowIndex + 1), CTasksettings).TaskSettings.Enabled = True) Then
 
             DoTime = Date.Parse(LviScheduleItem.SubItems(7).Text)
             If DoTime <= Now() Then
               Dim param(0) As Object
               'Add to queue.
-              param(0) = DoInt + 1
+              param(0) = RowIndex + 1
               ' Invoke runs ProcessItem on the form's thread and waits for it. The argument is the
               ' 1-based collection index.
               LVQueue.Invoke(New AddToQueueDelegate(AddressOf ProcessItem), param)
               LviScheduleItem.SubItems(6).Text = Now().ToString("MMM-dd-yyyy hh:mm:ss tt")
               ' LastRunTime must be stored before the next run is calculated, because the
               ' calculation starts from it.
-              CType(m_TaskCollection.Item(DoInt + 1), CTasksettings).LastRunTime = LviScheduleItem.SubItems(6).Text
-              LviScheduleItem.SubItems(7).Text = Me.CalculateNextRuntime(CType(m_TaskCollection.Item(DoInt + 1), CTasksettings))
-              CType(m_TaskCollection.Item(DoInt + 1), CTasksettings).NextRunTime = LviScheduleItem.SubItems(7).Text
+              CType(m_TaskCollection.Item(RowIndex + 1), CTasksettings).LastRunTime = LviScheduleItem.SubItems(6).Text
+              LviScheduleItem.SubItems(7).Text = Me.CalculateNextRuntime(CType(m_TaskCollection.Item(RowIndex + 1), CTasksettings))
+              CType(m_TaskCollection.Item(RowIndex + 1), CTasksettings).NextRunTime = LviScheduleItem.SubItems(7).Text
               If LviScheduleItem.SubItems(7).Text = "-" Then
                 ' A task with no further run is given a time two days ahead so it does not pull
                 ' LastTime earlier.
@@ -479,7 +479,7 @@ Partial Public Class FrmScheduler
               ' All tasks are saved after each run so the last and next times persist.
               Me.Invoke(New SaveToFileDelegate(AddressOf SaveToFile), args)
               ' A task marked for deletion is removed only once it has no further run.
-              If CType(m_TaskCollection.Item(DoInt + 1), CTasksettings).TaskSettings.Delete = True And LviScheduleItem.SubItems(7).Text = "-" Then
+              If CType(m_TaskCollection.Item(RowIndex + 1), CTasksettings).TaskSettings.Delete = True And LviScheduleItem.SubItems(7).Text = "-" Then
                 Me.Invoke(New DeleteScheduleDelegate(AddressOf Me.DeleteItem), New Object() {LviScheduleItem})
               End If
             End If
@@ -487,7 +487,7 @@ Partial Public Class FrmScheduler
 
           End If
         End Sub))
-        DoInt += 1
+        RowIndex += 1
       End If
     End While
 
