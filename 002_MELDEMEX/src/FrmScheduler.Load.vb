@@ -59,17 +59,17 @@ Partial Public Class FrmScheduler
     ''' </summary>
     Private Sub OurPing()
         Dim Host As String = GetSetting("CFTP", "PINGHOST", "VALUE", "localhost")
-        p.StartInfo = New ProcessStartInfo("ping", IIf(Environment.OSVersion.Platform = PlatformID.Unix, "-c 1 ", "-n 1 ") & Host)
-        p.StartInfo.UseShellExecute = False
-        p.StartInfo.CreateNoWindow = True
-        p.StartInfo.RedirectStandardOutput = True
+        PingProcess.StartInfo = New ProcessStartInfo("ping", IIf(Environment.OSVersion.Platform = PlatformID.Unix, "-c 1 ", "-n 1 ") & Host)
+        PingProcess.StartInfo.UseShellExecute = False
+        PingProcess.StartInfo.CreateNoWindow = True
+        PingProcess.StartInfo.RedirectStandardOutput = True
         Do
             Try
-                p.Start()
-                p.StandardOutput.ReadToEnd()
-                p.WaitForExit()
+                PingProcess.Start()
+                PingProcess.StandardOutput.ReadToEnd()
+                PingProcess.WaitForExit()
                 isPingWorking = True
-                Connected = (p.ExitCode = 0)
+                Connected = (PingProcess.ExitCode = 0)
             Catch ex As Exception
                 isPingWorking = False
                 Connected = False

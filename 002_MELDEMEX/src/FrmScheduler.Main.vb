@@ -31,7 +31,7 @@ Partial Public Class FrmScheduler
 	''' running the ping again needs a new Thread.
 	''' </summary>
 	Private Internet As New Thread(AddressOf OurPing)
-	Private p As New Process
+	Private PingProcess As New Process
 	Private isPingWorking As Boolean = False
 
 	''' <summary>
