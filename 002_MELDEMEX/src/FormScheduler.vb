@@ -26,7 +26,7 @@ Public Class FormScheduler
 
         LvRemote.Connect(m_Site)
     End Sub
-    Private Sub FrmScheduler_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub FormScheduler_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Init()
         If SelectFile Then
             BtnOk.Enabled = False
@@ -246,7 +246,7 @@ Public Class FormScheduler
     End Sub
 
 
-    Private Sub FrmScheduler_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+    Private Sub FormScheduler_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         ' A result of No means the cancel handler already disconnected, so it is turned into
         ' Cancel and the disconnect prompt is not shown again.
         If Me.DialogResult = DialogResult.No Then Me.DialogResult = DialogResult.Cancel : Exit Sub 'just get out
