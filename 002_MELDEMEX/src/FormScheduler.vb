@@ -124,7 +124,6 @@ Public Class FormScheduler
     End Sub
     Private Sub ListViewItemDragOver(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles LvRemote.DragOver
         Dim mydragdrop As CDragDropData
-        Dim lv As ListView = CType(sender, ListView)
 
         Dim destItemList As ListViewItem
         Dim pt As Point
@@ -169,7 +168,6 @@ Public Class FormScheduler
     End Sub
     Private Sub ListViewDragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles LvRemote.DragEnter
         Dim MyDragDrop As CDragDropData
-        Dim lv As ListView = CType(sender, ListView)
 
         If e.Data.GetDataPresent("MELDEMEX_Messenger.CDragDropData", False) Then
             MyDragDrop = CType(e.Data.GetData("MELDEMEX_Messenger.CDragDropData"), CDragDropData)
@@ -187,7 +185,6 @@ Public Class FormScheduler
     End Sub
     Private Sub ListViewDragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles LvRemote.DragDrop
         Dim MyDragDrop As CDragDropData
-        Dim lv As ListView = CType(sender, ListView)
         Dim destItemList As ListViewItem
 
         Dim pt As Point = sender.PointToClient(New Point(e.X, e.Y))
