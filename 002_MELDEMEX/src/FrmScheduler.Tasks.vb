@@ -182,11 +182,11 @@ Partial Public Class FrmScheduler
         End Try
     End Sub
 
-    Private Sub AddItemToListview(ByVal x As CTasksettings)
-        Dim myitem As New ListViewItem(x.TaskSettings.Site)
+    Private Sub AddItemToListview(ByVal Task As CTasksettings)
+        Dim myitem As New ListViewItem(Task.TaskSettings.Site)
         Dim mtype As String = Nothing
-        If x.ActionSettings.UseTMLog = False Then
-            Select Case x.ActionSettings.ActionType.ToString
+        If Task.ActionSettings.UseTMLog = False Then
+            Select Case Task.ActionSettings.ActionType.ToString
                 Case CType(0, String) : mtype = "Download"
                 Case CType(1, String) : mtype = "Download using snapshot"
                 Case CType(2, String) : mtype = "Upload"
@@ -194,13 +194,13 @@ Partial Public Class FrmScheduler
         Else
             mtype = "Upload using Log"
         End If
-        If x.ActionSettings.UseTMLog = False Then
-            If x.ActionSettings.RemotePathProperties.Length > 1 Then
+        If Task.ActionSettings.UseTMLog = False Then
+            If Task.ActionSettings.RemotePathProperties.Length > 1 Then
                 myitem.SubItems.Add("Multiple")
-            ElseIf x.ActionSettings.RemotePathProperties(0).RemoteProperties.choose = 2 Then
-                myitem.SubItems.Add(x.ActionSettings.RemotePathProperties(0).RemoteProperties.foldername)
-            ElseIf x.ActionSettings.RemotePathProperties(0).RemoteProperties.choose = 1 Then
-                myitem.SubItems.Add(x.ActionSettings.RemotePathProperties(0).RemoteProperties.levelofrootfolder)
+            ElseIf Task.ActionSettings.RemotePathProperties(0).RemoteProperties.choose = 2 Then
+                myitem.SubItems.Add(Task.ActionSettings.RemotePathProperties(0).RemoteProperties.foldername)
+            ElseIf Task.ActionSettings.RemotePathProperties(0).RemoteProperties.choose = 1 Then
+                myitem.SubItems.Add(Task.ActionSettings.RemotePathProperties(0).RemoteProperties.levelofrootfolder)
             Else
                 myitem.SubItems.Add("")
             End If
@@ -210,23 +210,23 @@ Partial Public Class FrmScheduler
 
 
         myitem.SubItems.Add(mtype)
-        If x.ActionSettings.UseTMLog = False Then
-            myitem.SubItems.Add(x.ActionSettings.LocalName)
-            If x.ActionSettings.RemotePathProperties.Length > 1 Then
+        If Task.ActionSettings.UseTMLog = False Then
+            myitem.SubItems.Add(Task.ActionSettings.LocalName)
+            If Task.ActionSettings.RemotePathProperties.Length > 1 Then
                 myitem.SubItems.Add("Multiple")
-            ElseIf x.ActionSettings.RemotePathProperties.Length = 1 Then
-                myitem.SubItems.Add(x.ActionSettings.RemotePathProperties(0).RemoteProperties.Remotepath)
+            ElseIf Task.ActionSettings.RemotePathProperties.Length = 1 Then
+                myitem.SubItems.Add(Task.ActionSettings.RemotePathProperties(0).RemoteProperties.Remotepath)
             End If
             myitem.SubItems.Add("-")
         Else
             myitem.SubItems.Add("-")
             myitem.SubItems.Add("-")
-            myitem.SubItems.Add(x.ActionSettings.TMLogPath)
+            myitem.SubItems.Add(Task.ActionSettings.TMLogPath)
         End If
 
-        myitem.SubItems.Add(x.LastRunTime.ToString)
-        myitem.SubItems.Add(x.NextRunTime.ToString)
-        If x.TaskSettings.Enabled = False Then
+        myitem.SubItems.Add(Task.LastRunTime.ToString)
+        myitem.SubItems.Add(Task.NextRunTime.ToString)
+        If Task.TaskSettings.Enabled = False Then
             myitem.ForeColor = System.Drawing.Color.DarkGray
             myitem.ImageIndex = 21
         Else
