@@ -187,9 +187,9 @@ Partial Public Class FrmScheduler
         Dim mtype As String = Nothing
         If Task.ActionSettings.UseTMLog = False Then
             Select Case Task.ActionSettings.ActionType.ToString
-                Case CType(0, String) : mtype = "Download"
-                Case CType(1, String) : mtype = "Download using snapshot"
-                Case CType(2, String) : mtype = "Upload"
+                Case "0" : mtype = "Download"
+                Case "1" : mtype = "Download using snapshot"
+                Case "2" : mtype = "Upload"
             End Select
         Else
             mtype = "Upload using Log"
@@ -246,9 +246,9 @@ Partial Public Class FrmScheduler
         Dim mtype As String = Nothing
         If Obj.ActionSettings.UseTMLog = False Then
             Select Case Obj.ActionSettings.ActionType.ToString
-                Case CType(0, String) : mtype = "Download"
-                Case CType(1, String) : mtype = "Download using snapshot"
-                Case CType(2, String) : mtype = "Upload"
+                Case "0" : mtype = "Download"
+                Case "1" : mtype = "Download using snapshot"
+                Case "2" : mtype = "Upload"
             End Select
         Else
             mtype = "Upload using Log"
