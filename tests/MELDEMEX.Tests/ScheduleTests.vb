@@ -312,7 +312,7 @@ Public Class ScheduleTests
     End Sub
 End Class
 
-''' <summary>The branches of CalculateNextRuntime (FrmScheduler.6.vb).</summary>
+''' <summary>The branches of CalculateNextRuntime (FrmScheduler.Schedule.vb).</summary>
 Public Class CalculateNextRuntimeTests
     Private Shared ReadOnly Frm As New FrmScheduler
 
