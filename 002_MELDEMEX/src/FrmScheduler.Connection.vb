@@ -16,31 +16,30 @@ Partial Public Class FrmScheduler
         'you can ignore this once error.that occurs due to the use
         'of latebinding is because the next two lines can be empty
         '.i already catch it.
-        Dim ItemList As ListView = sender
         ' Drag coordinates are in screen space and must be converted to the target list's client
         ' space before hit-testing.
-        Dim LV As Point = sender.PointToClient(New Point(e.X, e.Y))
+        Dim Pos As Point = sender.PointToClient(New Point(e.X, e.Y))
         ' GetItemAt returns Nothing when the drop lands on empty space. Each branch that needs a
         ' target exits in that case.
-        Dim dlLocalQueue As ListViewItem = sender.GetItemAt(LV.X, LV.Y)
+        Dim DropItem As ListViewItem = sender.GetItemAt(Pos.X, Pos.Y)
 
 
         'dim a reference to a new custom drag drop object
-        Dim Blah As CDragDropData
+        Dim DragData As CDragDropData
 
         'check to see if our drag drop object in the data matches
         If e.Data.GetDataPresent("MELDEMEX.CDragDropData", False) Then
             'assign our data to the empty object
-            Blah = e.Data.GetData("MELDEMEX.CDragDropData")
+            DragData = e.Data.GetData("MELDEMEX.CDragDropData")
             'is the listview the data is coming from the local
             'left or  remote right listview
-            If (Blah.ListviewName = LvLocal.Name Or _
-            Blah.ListviewName = LvRemote.Name) And _
+            If (DragData.ListviewName = LvLocal.Name Or _
+            DragData.ListviewName = LvRemote.Name) And _
             (sender.Name = LvLocal.Name Or sender.Name = LvRemote.Name) Then
                 'is the listview droping it on a different
                 'listview from its self if so then upload
                 'or download
-                If Not (Blah.ListviewName = sender.Name) Then
+                If Not (DragData.ListviewName = sender.Name) Then
                     'are we downloading
                     Select Case sender.Name
                         ' Dropping remote items on the local list downloads them.
@@ -53,30 +52,30 @@ Partial Public Class FrmScheduler
                             Me.MILocalUpload.PerformClick()
                     End Select
                 Else
-                    Select Case Blah.ListviewName
+                    Select Case DragData.ListviewName
                         Case LvLocal.Name
                             'call normal move sub
-                            If dlLocalQueue Is Nothing Then Exit Sub
+                            If DropItem Is Nothing Then Exit Sub
                             ' Dropping within the same list moves the selection into the item
                             ' under the cursor, passing that item's Tag.
-                            Me.MoveSelected(dlLocalQueue.Tag)
+                            Me.MoveSelected(DropItem.Tag)
                         Case LvRemote.Name
-                            If dlLocalQueue Is Nothing Then Exit Sub
-                            Me.MoveRemoteSelected(dlLocalQueue.Tag)
+                            If DropItem Is Nothing Then Exit Sub
+                            Me.MoveRemoteSelected(DropItem.Tag)
                     End Select
                 End If
-            ElseIf Blah.ListviewName = LVQueue.Name And _
+            ElseIf DragData.ListviewName = LVQueue.Name And _
             sender.Name = LVQueue.Name Then
                 'move items in listview
                 Try
                     ' A drop onto one of the dragged items moves nothing.
-                    If dlLocalQueue Is Nothing OrElse dlLocalQueue.Selected Then Exit Sub
+                    If DropItem Is Nothing OrElse DropItem.Selected Then Exit Sub
                     Dim item As ListViewItem
                     ' Each selected item is taken out and reinserted at the drop target's current
                     ' index, so the dragged items end up placed around the target.
                     For Each item In LVQueue.SelectedItems
                         LVQueue.Items.RemoveAt(item.Index)
-                        LVQueue.Items.Insert(dlLocalQueue.Index, item)
+                        LVQueue.Items.Insert(DropItem.Index, item)
                     Next
 
                 Catch ex As Exception
@@ -84,10 +83,10 @@ Partial Public Class FrmScheduler
             End If
         End If
         'select the dragdrop directory
-        If Not dlLocalQueue Is Nothing And Not sender.name = LVQueue.Name Then
+        If Not DropItem Is Nothing And Not sender.name = LVQueue.Name Then
             ' Highlights the drop target in the local and remote lists only. In the queue, the
             ' selection must stay on the moved items.
-            dlLocalQueue.Selected = True
+            DropItem.Selected = True
         End If
     End Sub
 
@@ -219,7 +218,6 @@ Partial Public Class FrmScheduler
         If Not LblLocalTop.Text = CmbLocal.Text Then
             If Not CmbLocal.Items.IndexOf(LblLocalTop.Text) = -1 Then
                 Dim a As Integer
-                Dim b As Integer
                 ' Entries up to index DriveCount are never removed here. If the path is found
                 ' after that, everything below it is trimmed. For example, with DriveCount 3,
                 ' seven items and the path at index 5, only index 6 is removed. If it is found at
@@ -251,8 +249,8 @@ Partial Public Class FrmScheduler
         Select Case OpenSchdulesFileDialog.ShowDialog
             'if they pressed ok
             Case Windows.Forms.DialogResult.OK
-                Dim TempFile As String
-                TempFile = OpenSchdulesFileDialog.FileName
+                Dim ScheduleFile As String
+                ScheduleFile = OpenSchdulesFileDialog.FileName
                 If LVScheduler.Items.Count > 0 Then
                     ' The default button is No, so pressing Enter keeps the current schedule and
                     ' calls LoadItems with True.
@@ -265,17 +263,17 @@ Partial Public Class FrmScheduler
                         StopSchedule()
 
                         'load the new items
-                        LoadItems(TempFile, False)
+                        LoadItems(ScheduleFile, False)
 
                         'start the new schedule
                         InitSchedule()
                     Else
                         'just copy the items to current list view
-                        LoadItems(TempFile, True)
+                        LoadItems(ScheduleFile, True)
                     End If
                 Else
                     'copy the new items to current list view
-                    LoadItems(TempFile, False)
+                    LoadItems(ScheduleFile, False)
                 End If
 
                 'save all items to file
@@ -291,9 +289,8 @@ Partial Public Class FrmScheduler
             'if user pressed ok
             Case Windows.Forms.DialogResult.OK
                 'save the items to the file
-                Dim tempFile As Object = SaveScheduleFileDialog.FileName
                 ' Export passes the chosen path, while import passes Nothing.
-                SaveToFile(tempFile)
+                SaveToFile(SaveScheduleFileDialog.FileName)
         End Select
 
     End Sub
@@ -312,7 +309,7 @@ Partial Public Class FrmScheduler
     Private Sub TxtPort_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TxtAddress.KeyPress, TxtUsername.KeyPress, TxtPassword.KeyPress, TxtPort.KeyPress
 
         Dim Qc As String = ""
-        Dim Temp As String
+        Dim EncryptedPassword As String
 
         'limit entry in port field to numbers only
         If sender Is TxtPort Then
@@ -357,10 +354,10 @@ Partial Public Class FrmScheduler
                 SaveSetting("CFTP", Qc, "PORT", TxtPort.Text)
                 SaveSetting("CFTP", Qc, "USERNAME", TxtUsername.Text)
 
-                ' Only the value returned in Temp is stored as PASSWORD, never the typed text.
-                Call CFtpLibrary2.Common.CCryptography.Encrypt(TxtPassword.Text, Temp)
+                ' Only the value returned in EncryptedPassword is stored as PASSWORD, never the typed text.
+                Call CFtpLibrary2.Common.CCryptography.Encrypt(TxtPassword.Text, EncryptedPassword)
 
-                SaveSetting("CFTP", Qc, "PASSWORD", Temp)
+                SaveSetting("CFTP", Qc, "PASSWORD", EncryptedPassword)
 
                 SaveSetting("CFTP", Qc, "STARTUP", "")
 

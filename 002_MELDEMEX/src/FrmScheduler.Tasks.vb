@@ -45,9 +45,7 @@ Partial Public Class FrmScheduler
             UPPath = Path.Combine(Path.GetTempPath, "FtpMaxAttempts.dat")
             If File.Exists(UPPath) Then
                 Dim READFile As FileStream
-                Dim READArray() As Byte
                 READFile = New FileStream(UPPath, FileMode.Open, FileAccess.Read)
-                ReDim READArray(255)
                 Dim Attempts As Integer = READFile.ReadByte
                 READFile.Close()
                 ' An empty file (-1) keeps the default.
@@ -184,25 +182,25 @@ Partial Public Class FrmScheduler
         End Try
     End Sub
 
-    Private Sub AddItemToListview(ByVal x As CTasksettings)
-        Dim myitem As New ListViewItem(x.TaskSettings.Site)
+    Private Sub AddItemToListview(ByVal Task As CTasksettings)
+        Dim myitem As New ListViewItem(Task.TaskSettings.Site)
         Dim mtype As String = Nothing
-        If x.ActionSettings.UseTMLog = False Then
-            Select Case x.ActionSettings.ActionType.ToString
-                Case CType(0, String) : mtype = "Download"
-                Case CType(1, String) : mtype = "Download using snapshot"
-                Case CType(2, String) : mtype = "Upload"
+        If Task.ActionSettings.UseTMLog = False Then
+            Select Case Task.ActionSettings.ActionType.ToString
+                Case "0" : mtype = "Download"
+                Case "1" : mtype = "Download using snapshot"
+                Case "2" : mtype = "Upload"
             End Select
         Else
             mtype = "Upload using Log"
         End If
-        If x.ActionSettings.UseTMLog = False Then
-            If x.ActionSettings.RemotePathProperties.Length > 1 Then
+        If Task.ActionSettings.UseTMLog = False Then
+            If Task.ActionSettings.RemotePathProperties.Length > 1 Then
                 myitem.SubItems.Add("Multiple")
-            ElseIf x.ActionSettings.RemotePathProperties(0).RemoteProperties.choose = 2 Then
-                myitem.SubItems.Add(x.ActionSettings.RemotePathProperties(0).RemoteProperties.foldername)
-            ElseIf x.ActionSettings.RemotePathProperties(0).RemoteProperties.choose = 1 Then
-                myitem.SubItems.Add(x.ActionSettings.RemotePathProperties(0).RemoteProperties.levelofrootfolder)
+            ElseIf Task.ActionSettings.RemotePathProperties(0).RemoteProperties.choose = 2 Then
+                myitem.SubItems.Add(Task.ActionSettings.RemotePathProperties(0).RemoteProperties.foldername)
+            ElseIf Task.ActionSettings.RemotePathProperties(0).RemoteProperties.choose = 1 Then
+                myitem.SubItems.Add(Task.ActionSettings.RemotePathProperties(0).RemoteProperties.levelofrootfolder)
             Else
                 myitem.SubItems.Add("")
             End If
@@ -212,23 +210,23 @@ Partial Public Class FrmScheduler
 
 
         myitem.SubItems.Add(mtype)
-        If x.ActionSettings.UseTMLog = False Then
-            myitem.SubItems.Add(x.ActionSettings.LocalName)
-            If x.ActionSettings.RemotePathProperties.Length > 1 Then
+        If Task.ActionSettings.UseTMLog = False Then
+            myitem.SubItems.Add(Task.ActionSettings.LocalName)
+            If Task.ActionSettings.RemotePathProperties.Length > 1 Then
                 myitem.SubItems.Add("Multiple")
-            ElseIf x.ActionSettings.RemotePathProperties.Length = 1 Then
-                myitem.SubItems.Add(x.ActionSettings.RemotePathProperties(0).RemoteProperties.Remotepath)
+            ElseIf Task.ActionSettings.RemotePathProperties.Length = 1 Then
+                myitem.SubItems.Add(Task.ActionSettings.RemotePathProperties(0).RemoteProperties.Remotepath)
             End If
             myitem.SubItems.Add("-")
         Else
             myitem.SubItems.Add("-")
             myitem.SubItems.Add("-")
-            myitem.SubItems.Add(x.ActionSettings.TMLogPath)
+            myitem.SubItems.Add(Task.ActionSettings.TMLogPath)
         End If
 
-        myitem.SubItems.Add(x.LastRunTime.ToString)
-        myitem.SubItems.Add(x.NextRunTime.ToString)
-        If x.TaskSettings.Enabled = False Then
+        myitem.SubItems.Add(Task.LastRunTime.ToString)
+        myitem.SubItems.Add(Task.NextRunTime.ToString)
+        If Task.TaskSettings.Enabled = False Then
             myitem.ForeColor = System.Drawing.Color.DarkGray
             myitem.ImageIndex = 21
         Else
@@ -248,9 +246,9 @@ Partial Public Class FrmScheduler
         Dim mtype As String = Nothing
         If Obj.ActionSettings.UseTMLog = False Then
             Select Case Obj.ActionSettings.ActionType.ToString
-                Case CType(0, String) : mtype = "Download"
-                Case CType(1, String) : mtype = "Download using snapshot"
-                Case CType(2, String) : mtype = "Upload"
+                Case "0" : mtype = "Download"
+                Case "1" : mtype = "Download using snapshot"
+                Case "2" : mtype = "Upload"
             End Select
         Else
             mtype = "Upload using Log"
@@ -297,14 +295,12 @@ Partial Public Class FrmScheduler
     End Sub
     Private Sub AddNewTask()
         Dim mobj As New CTasksettings
-        Dim DlgNextRunTime As String
         Dim mDlg As New FrmTaskSettings
         mDlg.Text &= " [New Task]"
         GetValueToDialog(mobj, mDlg)
         If mDlg.ShowDialog(Me) = Windows.Forms.DialogResult.Cancel Then Exit Sub
         GetValueFromDialog(mobj, mDlg)
-        DlgNextRunTime = CalculateNextRuntime(mobj)
-        mobj.NextRunTime = DlgNextRunTime
+        mobj.NextRunTime = CalculateNextRuntime(mobj)
         m_TaskCollection.Add(mobj)
         AddItemToListview(mobj)
         If mobj.TaskSettings.Enabled Then
@@ -316,23 +312,21 @@ Partial Public Class FrmScheduler
     End Sub
 
 
-    Private Sub EditTask(ByVal DD As Integer)
-        Dim mObj As CTasksettings = m_TaskCollection.Item(DD + 1)
+    Private Sub EditTask(ByVal Index As Integer)
+        Dim mObj As CTasksettings = m_TaskCollection.Item(Index + 1)
         Dim mDlg As New FrmTaskSettings
-        Dim DlgNextRunTime As String
         GetValueToDialog(mObj, mDlg)
         mDlg.Text &= " [Edit Task]"
         If mDlg.ShowDialog(Me) = Windows.Forms.DialogResult.Cancel Then Exit Sub
         GetValueFromDialog(mObj, mDlg)
         mObj.LastRunTime = ""
-        DlgNextRunTime = CalculateNextRuntime(mObj)
-        mObj.NextRunTime = DlgNextRunTime
+        mObj.NextRunTime = CalculateNextRuntime(mObj)
         If mObj.TaskSettings.Enabled Then
             TBBDisableAll.Enabled = True
         Else
             TBBEnableAll.Enabled = True
         End If
-        UpdateListItem(DD, mObj)
+        UpdateListItem(Index, mObj)
         SaveToFile(Nothing)
     End Sub
 

@@ -13,7 +13,7 @@ Partial Public Class FrmScheduler
 
   Private Sub GetValueToDialog(ByRef Obj As CTasksettings, ByRef Dlg As FrmTaskSettings)
     Dim IOpt As Integer
-    Dim DoStr As String
+    Dim TimeUnitText As String
     With Obj
       Dlg.TxtSite.Text = .TaskSettings.Site
       Dlg.CBEnable.Checked = .TaskSettings.Enabled
@@ -104,11 +104,11 @@ Partial Public Class FrmScheduler
           ' Age column: Timeunit 0 shows minutes and 1 shows hours, for example "30 Minutes".
           If .ActionSettings.RemotePathProperties(IOpt).RemoteProperties.Filecreatedtime = True Then
             If .ActionSettings.RemotePathProperties(IOpt).RemoteProperties.Timeunit = 0 Then
-              DoStr = " Minutes"
+              TimeUnitText = " Minutes"
             ElseIf .ActionSettings.RemotePathProperties(IOpt).RemoteProperties.Timeunit = 1 Then
-              DoStr = " Hours"
+              TimeUnitText = " Hours"
             End If
-            LvitemRemotes.SubItems.Add(.ActionSettings.RemotePathProperties(IOpt).RemoteProperties.Time.ToString & DoStr)
+            LvitemRemotes.SubItems.Add(.ActionSettings.RemotePathProperties(IOpt).RemoteProperties.Time.ToString & TimeUnitText)
           Else
             LvitemRemotes.SubItems.Add("")
           End If
@@ -171,8 +171,7 @@ Partial Public Class FrmScheduler
       ' Tasks are written one after another in collection order, so a reader must deserialize the
       ' same number of objects in the same order.
       For i As Integer = 1 To m_TaskCollection.Count
-        Dim temp As Object = m_TaskCollection(i)
-        BinForm.Serialize(L_oFS, temp)
+        BinForm.Serialize(L_oFS, m_TaskCollection(i))
       Next
     Catch ex As Exception
       MsgBox(ex.Message, MsgBoxStyle.Critical)
@@ -342,8 +341,8 @@ Partial Public Class FrmScheduler
               ' 3rd with WeekNumber 4 gives the 31st in a 31-day month and the 24th otherwise.
               For DayCount = 1 To Obj.MonthlyProperties.WeekNumber
                 'Check if addition of a week takes LastRunTime to next month.
-                Dim IsNextMonth As Date = DateAdd(DateInterval.Day, 7, LastRunTime)
-                If IsNextMonth.Month = LastRunTime.Month Then
+                Dim WeekLater As Date = DateAdd(DateInterval.Day, 7, LastRunTime)
+                If WeekLater.Month = LastRunTime.Month Then
                   LastRunTime = DateAdd(DateInterval.Day, 7, LastRunTime)
                 End If
               Next
@@ -425,15 +424,15 @@ Partial Public Class FrmScheduler
     Dim LviScheduleItem As ListViewItem
     Dim DoTime As Date
     Dim iTimeDiff As Integer
-    Dim DoInt As Integer = 0
+    Dim RowIndex As Integer = 0
     Dim LastTime As Date
     Dim SleepTime As Integer = 0
     ' LastTime holds the earliest upcoming run. It starts two days ahead, which caps a single
     ' sleep at 172800 s, or 172800000 ms, within Integer range.
     LastTime = Now.AddDays(2) 'Schedule time to be checked 2 days from current time.
     While (True)
-      If DoInt > LVScheduler.Items.Count - 1 Then
-        DoInt = 0
+      If RowIndex > LVScheduler.Items.Count - 1 Then
+        RowIndex = 0
         ' After a full pass over the rows, sleep until the earliest run. WakeUpSchedule ends the
         ' sleep early and starts a new pass.
         iTimeDiff = DateDiff(DateInterval.Second, Now, LastTime)
@@ -448,26 +447,26 @@ Partial Public Class FrmScheduler
       Else
         ' The rows and tasks are read and written on the form's thread, where the user adds and deletes them.
         Me.Invoke(New MethodInvoker(Sub()
-          If DoInt > LVScheduler.Items.Count - 1 Then Exit Sub ' a row deleted since the check above
-          LviScheduleItem = LVScheduler.Items(DoInt)
+          If RowIndex > LVScheduler.Items.Count - 1 Then Exit Sub ' a row deleted since the check above
+          LviScheduleItem = LVScheduler.Items(RowIndex)
           ' Rows showing "-" and disabled tasks are skipped.
           If LviScheduleItem.SubItems(7).Text <> "-" And _
-              (CType(m_TaskCollection.Item(DoInt + 1), CTasksettings).TaskSettings.Enabled = True) Then
+              (CType(m_TaskCollection.Item(RowIndex + 1), CTasksettings).TaskSettings.Enabled = True) Then
 
             DoTime = Date.Parse(LviScheduleItem.SubItems(7).Text)
             If DoTime <= Now() Then
               Dim param(0) As Object
               'Add to queue.
-              param(0) = DoInt + 1
+              param(0) = RowIndex + 1
               ' Invoke runs ProcessItem on the form's thread and waits for it. The argument is the
               ' 1-based collection index.
               LVQueue.Invoke(New AddToQueueDelegate(AddressOf ProcessItem), param)
               LviScheduleItem.SubItems(6).Text = Now().ToString("MMM-dd-yyyy hh:mm:ss tt")
               ' LastRunTime must be stored before the next run is calculated, because the
               ' calculation starts from it.
-              CType(m_TaskCollection.Item(DoInt + 1), CTasksettings).LastRunTime = LviScheduleItem.SubItems(6).Text
-              LviScheduleItem.SubItems(7).Text = Me.CalculateNextRuntime(CType(m_TaskCollection.Item(DoInt + 1), CTasksettings))
-              CType(m_TaskCollection.Item(DoInt + 1), CTasksettings).NextRunTime = LviScheduleItem.SubItems(7).Text
+              CType(m_TaskCollection.Item(RowIndex + 1), CTasksettings).LastRunTime = LviScheduleItem.SubItems(6).Text
+              LviScheduleItem.SubItems(7).Text = Me.CalculateNextRuntime(CType(m_TaskCollection.Item(RowIndex + 1), CTasksettings))
+              CType(m_TaskCollection.Item(RowIndex + 1), CTasksettings).NextRunTime = LviScheduleItem.SubItems(7).Text
               If LviScheduleItem.SubItems(7).Text = "-" Then
                 ' A task with no further run is given a time two days ahead so it does not pull
                 ' LastTime earlier.
@@ -480,7 +479,7 @@ Partial Public Class FrmScheduler
               ' All tasks are saved after each run so the last and next times persist.
               Me.Invoke(New SaveToFileDelegate(AddressOf SaveToFile), args)
               ' A task marked for deletion is removed only once it has no further run.
-              If CType(m_TaskCollection.Item(DoInt + 1), CTasksettings).TaskSettings.Delete = True And LviScheduleItem.SubItems(7).Text = "-" Then
+              If CType(m_TaskCollection.Item(RowIndex + 1), CTasksettings).TaskSettings.Delete = True And LviScheduleItem.SubItems(7).Text = "-" Then
                 Me.Invoke(New DeleteScheduleDelegate(AddressOf Me.DeleteItem), New Object() {LviScheduleItem})
               End If
             End If
@@ -488,7 +487,7 @@ Partial Public Class FrmScheduler
 
           End If
         End Sub))
-        DoInt += 1
+        RowIndex += 1
       End If
     End While
 
@@ -524,7 +523,7 @@ Partial Public Class FrmScheduler
     End Try
 
     With CType(m_TaskCollection.Item(Index), CTasksettings)
-      Dim site As String = CType(.TaskSettings.Site, String)
+      Dim site As String = .TaskSettings.Site
 
       If Not .ActionSettings.UseTMLog Then
         Dim opt As Integer
@@ -564,9 +563,9 @@ Partial Public Class FrmScheduler
               Destination = .ActionSettings.LocalName
 
               If .ActionSettings.IsLocalFolder = True Then
-                type = CType(TransferType.LOCALMOVE, Integer)
+                type = CType(TransferType.UPLOAD, Integer)
               Else
-                type = CType(TransferType.LOCALMOVEFILE, Integer)
+                type = CType(TransferType.UPLOADFILE, Integer)
               End If
 
             Case 1
@@ -584,7 +583,7 @@ Partial Public Class FrmScheduler
 
 
               CheckFolderFormat(Source)
-              type = CType(TransferType.UPLOAD, Integer)
+              type = CType(TransferType.SNAPSHOTDOWNLOAD, Integer)
 
           End Select
           ' tempTime stays 0 on this path. Status is updated and the queue thread woken only when
@@ -624,9 +623,9 @@ Partial Public Class FrmScheduler
           ' equals "" in Visual Basic.
           Do Until l_sLogLine = ""
             type = Convert.ToInt32(l_sLogLine.Split("|"c)(0))
-            site = CStr(l_sLogLine.Split("|"c)(1))
-            Destination = CStr(l_sLogLine.Split("|"c)(2))
-            Source = CStr(l_sLogLine.Split("|"c)(3))
+            site = l_sLogLine.Split("|"c)(1)
+            Destination = l_sLogLine.Split("|"c)(2)
+            Source = l_sLogLine.Split("|"c)(3)
 
             ' Type 2 is queued as type 14, and its destination folder is created first.
             If type = 2 Then

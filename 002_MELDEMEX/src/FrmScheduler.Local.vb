@@ -10,7 +10,7 @@ Partial Public Class FrmScheduler
 
     Private Sub MILocalUpload_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MILocalUpload.Click
 
-        Dim startTime As String
+        Dim LocalPath As String
         Dim Item As ListViewItem
         Dim CurrentDir As String
 
@@ -36,19 +36,19 @@ Partial Public Class FrmScheduler
 
                 CurrentDir = LvRemote.GetCurrentDirectory()
 
-                startTime = CStr(LvLocal.Tag)
+                LocalPath = CStr(LvLocal.Tag)
 
-                If Not startTime.EndsWith("\") Then startTime = startTime & "\"
-                startTime = startTime & SelItem.Text
+                If Not LocalPath.EndsWith("\") Then LocalPath = LocalPath & "\"
+                LocalPath = LocalPath & SelItem.Text
                 Size = SelItem.SubItems(1).Text
 
                 ' Files queue with image 3 and folders with image 1.
                 If SelItem.ImageIndex > 1 Then
-                    Item.ImageIndex = 3
+                    Item.ImageIndex = TransferType.UPLOADFILE
                 Else
-                    Item.ImageIndex = 1
+                    Item.ImageIndex = TransferType.UPLOAD
                 End If
-                Item.SubItems.Add(startTime)
+                Item.SubItems.Add(LocalPath)
 
                 Item.SubItems.Add(CurrentDir)
                 Item.SubItems.Add(Size)
@@ -425,8 +425,8 @@ Partial Public Class FrmScheduler
     Private Function SearchNode(ByVal Item As ListViewItem, ByVal LvSearch As System.Windows.Forms.ListView) As Boolean
         SearchNode = False
         Dim TItem As ListViewItem
-        Dim ItemDate As Long
-        Dim TDate As Long
+        Dim ItemSize As Long
+        Dim TItemSize As Long
 
         For Each TItem In LvSearch.Items
 
@@ -443,9 +443,9 @@ Partial Public Class FrmScheduler
                 ' still gets selected.
                 If IsNumeric(TItem.SubItems(1).Text) And IsNumeric(Item.SubItems(1).Text) Then
                     Try
-                        ItemDate = CLng(Item.SubItems(1).Text)
-                        TDate = CLng(TItem.SubItems(1).Text)
-                        If ItemDate >= TDate Then
+                        ItemSize = CLng(Item.SubItems(1).Text)
+                        TItemSize = CLng(TItem.SubItems(1).Text)
+                        If ItemSize >= TItemSize Then
                             SearchNode = True
                         End If
                     Catch ex As Exception
@@ -608,18 +608,15 @@ Partial Public Class FrmScheduler
             Dim Task As New CTasksettings
             Dim outLocol As String
             Dim outRemote As String
-            Dim NextRunTime As String
             Dim frm As New FrmTaskSettings
             Dim strbookmark As String
             ' Scheduling stops while the dialog is open. InitSchedule restarts it once the dialog
             ' is closed, or after an error.
             StopSchedule()
-            Dim x As FrmTaskSettings
-            x = frm
 
             Dim err As Exception
 
-            x.Text = x.Text & " " & "[New Task]"
+            frm.Text = frm.Text & " " & "[New Task]"
             GetValueToDialog(Task, frm)
 
 
@@ -682,8 +679,7 @@ Partial Public Class FrmScheduler
 
             ' The next run time is set before the task is stored. The task is then shown, the
             ' schedule restarted and the collection saved, in that order.
-            NextRunTime = CalculateNextRuntime(Task)
-            Task.NextRunTime = NextRunTime
+            Task.NextRunTime = CalculateNextRuntime(Task)
             m_TaskCollection.Add(Task)
             AddItemToListview(Task)
             InitSchedule()

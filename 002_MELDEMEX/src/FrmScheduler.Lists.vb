@@ -233,10 +233,10 @@ Partial Public Class FrmScheduler
     End Sub
 
     Private Sub MIContents_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MIContents.Click
-        Const loc2 As String = "ZALVETIA FTP Help.chm"
+        Const HelpFileName As String = "ZALVETIA FTP Help.chm"
         Dim helpFile As String
         ' The help file is looked up in the folder of the running assembly.
-        helpFile = IO.Path.Combine(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location), loc2)
+        helpFile = IO.Path.Combine(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location), HelpFileName)
         If File.Exists(helpFile) = False Then
             MessageBox.Show("Help file does not exist. Contact Bluefield Labs for the help file.", "ZALVETIA FTP Help", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Else
@@ -250,7 +250,7 @@ Partial Public Class FrmScheduler
         ShellExecute(0, "open", "http://www.bluefield-labs.example/support.php", "", "", 1)
     End Sub
 
-    Private Sub MIAbout_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MIAbout.Click
+    Private Sub MIAbout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MIAbout.Click
 
         Dim aboutForm As About
         aboutForm = New About()
@@ -267,13 +267,13 @@ Partial Public Class FrmScheduler
     End Sub
 
     Public Sub SetSelectedString(ByVal lv As ListView, ByVal selectedPanel As StatusBarPanel, ByVal Totalpanel As StatusBarPanel)
-        Dim FileCount, dirCount As Long
+        Dim FolderCount, FileCount As Long
         Dim li As ListViewItem
         Dim Selected As ListView.SelectedListViewItemCollection
         Dim Size As Double
 
+        FolderCount = 0
         FileCount = 0
-        dirCount = 0
         Selected = lv.SelectedItems
         For Each li In Selected
             ' Image index 1 is the folder icon used for new directories, so items above 1
@@ -281,18 +281,18 @@ Partial Public Class FrmScheduler
             ' files of 100 and 250 bytes plus one folder give "Selected: 1 Folder(s) and 2
             ' File(s) with 350 bytes".
             If (li.ImageIndex > 1) Then
-                dirCount = dirCount + 1
+                FileCount = FileCount + 1
                 ' The size column text is converted to Double implicitly, so the size subitem
                 ' must hold plain digits or the loop throws.
                 Size = Size + li.SubItems(1).Text
 
             Else
-                FileCount = FileCount + 1
+                FolderCount = FolderCount + 1
             End If
         Next
 
 
-        selectedPanel.Text = "Selected: " & FileCount & " Folder(s) and " & dirCount & " File(s) with " & Size & " bytes"
+        selectedPanel.Text = "Selected: " & FolderCount & " Folder(s) and " & FileCount & " File(s) with " & Size & " bytes"
 
         ' Only one of the two panels is visible at a time: the one in use springs to fill the
         ' bar and the other is collapsed to width 0.
@@ -354,10 +354,8 @@ Partial Public Class FrmScheduler
 
     Private Sub ListViewItemDragOver(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles LvRemote.DragOver, LvLocal.DragOver, LVQueue.DragOver
 
-        Dim li As ListView
         Dim ht As ListViewItem
         Dim dragdata As CDragDropData
-        li = CType(sender, ListView)
 
         ' DoDragDrop with a plain object stores it under its type's full name, so this format
         ' string must match the namespace and class of CDragDropData. Drags from other sources
@@ -435,9 +433,7 @@ Partial Public Class FrmScheduler
 
     Private Sub ListViewDragEnter(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles LvRemote.DragEnter, LvLocal.DragEnter, LVQueue.DragEnter
 
-        Dim li As ListView
         Dim ht As ListViewItem
-        li = CType(sender, ListView)
 
         If e.Data.GetDataPresent("MELDEMEX.CDragDropData", False) Then
             Dim dragdata As CDragDropData
