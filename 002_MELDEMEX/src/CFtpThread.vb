@@ -448,9 +448,9 @@ Partial Public Class CFtpThread
                                                 Dim strFnameNew As String
                                                 strFnameNew = System.IO.Path.Combine(m_ListItem.SubItems(1).Text, strFname)
                                                 ' File.Move throws when the target exists, so the
-                                                ' target either gets a unique name (TrasferAction =
-                                                ' 1) or the existing file is deleted first.
-                                                If CConnectionSettings.TrasferAction = 1 Then
+                                                ' target either gets a unique name (TrasferAction
+                                                ' Rename) or the existing file is deleted first.
+                                                If CConnectionSettings.TrasferAction = FtpTransferAction.Rename Then
                                                     strFnameNew = CFtpLog.GetUniqueFilename(strFnameNew)
                                                 Else
                                                     If File.Exists(strFnameNew) Then
