@@ -232,12 +232,12 @@ Public Class ScheduleTests
     End Sub
 
     ''' <summary>
-    ''' Advanced (FrmAdvanced): repeat every 5 seconds until 8 seconds after the start, end date tomorrow (its
+    ''' Advanced (FrmAdvanced): repeat every 5 seconds until 10 seconds after the start, end date tomorrow (its
     ''' midnight). The first run sets the next 5 seconds on; after the repeats, tomorrow's run is past the end date.
     ''' </summary>
     <Fact>
     Public Sub AdvancedRepeatsUntilATimeAndTheEndDateStops()
-        Dim Start As Date = Now.AddSeconds(3)
+        Dim Start As Date = Now.AddSeconds(10) ' a start already past when the task is made would move its first run to tomorrow
         WithMainWindow(Sub(Frm)
                            FillTask(0, "/issue7/src/", Local & "/dl", Start, Schedule:=1,
                                     More:=Sub(D)
@@ -245,7 +245,7 @@ Public Class ScheduleTests
                                                                            Member(A, "CBRepeat").Checked = True
                                                                            Member(A, "NUDEvery").Value = 5
                                                                            Member(A, "CMBIntervals").SelectedIndex = 0
-                                                                           Member(A, "DTPUntilTime").Value = Start.AddSeconds(8)
+                                                                           Member(A, "DTPUntilTime").Value = Start.AddSeconds(10)
                                                                            Member(A, "CBEndDate").Checked = True
                                                                            Member(A, "DTPEndDate").Value = Now.Date.AddDays(1)
                                                                            Member(A, "BtnOk").PerformClick()
