@@ -527,18 +527,14 @@ namespace CFtpLibrary2.FtpClient
             {
                 // Waits 30 seconds, reconnects and retries once, as Compare does. A folder that
                 // still cannot be entered throws, which ends the snapshot.
-                for (; ; )
-                {
-                    m_Ftp_GettingListInSnapshot("1BuildSnapShot", "Ftp Disconnected please wait to connect again");
-                    System.Threading.Thread.Sleep(30000);
-                    m_Ftp_GettingListInSnapshot("2BuildSnapShot", "Connecting to Ftp please wait..");
-                    m_Ftp.Connect();
-                    m_Ftp_GettingListInSnapshot("3BuildSnapShot", "Connected");
+                m_Ftp_GettingListInSnapshot("1BuildSnapShot", "Ftp Disconnected please wait to connect again");
+                System.Threading.Thread.Sleep(30000);
+                m_Ftp_GettingListInSnapshot("2BuildSnapShot", "Connecting to Ftp please wait..");
+                m_Ftp.Connect();
+                m_Ftp_GettingListInSnapshot("3BuildSnapShot", "Connected");
 
-                    if (this.ChangeDirectory(FullRemotePath, false))
-                        break ;
+                if (!this.ChangeDirectory(FullRemotePath, false))
                     throw new CFtpException("Could not open directory [" + FullRemotePath + "]");
-                }
             }
     
             dir = null;
@@ -549,23 +545,14 @@ namespace CFtpLibrary2.FtpClient
             {
                 // Same single retry for the listing. The attempt re-enters the folder first,
                 // because reconnecting resets the working directory.
-                for (; ; )
-                {
-                    m_Ftp_GettingListInSnapshot("1BuildSnapShot", "Ftp Disconnected please wait to connect again");
-                    System.Threading.Thread.Sleep(30000);
-                    m_Ftp_GettingListInSnapshot("2BuildSnapShot", "Connecting to Ftp please wait..");
-                    m_Ftp.Connect();
-                    m_Ftp_GettingListInSnapshot("3BuildSnapShot", "Connected");
+                m_Ftp_GettingListInSnapshot("1BuildSnapShot", "Ftp Disconnected please wait to connect again");
+                System.Threading.Thread.Sleep(30000);
+                m_Ftp_GettingListInSnapshot("2BuildSnapShot", "Connecting to Ftp please wait..");
+                m_Ftp.Connect();
+                m_Ftp_GettingListInSnapshot("3BuildSnapShot", "Connected");
 
-                    if (this.ChangeDirectory(FullRemotePath, false))
-                    {
-                        if (m_Ftp.GetList(ref dir, isdownloaded))
-                        {
-                            break;
-                        }
-                    }
+                if (!this.ChangeDirectory(FullRemotePath, false) || !m_Ftp.GetList(ref dir, isdownloaded))
                     throw new CFtpException("Could not list directory [" + FullRemotePath + "]");
-                }
             }
 
             // Files are queued only when building a not-yet-downloaded snapshot. SnapshotSite
