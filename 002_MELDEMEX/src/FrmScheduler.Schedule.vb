@@ -455,12 +455,8 @@ Partial Public Class FrmScheduler
 
             DoTime = Date.Parse(LviScheduleItem.SubItems(7).Text)
             If DoTime <= Now() Then
-              Dim param(0) As Object
-              'Add to queue.
-              param(0) = RowIndex + 1
-              ' Invoke runs ProcessItem on the form's thread and waits for it. The argument is the
-              ' 1-based collection index.
-              LVQueue.Invoke(New AddToQueueDelegate(AddressOf ProcessItem), param)
+              'Add to queue. The argument is the 1-based collection index.
+              ProcessItem(RowIndex + 1)
               LviScheduleItem.SubItems(6).Text = Now().ToString("MMM-dd-yyyy hh:mm:ss tt")
               ' LastRunTime must be stored before the next run is calculated, because the
               ' calculation starts from it.
@@ -474,13 +470,11 @@ Partial Public Class FrmScheduler
               Else
                 DoTime = Date.Parse(LviScheduleItem.SubItems(7).Text)
               End If
-              Dim args(0) As Object
-              args(0) = Nothing
               ' All tasks are saved after each run so the last and next times persist.
-              Me.Invoke(New SaveToFileDelegate(AddressOf SaveToFile), args)
+              SaveToFile(Nothing)
               ' A task marked for deletion is removed only once it has no further run.
               If CType(m_TaskCollection.Item(RowIndex + 1), CTasksettings).TaskSettings.Delete = True And LviScheduleItem.SubItems(7).Text = "-" Then
-                Me.Invoke(New DeleteScheduleDelegate(AddressOf Me.DeleteItem), New Object() {LviScheduleItem})
+                DeleteItem(LviScheduleItem)
               End If
             End If
             LastTime = IIf(DoTime < LastTime, DoTime, LastTime)
