@@ -475,6 +475,7 @@ Partial Public Class FrmScheduler
               ' A task marked for deletion is removed only once it has no further run.
               If CType(m_TaskCollection.Item(RowIndex + 1), CTasksettings).TaskSettings.Delete = True And LviScheduleItem.SubItems(7).Text = "-" Then
                 DeleteItem(LviScheduleItem)
+                RowIndex -= 1 ' the next row has moved into this one's place
               End If
             End If
             LastTime = IIf(DoTime < LastTime, DoTime, LastTime)

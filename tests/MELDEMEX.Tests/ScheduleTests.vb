@@ -80,12 +80,18 @@ Public Class ScheduleTests
     <Fact>
     Public Sub UploadTaskMarkedDeleteIsRemovedAfterItsRun()
         WithMainWindow(Sub(Frm)
-                           FillTask(2, "/issue7/", Local & "/up", Now.AddSeconds(4), DeleteWhenDone:=True)
+                           Dim Start As Date = Now.AddSeconds(8)
+                           FillTask(2, "/issue7/", Local & "/up", Start, DeleteWhenDone:=True)
+                           ClickToolbar(Frm, "TBScheduler1", "TBBNew")
+                           ' The row below, due at the same time, moves up when the first is removed: it runs too.
+                           FillTask(0, "/issue7/src/", Local & "/dl", Start, DeleteWhenDone:=True)
                            ClickToolbar(Frm, "TBScheduler1", "TBBNew")
                            Assert.Equal("Upload", Rows(Frm).Items(0).SubItems(2).Text)
                            WaitFor(Function() Rows(Frm).Items.Count = 0, 30)
                            WaitFor(Function() File.Exists(FtpRoot & "/up/b.txt") AndAlso New FileInfo(FtpRoot & "/up/b.txt").Length > 0, 60)
                            Assert.Equal(File.ReadAllText(Local & "/up/b.txt"), File.ReadAllText(FtpRoot & "/up/b.txt"))
+                           WaitFor(Function() File.Exists(Local & "/dl/a.txt") AndAlso New FileInfo(Local & "/dl/a.txt").Length > 0, 60)
+                           Assert.Equal(File.ReadAllText(FtpRoot & "/src/a.txt"), File.ReadAllText(Local & "/dl/a.txt"))
                        End Sub)
         Assert.Equal(0L, New FileInfo(Dat).Length)
     End Sub
