@@ -278,6 +278,9 @@ Partial Public Class FrmScheduler
 
                 'save all items to file
                 SaveToFile(Nothing)
+
+                'wake the schedule, so the imported items run at their time
+                WakeUpSchedule()
         End Select
 
     End Sub

@@ -170,7 +170,16 @@ Public Class ScheduleTests
     ''' <summary>Schedule > Export writes the tasks to a .csch; Import appends them (No) or replaces the schedule (Yes).</summary>
     <Fact>
     Public Sub ExportThenImportAppendsOrReplaces()
-        Dim Csch As String = Path.Combine(Local, "i7.csch")
+        Dim Csch As String = Path.Combine(Local, "i7.csch"), Soon As String = Path.Combine(Local, "soon.csch")
+        ' Soon holds a one-time download due in a few seconds, which the next window has not seen.
+        WithMainWindow(Sub(Frm)
+                           FillTask(0, "/issue7/src/", Local & "/dl", Now.AddSeconds(20))
+                           Member(Frm, "MINew").PerformClick()
+                           OnFile(Member(Frm, "SaveScheduleFileDialog"), Soon)
+                           Member(Frm, "MIExportSch").PerformClick()
+                           Rows(Frm).Items(0).Selected = True
+                           Member(Frm, "MIDelete").PerformClick()
+                       End Sub)
         WithMainWindow(Sub(Frm)
                            FillTask(0, "/issue7/src/", Local & "/dl", Now.AddDays(1), Schedule:=1)
                            Member(Frm, "MINew").PerformClick()
@@ -182,6 +191,13 @@ Public Class ScheduleTests
                            Member(Frm, "MIImportSch").PerformClick()
                            Assert.Equal(2, Rows(Frm).Items.Count)
                            Assert.True(New FileInfo(Dat).Length > New FileInfo(Csch).Length)
+                           ' Appended, it runs at its time.
+                           OnFile(Member(Frm, "OpenSchdulesFileDialog"), Soon)
+                           SiteTests.OnBox("No")
+                           Member(Frm, "MIImportSch").PerformClick()
+                           Assert.Equal(3, Rows(Frm).Items.Count)
+                           WaitFor(Function() File.Exists(Local & "/dl/a.txt") AndAlso New FileInfo(Local & "/dl/a.txt").Length > 0, 60)
+                           Assert.Equal(File.ReadAllText(FtpRoot & "/src/a.txt"), File.ReadAllText(Local & "/dl/a.txt"))
                            OnFile(Member(Frm, "OpenSchdulesFileDialog"), Csch)
                            SiteTests.OnBox("Yes")
                            Member(Frm, "MIImportSch").PerformClick()
